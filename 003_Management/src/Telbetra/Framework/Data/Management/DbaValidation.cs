@@ -1,0 +1,107 @@
+using System;
+using System.Collections.Specialized;
+using System.Diagnostics;
+using Microsoft.SqlServer.Management.Common;
+using Microsoft.SqlServer.Management.Smo;
+
+namespace Telbetra.Framework.Data.Management
+{
+    /// <summary>
+    /// Selects which consistency check Execute runs.
+    /// </summary>
+    public enum DatabaseValidationMode
+    {
+        DataOnly,
+        DataAndIndexes,
+        IndexOnly
+    }
+
+    public class DatabaseValidation : Database
+    {
+        public DatabaseValidation(DatabaseValidation other)
+            : base(other)
+        {
+        }
+
+        public DatabaseValidation(DatabaseServerLogin login)
+            : base(login)
+        {
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                try
+                {
+                }
+                finally
+                {
+                    base.Dispose(true);
+                }
+            }
+            else
+                base.Dispose(false);
+        }
+
+        /// <summary>
+        /// Checks logicalDatabaseName for consistency and returns the check's messages. Only error
+        /// messages are returned, and nothing is repaired.
+        /// </summary>
+        public StringCollection Execute(string logicalDatabaseName, DatabaseValidationMode mode)
+        {
+            Debug.Assert(null != logicalDatabaseName, "logicalDatabaseName != nullptr");
+
+            if (null == logicalDatabaseName)
+                throw new System.ArgumentNullException("logicalDatabaseName");
+
+            var serverValidationParams = new ServerConnection(Login.ServerInstance, Login.UserName, Login.Password);
+            serverValidationParams.LoginSecure = Login.LoginSecure;
+            serverValidationParams.ConnectTimeout = Login.ConnectionTimeout;
+            // Zero means no time limit, because consistency checks on large databases can run for
+            // a long time.
+            serverValidationParams.StatementTimeout = 0;
+
+            var databaseValidationParams = new Microsoft.SqlServer.Management.Smo.Database(new Microsoft.SqlServer.Management.Smo.Server(serverValidationParams), logicalDatabaseName);
+            // If mode matches no case, this empty collection is what Execute returns.
+            var result = new StringCollection();
+
+            switch (mode)
+            {
+                case DatabaseValidationMode.DataOnly:
+                    {
+                        // With RepairStructure.None the check only reports. The database is never
+                        // modified. AllErrorMessages reports every error, while
+                        // NoInformationalMessages drops the informational lines.
+                        result = databaseValidationParams.CheckTablesDataOnly(
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
+                            RepairStructure.None);
+
+                        break;
+                    }
+                case DatabaseValidationMode.DataAndIndexes:
+                    {
+                        // RepairType.None together with RepairStructure.None keeps this a
+                        // read-only check of both table data and indexes.
+                        result = databaseValidationParams.CheckTables(
+                            RepairType.None,
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
+                            RepairStructure.None);
+
+                        break;
+                    }
+                case DatabaseValidationMode.IndexOnly:
+                    {
+                        result = databaseValidationParams.CheckTables(
+                            RepairType.None,
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
+                            RepairStructure.None);
+
+                        break;
+                    }
+            }
+
+            return result;
+        }
+    }
+}

@@ -1,0 +1,61 @@
+using System.ServiceModel;
+using Telbetra.STS.Shared.Web;
+using Telbetra.STS.Shared.Web.Contracts;
+
+namespace Telbetra.STS.Client.Web
+{
+    /// <summary>
+    /// Thin WCF client over BasicHttpBinding. Each operation forwards directly to the channel with
+    /// no changes, and every instance adds the protocol version header.
+    /// </summary>
+    public class ServerSchemaWebEndpointProxy : System.ServiceModel.ClientBase<Shared.Web.IServerSchemaWebEndpoint>, Shared.Web.IServerSchemaWebEndpoint
+    {
+        /// <summary>
+        /// The public constructor always uses a default BasicHttpBinding. Changing the binding
+        /// means changing this constructor chain.
+        /// </summary>
+        public ServerSchemaWebEndpointProxy(string remoteAddress)
+            : this(remoteAddress, new System.ServiceModel.BasicHttpBinding())
+        {
+        }
+
+        private ServerSchemaWebEndpointProxy(string remoteAddress, System.ServiceModel.Channels.Binding binding)
+            : base(binding, new System.ServiceModel.EndpointAddress(remoteAddress))
+        {
+            // OperationContextScope makes OperationContext.Current refer to a context bound to
+            // InnerChannel. Without it, Current would be null here and adding the header would
+            // throw.
+            using (System.ServiceModel.OperationContextScope contextScope = new OperationContextScope(this.InnerChannel))
+            {
+                string stsVersion = "1";
+                OperationContext.Current.OutgoingMessageHeaders.Add(System.ServiceModel.Channels.MessageHeader.CreateHeader("StsVer", "http://telbetra.STS/", stsVersion));
+            }
+        }
+
+        public string Ping(string input)
+        {
+            return Channel.Ping(input);
+        }
+
+        public ContentAccessInfoContract GetContentAccess(ClientHostInfoContract clientHostInfoContract, ContentIdContract contentIdContract)
+        {
+            return Channel.GetContentAccess(clientHostInfoContract, contentIdContract);
+        }
+
+        public ContentReleaseInfoContract[] GetReleasedContents(ClientHostInfoContract clientHostInfoContract)
+        {
+            return Channel.GetReleasedContents(clientHostInfoContract);
+        }
+
+        public ContentAvailabilityInfoContract CheckContentAvailability(ClientHostInfoContract clientHostInfoContract)
+        {
+            return Channel.CheckContentAvailability(clientHostInfoContract);
+        }
+
+        public LanguageIdContract[] GetSupportedLanguages(ClientHostInfoContract clientHostInfoContract)
+        {
+            return Channel.GetSupportedLanguages(clientHostInfoContract);
+        }
+
+    }
+}
