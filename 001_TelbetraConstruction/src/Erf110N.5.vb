@@ -10,10 +10,6 @@ Imports Telbetra.Construction.Utility
 Public Module erf110n
 
 
-    ''' <summary>
-    ''' Set when a new element system is appended, pointing at that entry with yWo 3.
-    ''' </summary>
-    Private mtAutoZulSys As AutomatischeZulaessigkeitImSystem
 
 
 #Region " Funktionen zu EvSysteme.csv "

@@ -10,12 +10,6 @@ Imports Telbetra.Framework.Localization.Services
 
 Partial Public Module erf110n
 #Region "Constants"
-    ''' <summary>
-    ''' Flag bits of piGlobal, above the bits tested inline below.
-    ''' </summary>
-    Private Const kiGloProfilVariante As Integer = 32768
-    Private Const kiGloAusfNrBeschichter As Integer = 65536
-    Private Const kiGloEigenschaften As Integer = 131072
 #End Region
 
 #Region "STDK_Service_Input()"

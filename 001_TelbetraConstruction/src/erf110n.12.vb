@@ -5,7 +5,6 @@ Imports Telbetra.Construction.Text
 
 Partial Public Module erf110n
 
-    Private Const kiGloAusfNrBeschichter As Integer = &H10000
     '--------------------------------------------------------------------------
     Public Sub STDK_Glasleiste_Formel(ByRef piPtr As Short)
         Dim iPtrLeiste As Short

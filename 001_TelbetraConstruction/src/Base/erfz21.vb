@@ -6,7 +6,6 @@ Imports Telbetra.Construction.Types
 Imports Telbetra.Construction.Base
 Imports Telbetra.Construction.Text
 
-Namespace Base
 Public Module erfz21
 
 	Private Const klModul As Short = 6211
@@ -428,4 +427,3 @@ Public Module erfz21
 	End Function
 
 End Module
-End Namespace

@@ -6,7 +6,6 @@ Imports Telbetra.Construction.Internals
 Imports Gateways = Telbetra.Construction.Gateways
 Imports Telbetra.Construction.Converter
 Imports MEP = Telbetra.Construction.FileFormats.MepDocument
-Namespace Erfassung
 Partial Public Module erf110n
     ''' <summary>
     ''' Reads the usage section of the current main profile line by line until "/Verwendung". With
@@ -377,4 +376,3 @@ Partial Public Module erf110n
 
 End Module
 
-End Namespace

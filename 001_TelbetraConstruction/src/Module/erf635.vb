@@ -1,6 +1,5 @@
 Imports Telbetra.Construction.Types
 
-Namespace [Module]
 Partial Public Module erf635
 
 
@@ -825,4 +824,3 @@ Partial Public Module erf635
 
 
 End Module
-End Namespace

@@ -105,7 +105,7 @@ Public NotInheritable Class BESOartdatei
 #Region " ITransformable "
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -115,7 +115,7 @@ Public NotInheritable Class BESOartdatei
     ''' The read order must match Serialize exactly, because each field starts where the previous
     ''' one ends.
     ''' </summary>
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -148,7 +148,7 @@ Public NotInheritable Class BESOartdatei
     ''' <summary>
     ''' This must list the same six fields as Serialize, because the sum sizes the output stream.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.sText) _
                  + Utility.SizeOf(Me.sBildKbez) _

@@ -13,7 +13,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte2S
         Implements ISimpleCloneable(Of Byte2S)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -89,7 +89,7 @@ Namespace Types
         ''' </summary>
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -97,7 +97,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -135,7 +135,7 @@ Namespace Types
         ''' <summary>
         ''' Byte count of the serialized form, used by Serialize to size its archive.
         ''' </summary>
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             ' The 0 term stands where a version integer would be counted, and no version is
             ' written. If Serialize ever writes one, this term must grow by its size so SizeOf
@@ -147,7 +147,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             ' Capacity comes from SizeOf, which counts only the buffer.
             Dim ar As New IO.ArchiveStream(SizeOf)
 
@@ -180,7 +180,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte15
         Implements ISimpleCloneable(Of Byte15)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -241,7 +241,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -249,7 +249,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -276,7 +276,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -285,7 +285,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -312,7 +312,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte150
         Implements ISimpleCloneable(Of Byte150)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -369,7 +369,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -377,7 +377,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -404,7 +404,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -413,7 +413,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -441,7 +441,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte16
         Implements ISimpleCloneable(Of Byte16)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -498,7 +498,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -506,7 +506,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -533,7 +533,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -542,7 +542,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -569,7 +569,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte17
         Implements ISimpleCloneable(Of Byte17)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -625,7 +625,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -633,7 +633,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -660,7 +660,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -669,7 +669,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -696,7 +696,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte19
         Implements ISimpleCloneable(Of Byte19)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -752,7 +752,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -760,7 +760,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -787,7 +787,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -796,7 +796,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -823,7 +823,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte2
         Implements ISimpleCloneable(Of Byte2)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -879,7 +879,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -887,7 +887,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -914,7 +914,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -923,7 +923,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -950,7 +950,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte20
         Implements ISimpleCloneable(Of Byte20)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1006,7 +1006,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1014,7 +1014,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1041,7 +1041,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1050,7 +1050,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1077,7 +1077,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte2000
         Implements ISimpleCloneable(Of Byte2000)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1134,7 +1134,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1142,7 +1142,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1173,7 +1173,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1182,7 +1182,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1209,7 +1209,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte20X
         Implements ISimpleCloneable(Of Byte20X)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1265,7 +1265,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1273,7 +1273,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1300,7 +1300,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1309,7 +1309,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1336,7 +1336,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte215
         Implements ISimpleCloneable(Of Byte215)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1392,7 +1392,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1400,7 +1400,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1427,7 +1427,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1436,7 +1436,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1463,7 +1463,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte22
         Implements ISimpleCloneable(Of Byte22)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1519,7 +1519,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1527,7 +1527,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1554,7 +1554,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1563,7 +1563,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1590,7 +1590,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte24
         Implements ISimpleCloneable(Of Byte24)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1646,7 +1646,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1654,7 +1654,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1681,7 +1681,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1690,7 +1690,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1717,7 +1717,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte25
         Implements ISimpleCloneable(Of Byte25)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1773,7 +1773,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1781,7 +1781,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1808,7 +1808,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1817,7 +1817,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1844,7 +1844,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte3
         Implements ISimpleCloneable(Of Byte3)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -1900,7 +1900,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -1908,7 +1908,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -1935,7 +1935,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -1944,7 +1944,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -1971,7 +1971,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte30
         Implements ISimpleCloneable(Of Byte30)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -2027,7 +2027,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -2035,7 +2035,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -2062,7 +2062,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -2071,7 +2071,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -2099,7 +2099,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte30X
         Implements ISimpleCloneable(Of Byte30X)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -2159,7 +2159,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -2167,7 +2167,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -2194,7 +2194,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -2203,7 +2203,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try
@@ -2230,7 +2230,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class Byte32
         Implements ISimpleCloneable(Of Byte32)
-        Implements Transformations.ITransformable
+        Implements ITransformable
 
 #Region "Strukturvariablen"
 
@@ -2286,7 +2286,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version As Integer Implements Transformations.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
 
                 Return s_Version
@@ -2294,7 +2294,7 @@ Namespace Types
             End Get
         End Property
 
-        Public Sub Deserialize(transformation As Byte()) Implements Transformations.ITransformable.Deserialize
+        Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
 
             Dim ar As New IO.ArchiveStream(transformation)
 
@@ -2321,7 +2321,7 @@ Namespace Types
 
         End Function
 
-        Public Function SizeOf() As Integer Implements Transformations.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 
             Return (
                 0 + ' Version <Integer>
@@ -2330,7 +2330,7 @@ Namespace Types
 
         End Function
 
-        Public Function Serialize() As Byte() Implements Transformations.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim ar As New IO.ArchiveStream(SizeOf)
 
             Try

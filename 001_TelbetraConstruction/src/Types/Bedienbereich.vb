@@ -6,7 +6,7 @@ Namespace Types
     ''' Repräsentiert einen Bedienbereich einer Station
     ''' </summary>
     Public NotInheritable Class Bedienbereich
-        Implements Telbetra.Framework.ISimpleCloneable(Of Bedienbereich)
+        Implements ISimpleCloneable(Of Bedienbereich)
         Implements ITransformable
         ''' <summary>
         ''' Serialize does not write this number into the byte array.
@@ -53,7 +53,7 @@ Namespace Types
             End Try
         End Sub
 
-        Public Function Clone() As Bedienbereich Implements Framework.ISimpleCloneable(Of Bedienbereich).Clone
+        Public Function Clone() As Bedienbereich Implements ISimpleCloneable(Of Bedienbereich).Clone
             Return New Bedienbereich() With
             {
                 .iRollberVon = iRollberVon,

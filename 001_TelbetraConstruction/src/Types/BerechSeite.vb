@@ -193,7 +193,7 @@ Public NotInheritable Class BerechSeite
 #Region " ITransformable "
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -203,7 +203,7 @@ Public NotInheritable Class BerechSeite
     ''' The read order must match the write order in Serialize field for field, since the record
     ''' carries no field markers.
     ''' </summary>
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -264,7 +264,7 @@ Public NotInheritable Class BerechSeite
     ''' This must list the same fields, in the same order, as Serialize, because the result sizes
     ''' the stream Serialize fills.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.lage) _
                  + Utility.SizeOf(Me.was) _

@@ -54,7 +54,7 @@ Public NotInheritable Class BereichMaxBreite
 #Region " ITransformable "
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -64,7 +64,7 @@ Public NotInheritable Class BereichMaxBreite
     ''' iVon is read before iBis, matching Serialize. Swapping either side alone exchanges the two
     ''' values in every stored record.
     ''' </summary>
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -91,7 +91,7 @@ Public NotInheritable Class BereichMaxBreite
     ''' <summary>
     ''' This must cover the same two fields as Serialize, because it sizes the output stream.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.iVon) _
                  + Utility.SizeOf(Me.iBis)

@@ -141,7 +141,7 @@ Namespace Types
         ' ITransformable -------------------------------------------------------
 
         Public ReadOnly Property Version As Integer _
-            Implements Framework.ITransformable.Version
+            Implements ITransformable.Version
 
             Get
                 ' Version 1 labels the field order used by Serialize and Deserialize below.
@@ -150,7 +150,7 @@ Namespace Types
         End Property
 
         Public Sub Deserialize(ByVal transformation() As Byte) _
-            Implements Framework.ITransformable.Deserialize
+            Implements ITransformable.Deserialize
 
             ' Reads must follow the exact order of Serialize. Swapping two lines would put bytes
             ' into the wrong fields without any error from the field types.
@@ -175,7 +175,7 @@ Namespace Types
         End Sub
 
         Public Function Clone() As BtrieveCreate _
-            Implements Framework.ISimpleCloneable(Of BtrieveCreate).Clone
+            Implements ISimpleCloneable(Of BtrieveCreate).Clone
 
             Clone = New BtrieveCreate
             Clone.recordlength = Me.recordlength
@@ -194,7 +194,7 @@ Namespace Types
         End Function
 
         Public Function SizeOf() As Integer _
-            Implements Framework.ITransformable.SizeOf
+            Implements ITransformable.SizeOf
 
             ' Must list the same fields as Serialize, because its result sizes the output stream
             ' there.
@@ -212,7 +212,7 @@ Namespace Types
         End Function
 
         Public Function Serialize() As Byte() _
-            Implements Framework.ITransformable.Serialize
+            Implements ITransformable.Serialize
 
             ' The stream is sized from SizeOf, so a field added to Serialize must also be added to
             ' SizeOf and Deserialize.

@@ -104,7 +104,7 @@ Namespace Types
         ' ITransformable -------------------------------------------------------
 
         Public ReadOnly Property Version As Integer _
-            Implements Framework.ITransformable.Version
+            Implements ITransformable.Version
 
             Get
                 Return s_Version
@@ -112,7 +112,7 @@ Namespace Types
         End Property
 
         Public Sub Deserialize(ByVal transformation() As Byte) _
-            Implements Framework.ITransformable.Deserialize
+            Implements ITransformable.Deserialize
 
             ' Same order as Serialize below: keyposition first, keyreserved last.
             Dim stream As New Framework.IO.ArchiveStream(transformation)
@@ -133,7 +133,7 @@ Namespace Types
         End Sub
 
         Public Function Clone() As Btrievekey _
-            Implements Framework.ISimpleCloneable(Of Btrievekey).Clone
+            Implements ISimpleCloneable(Of Btrievekey).Clone
 
             Clone = New Btrievekey
             Clone.keyposition = Me.keyposition
@@ -149,7 +149,7 @@ Namespace Types
         End Function
 
         Public Function SizeOf() As Integer _
-            Implements Framework.ITransformable.SizeOf
+            Implements ITransformable.SizeOf
 
             ' Lists the same seven fields as Serialize. BtrieveCreate counts three of these keys
             ' in its own size.
@@ -164,7 +164,7 @@ Namespace Types
         End Function
 
         Public Function Serialize() As Byte() _
-            Implements Framework.ITransformable.Serialize
+            Implements ITransformable.Serialize
 
             ' The buffer is sized from SizeOf, which must match the bytes written below.
             Dim stream As New Framework.IO.ArchiveStream(Me.SizeOf)

@@ -963,12 +963,12 @@ Namespace Types
 			value.iPtrNF = Me.iPtrNF
 			' Entries go through Utility.Clone rather than Array.Copy, into the five-slot array
 			' the new instance created in its constructor.
-			Telbetra.Construction.Types.Utility.Clone(Of TNutFalzDefinition)(Me.tNutFalz, value.tNutFalz)
+			Utility.Clone(Of TNutFalzDefinition)(Me.tNutFalz, value.tNutFalz)
 			Array.Copy(Me.fbwerte, value.fbwerte, Me.fbwerte.Length)
 			value.sKantForm = Me.sKantForm.Clone
 			value.eArtikelPreis = Me.eArtikelPreis
 			value.sArtikel = Me.sArtikel.Clone
-			Telbetra.Construction.Types.Utility.Clone(Me.sDruckText, value.sDruckText)
+			Utility.Clone(Me.sDruckText, value.sDruckText)
 
 			Return value
 		End Function

@@ -165,7 +165,7 @@ Namespace Types
         ''' </summary>
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+        Public ReadOnly Property Version() As Integer Implements ITransformable.Version
             Get
                 Return s_Version
             End Get
@@ -174,7 +174,7 @@ Namespace Types
         ''' Reads fields in exactly the order Serialize writes them. There is no length or version
         ''' check, so bytes of another layout shift every later field.
         ''' </summary>
-        Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+        Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim Stream As New ArchiveStream(transformation)
             Try
                 Utility.Deserialize(Stream, fluegel)
@@ -222,7 +222,7 @@ Namespace Types
         ''' Total byte length of Serialize's output, computed field by field. Serialize uses it to
         ''' size the stream up front.
         ''' </summary>
-        Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Dim length As Integer = 0
             length += Utility.SizeOf(fluegel)
             length += Utility.SizeOf(verbund)
@@ -239,7 +239,7 @@ Namespace Types
             length += Utility.SizeOf(iDicke)
             Return length
         End Function
-        Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim Stream As New ArchiveStream(SizeOf)
             Dim result() As Byte = Nothing
             Try

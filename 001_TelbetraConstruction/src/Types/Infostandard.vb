@@ -73,7 +73,7 @@ Namespace Types
         ''' </summary>
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+        Public ReadOnly Property Version() As Integer Implements ITransformable.Version
             Get
                 Return s_Version
             End Get
@@ -81,7 +81,7 @@ Namespace Types
         ''' <summary>
         ''' Field order must match Serialize exactly. No length check is made.
         ''' </summary>
-        Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+        Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim Stream As New ArchiveStream(transformation)
             Try
                 Utility.Deserialize(Stream, CType(tModellTyp, ITransformable))
@@ -104,7 +104,7 @@ Namespace Types
             copy.iFehler = Me.iFehler
             Return copy
         End Function
-        Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Dim length As Integer = 0
             length += Utility.SizeOf(CType(tModellTyp, ITransformable))
             length += Utility.SizeOf(iAnzfeldWiener)
@@ -112,7 +112,7 @@ Namespace Types
             length += Utility.SizeOf(iFehler)
             Return length
         End Function
-        Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim Stream As New ArchiveStream(SizeOf)
             Dim result() As Byte = Nothing
             Try

@@ -5,7 +5,7 @@ Namespace Types
     ''' Merkliste Baugruppenprofil
     ''' </summary>
     Public NotInheritable Class TKSbaugruppenprofil
-        Implements Utility.ISimpleCloneable(Of TKSbaugruppenprofil)
+        Implements ISimpleCloneable(Of TKSbaugruppenprofil)
 
         ''' <summary>
         ''' Clone copies this flag along with the data fields. Nothing in this class sets it.
@@ -287,7 +287,7 @@ Namespace Types
         ''' record's arrays do not reach the other. A field added to the class must also be added
         ''' here, or clones keep its default.
         ''' </summary>
-        Public Function Clone() As TKSbaugruppenprofil Implements Utility.ISimpleCloneable(Of TKSbaugruppenprofil).Clone
+        Public Function Clone() As TKSbaugruppenprofil Implements ISimpleCloneable(Of TKSbaugruppenprofil).Clone
             Dim oClone As New TKSbaugruppenprofil()
 
             oClone.bServiceAufgerufen = Me.bServiceAufgerufen
@@ -339,7 +339,7 @@ Namespace Types
     ''' array, so the sizes stay as declared.
     ''' </summary>
     Public NotInheritable Class TKSbaugruppenprofilFormel
-        Implements Utility.ISimpleCloneable(Of TKSbaugruppenprofilFormel)
+        Implements ISimpleCloneable(Of TKSbaugruppenprofilFormel)
 
         '1 EQPNAEM  eWert[3,2]               'Winkel[3,2]                (wird nicht verwendet!!)
         Private m_eWert(2, 1) As Single
@@ -436,7 +436,7 @@ Namespace Types
         ''' The numeric tables are copied with Array.Copy into the clone's own arrays. The string
         ''' tables go through Utility.Clone with the clone's arrays as target.
         ''' </summary>
-        Public Function Clone() As TKSbaugruppenprofilFormel Implements Utility.ISimpleCloneable(Of TKSbaugruppenprofilFormel).Clone
+        Public Function Clone() As TKSbaugruppenprofilFormel Implements ISimpleCloneable(Of TKSbaugruppenprofilFormel).Clone
             Dim oClone As New TKSbaugruppenprofilFormel()
 
             Array.Copy(Me.eWert, oClone.eWert, Me.eWert.Length)

@@ -6,7 +6,7 @@ Namespace Types
     ''' Merkliste Dichtungsprofil
     ''' </summary>
     Public NotInheritable Class TKSdichtungsprofil
-        Implements Utility.ISimpleCloneable(Of TKSdichtungsprofil)
+        Implements ISimpleCloneable(Of TKSdichtungsprofil)
 
         '  **** KS_DICHTUNGSPROFIL ****
         '0   STRING   sKennung[3]
@@ -304,7 +304,7 @@ Namespace Types
         ''' wraps again at width 3. sDruckText goes through Utility.Clone into the clone's own
         ''' array, so the two records never share that array.
         ''' </summary>
-        Public Function Clone() As TKSdichtungsprofil Implements Utility.ISimpleCloneable(Of TKSdichtungsprofil).Clone
+        Public Function Clone() As TKSdichtungsprofil Implements ISimpleCloneable(Of TKSdichtungsprofil).Clone
             Dim oClone As New TKSdichtungsprofil
             oClone.eBreite = Me.eBreite
             oClone.eBrI = Me.eBrI
@@ -341,7 +341,7 @@ Namespace Types
     ''' of connector strings.
     ''' </summary>
     Public NotInheritable Class TKSdichtungsprofilFormel
-        Implements Utility.ISimpleCloneable(Of TKSdichtungsprofilFormel)
+        Implements ISimpleCloneable(Of TKSdichtungsprofilFormel)
 
         ''' <summary>
         ''' The upper bound is 2, so the array holds three elements, as does m_bAktiv. The setters
@@ -449,7 +449,7 @@ Namespace Types
         ''' The value arrays are copied into the clone's own arrays. sVerb gets the result of its
         ''' own Clone, so the copy does not hold the source's collection.
         ''' </summary>
-        Public Function Clone() As TKSdichtungsprofilFormel Implements Utility.ISimpleCloneable(Of TKSdichtungsprofilFormel).Clone
+        Public Function Clone() As TKSdichtungsprofilFormel Implements ISimpleCloneable(Of TKSdichtungsprofilFormel).Clone
             Dim oClone As New TKSdichtungsprofilFormel()
 
             Array.Copy(Me.eDiff, oClone.eDiff, Me.eDiff.Length)

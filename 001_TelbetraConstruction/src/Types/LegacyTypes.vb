@@ -1,7 +1,7 @@
 Imports Telbetra.Framework.IO
 
 Imports bsf = Telbetra.Construction.Text.FixedString
-Imports C = Telbetra.Construction
+Imports C = Telbetra.Construction.Utility
 
 Namespace Types
 

@@ -7,8 +7,8 @@ Namespace Types
 '--------------------------------------
 
 Public NotInheritable Class UMrolladenallgemein
-    Implements Telbetra.Framework.IO.ISimpleCloneable(Of UMrolladenallgemein)
-    Implements Telbetra.Framework.IO.ITransformable
+    Implements ISimpleCloneable(Of UMrolladenallgemein)
+    Implements ITransformable
 
     ''' <summary>
     ''' Builds an empty record. The field initializers have already created each single value, but
@@ -264,7 +264,7 @@ Public NotInheritable Class UMrolladenallgemein
             m_sEinstKastenErw = Value
         End Set
     End Property
-    Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -274,7 +274,7 @@ Public NotInheritable Class UMrolladenallgemein
     ''' later field. If a read throws, Finally still closes the stream and the exception reaches the
     ''' caller with the record partly filled.
     ''' </summary>
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
         Dim stream As New ArchiveStream(transformation)
         Try
             Utility.Deserialize(stream, iRolladenKz)
@@ -304,7 +304,7 @@ Public NotInheritable Class UMrolladenallgemein
     ''' Builds a copy whose members are their own Clone results, so later changes to one record's
     ''' members do not reach the other. Only sKastenBezug, a value type, is assigned directly.
     ''' </summary>
-    Public Function Clone() As UMrolladenallgemein Implements Framework.IO.ISimpleCloneable(Of UMrolladenallgemein).Clone
+    Public Function Clone() As UMrolladenallgemein Implements ISimpleCloneable(Of UMrolladenallgemein).Clone
         Dim result As New UMrolladenallgemein
         result.iRolladenKz = Me.iRolladenKz.Clone
         result.sKastenSystem = Me.sKastenSystem.Clone
@@ -332,26 +332,26 @@ Public NotInheritable Class UMrolladenallgemein
     ''' same fields as Serialize. If a field is written there but missing here, the buffer is sized
     ''' wrong.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         Dim size As Integer = 0
-        size += Framework.IO.Utility.SizeOf(iRolladenKz)
-        size += Framework.IO.Utility.SizeOf(sKastenSystem)
-        size += Framework.IO.Utility.SizeOf(sKasten)
-        size += Framework.IO.Utility.SizeOf(sPanzerSystem)
-        size += Framework.IO.Utility.SizeOf(sBediensystem)
-        size += Framework.IO.Utility.SizeOf(iBedienSeite)
-        size += Framework.IO.Utility.SizeOf(eGurthoehe)
+        size += Utility.SizeOf(iRolladenKz)
+        size += Utility.SizeOf(sKastenSystem)
+        size += Utility.SizeOf(sKasten)
+        size += Utility.SizeOf(sPanzerSystem)
+        size += Utility.SizeOf(sBediensystem)
+        size += Utility.SizeOf(iBedienSeite)
+        size += Utility.SizeOf(eGurthoehe)
         ' Counts both correction values.
-        size += Framework.IO.Utility.SizeOf(eKastenKorr)
-        size += Framework.IO.Utility.SizeOf(sKastenBezug)
-        size += Framework.IO.Utility.SizeOf(eEinstandKasten)
-        size += Framework.IO.Utility.SizeOf(sEinstKasten)
-        size += Framework.IO.Utility.SizeOf(iLieferArtKasten)
-        size += Framework.IO.Utility.SizeOf(sKastenSystemErw)
-        size += Framework.IO.Utility.SizeOf(sKastenErw)
-        size += Framework.IO.Utility.SizeOf(sPanzerSystemErw)
-        size += Framework.IO.Utility.SizeOf(sBediensystemErw)
-        size += Framework.IO.Utility.SizeOf(sEinstKastenErw)
+        size += Utility.SizeOf(eKastenKorr)
+        size += Utility.SizeOf(sKastenBezug)
+        size += Utility.SizeOf(eEinstandKasten)
+        size += Utility.SizeOf(sEinstKasten)
+        size += Utility.SizeOf(iLieferArtKasten)
+        size += Utility.SizeOf(sKastenSystemErw)
+        size += Utility.SizeOf(sKastenErw)
+        size += Utility.SizeOf(sPanzerSystemErw)
+        size += Utility.SizeOf(sBediensystemErw)
+        size += Utility.SizeOf(sEinstKastenErw)
 
         Return size
     End Function
@@ -360,7 +360,7 @@ Public NotInheritable Class UMrolladenallgemein
     ''' only after ToArray succeeds. If a write throws, Finally still closes the stream and the
     ''' exception propagates instead of a result being returned.
     ''' </summary>
-    Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
         Dim stream As New ArchiveStream(Me.SizeOf)
         Dim result() As Byte = Nothing
 
@@ -398,8 +398,8 @@ End Class
 '--------------------------------------
 
 Public NotInheritable Class UMrolladenallgemeinX
-    Implements Telbetra.Framework.IO.ISimpleCloneable(Of UMrolladenallgemeinX)
-    Implements Telbetra.Framework.IO.ITransformable
+    Implements ISimpleCloneable(Of UMrolladenallgemeinX)
+    Implements ITransformable
 
     ''' <summary>
     ''' Builds an empty record with the same steps as UMrolladenallgemein. Both elements of
@@ -564,7 +564,7 @@ Public NotInheritable Class UMrolladenallgemeinX
             m_sEinstKasten = Value
         End Set
     End Property
-    Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -573,7 +573,7 @@ Public NotInheritable Class UMrolladenallgemeinX
     ''' Reads in the order Serialize of this class writes and stops after sEinstKasten. Changing the
     ''' order shifts every later field. Finally closes the stream even when a read throws.
     ''' </summary>
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
         Dim stream As New ArchiveStream(transformation)
         Try
             Utility.Deserialize(stream, iRolladenKz)
@@ -596,7 +596,7 @@ Public NotInheritable Class UMrolladenallgemeinX
     ''' Copies each member through its own Clone so the two records share no member objects.
     ''' sKastenBezug is a value type and is assigned.
     ''' </summary>
-    Public Function Clone() As UMrolladenallgemeinX Implements Framework.IO.ISimpleCloneable(Of UMrolladenallgemeinX).Clone
+    Public Function Clone() As UMrolladenallgemeinX Implements ISimpleCloneable(Of UMrolladenallgemeinX).Clone
         Dim result As New UMrolladenallgemeinX
         result.iRolladenKz = Me.iRolladenKz.Clone
         result.sKastenSystem = Me.sKastenSystem.Clone
@@ -616,26 +616,26 @@ Public NotInheritable Class UMrolladenallgemeinX
     ''' Byte length used by Serialize to size its stream. It must cover exactly the eleven fields
     ''' Serialize writes.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         Dim size As Integer = 0
-        size += Framework.IO.Utility.SizeOf(iRolladenKz)
-        size += Framework.IO.Utility.SizeOf(sKastenSystem)
-        size += Framework.IO.Utility.SizeOf(sKasten)
-        size += Framework.IO.Utility.SizeOf(sPanzerSystem)
-        size += Framework.IO.Utility.SizeOf(sBediensystem)
-        size += Framework.IO.Utility.SizeOf(iBedienSeite)
-        size += Framework.IO.Utility.SizeOf(eGurthoehe)
-        size += Framework.IO.Utility.SizeOf(eKastenKorr)
-        size += Framework.IO.Utility.SizeOf(sKastenBezug)
-        size += Framework.IO.Utility.SizeOf(eEinstandKasten)
-        size += Framework.IO.Utility.SizeOf(sEinstKasten)
+        size += Utility.SizeOf(iRolladenKz)
+        size += Utility.SizeOf(sKastenSystem)
+        size += Utility.SizeOf(sKasten)
+        size += Utility.SizeOf(sPanzerSystem)
+        size += Utility.SizeOf(sBediensystem)
+        size += Utility.SizeOf(iBedienSeite)
+        size += Utility.SizeOf(eGurthoehe)
+        size += Utility.SizeOf(eKastenKorr)
+        size += Utility.SizeOf(sKastenBezug)
+        size += Utility.SizeOf(eEinstandKasten)
+        size += Utility.SizeOf(sEinstKasten)
         Return size
     End Function
     ''' <summary>
     ''' Writes the eleven fields in the layout order that Deserialize reads. Return is reached only
     ''' after ToArray succeeds.
     ''' </summary>
-    Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
         Dim stream As New ArchiveStream(Me.SizeOf)
         Dim result() As Byte = Nothing
 
@@ -666,8 +666,8 @@ End Class
 '--------------------------------------
 
 Public NotInheritable Class UMrolladenansoben
-    Implements Telbetra.Framework.IO.ISimpleCloneable(Of UMrolladenansoben)
-    Implements Telbetra.Framework.IO.ITransformable
+    Implements ISimpleCloneable(Of UMrolladenansoben)
+    Implements ITransformable
 
     ''' <summary>
     ''' There is no array field here, so nothing needs Utility.Initialize. The field initializers
@@ -806,7 +806,7 @@ Public NotInheritable Class UMrolladenansoben
             m_sAnsObenErw = Value
         End Set
     End Property
-    Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -816,7 +816,7 @@ Public NotInheritable Class UMrolladenansoben
     ''' field. Finally closes the stream even when a read throws, and the record may then be partly
     ''' filled.
     ''' </summary>
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
         Dim stream As New ArchiveStream(transformation)
         Try
             Utility.Deserialize(stream, iZwNr)
@@ -838,7 +838,7 @@ Public NotInheritable Class UMrolladenansoben
     ''' Reference members go through Clone so the copy shares no member objects. The Byte members
     ''' are value types and are assigned.
     ''' </summary>
-    Public Function Clone() As UMrolladenansoben Implements Framework.IO.ISimpleCloneable(Of UMrolladenansoben).Clone
+    Public Function Clone() As UMrolladenansoben Implements ISimpleCloneable(Of UMrolladenansoben).Clone
         Dim result As New UMrolladenansoben
         result.iZwNr = Me.iZwNr.Clone
         result.sAnsOben = Me.sAnsOben.Clone
@@ -856,18 +856,18 @@ Public NotInheritable Class UMrolladenansoben
     ''' Byte length that Serialize uses to size its stream. It must cover exactly the fields
     ''' Serialize writes.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         Dim size As Integer = 0
-        size += Framework.IO.Utility.SizeOf(iZwNr)
-        size += Framework.IO.Utility.SizeOf(sAnsOben)
-        size += Framework.IO.Utility.SizeOf(sAnsObenNr)
-        size += Framework.IO.Utility.SizeOf(sFormel)
-        size += Framework.IO.Utility.SizeOf(eKorrektur)
-        size += Framework.IO.Utility.SizeOf(sFormelFl)
-        size += Framework.IO.Utility.SizeOf(eKorrFl)
-        size += Framework.IO.Utility.SizeOf(sFormelAb)
-        size += Framework.IO.Utility.SizeOf(eKorrAb)
-        size += Framework.IO.Utility.SizeOf(sAnsObenErw)
+        size += Utility.SizeOf(iZwNr)
+        size += Utility.SizeOf(sAnsOben)
+        size += Utility.SizeOf(sAnsObenNr)
+        size += Utility.SizeOf(sFormel)
+        size += Utility.SizeOf(eKorrektur)
+        size += Utility.SizeOf(sFormelFl)
+        size += Utility.SizeOf(eKorrFl)
+        size += Utility.SizeOf(sFormelAb)
+        size += Utility.SizeOf(eKorrAb)
+        size += Utility.SizeOf(sAnsObenErw)
         Return size
     End Function
     ''' <summary>
@@ -875,7 +875,7 @@ Public NotInheritable Class UMrolladenansoben
     ''' ToArray succeeds. If a write throws, the stream is still closed and the exception
     ''' propagates.
     ''' </summary>
-    Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
         Dim stream As New ArchiveStream(Me.SizeOf)
         Dim result() As Byte = Nothing
 

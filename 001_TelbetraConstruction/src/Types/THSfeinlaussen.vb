@@ -6,7 +6,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class THSfeinlaussen
 
-        Implements Global.Telbetra.Framework.ISimpleCloneable(Of THSfeinlaussen)
+        Implements ISimpleCloneable(Of THSfeinlaussen)
 
         Private m_iKenn As Global.System.Int16
 
@@ -133,7 +133,7 @@ Namespace Types
         ''' Scalars are copied by value and each FixedString by Clone. The setter then rebuilds the
         ''' text at the copy's declared width, so the two records share no text instance.
         ''' </summary>
-        Public Function Clone() As THSfeinlaussen Implements Framework.ISimpleCloneable(Of THSfeinlaussen).Clone
+        Public Function Clone() As THSfeinlaussen Implements ISimpleCloneable(Of THSfeinlaussen).Clone
             Dim retval As New THSfeinlaussen
 
             retval.iKenn = Me.iKenn

@@ -12,7 +12,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class THSflgaussen
 
-        Implements Global.Telbetra.Framework.ISimpleCloneable(Of THSflgaussen), Global.Telbetra.Construction.ITransformable
+        Implements ISimpleCloneable(Of THSflgaussen), Global.Telbetra.Construction.ITransformable
 
         Private m_kz As Global.System.Char
 
@@ -236,7 +236,7 @@ Namespace Types
         ''' Follows the same copy rules as the other records: each FixedString is cloned and rebuilt
         ''' at its declared width, and all other fields are value types.
         ''' </summary>
-        Public Function Clone() As THSflgaussen Implements Framework.ISimpleCloneable(Of THSflgaussen).Clone
+        Public Function Clone() As THSflgaussen Implements ISimpleCloneable(Of THSflgaussen).Clone
             Dim retval As Types.THSflgaussen = New Types.THSflgaussen
 
             retval.kz = Me.kz

@@ -11,7 +11,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class THSflginnen
 
-        Implements Global.Telbetra.Framework.ISimpleCloneable(Of THSflginnen)
+        Implements ISimpleCloneable(Of THSflginnen)
 
         Private m_kz As Global.System.Char
 
@@ -220,7 +220,7 @@ Namespace Types
         ''' Singles, Int16s and the Char copy by value, and sVglTab is shared as an immutable
         ''' string.
         ''' </summary>
-        Public Function Clone() As THSflginnen Implements Framework.ISimpleCloneable(Of THSflginnen).Clone
+        Public Function Clone() As THSflginnen Implements ISimpleCloneable(Of THSflginnen).Clone
             Dim retval As New THSflginnen
 
             retval.kz = Me.kz

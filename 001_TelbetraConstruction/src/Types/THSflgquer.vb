@@ -11,7 +11,7 @@ Namespace Types
     ''' </summary>
     Public NotInheritable Class THSflgquer
 
-        Implements Global.Telbetra.Framework.ISimpleCloneable(Of THSflgquer)
+        Implements ISimpleCloneable(Of THSflgquer)
 
         Private m_bDickeBearbeitbar As Global.System.Boolean
 
@@ -279,7 +279,7 @@ Namespace Types
         ''' new object's own arrays, so later edits to one object's arrays do not show in the other.
         ''' Each FixedString is cloned and rebuilt at its declared width.
         ''' </summary>
-        Public Function Clone() As THSflgquer Implements Framework.ISimpleCloneable(Of THSflgquer).Clone
+        Public Function Clone() As THSflgquer Implements ISimpleCloneable(Of THSflgquer).Clone
             Dim retval As New THSflgquer
 
             retval.bDickeBearbeitbar = Me.bDickeBearbeitbar

@@ -11,7 +11,7 @@ Namespace Types
     ''' replace them.
     ''' </summary>
     Public NotInheritable Class THSflgsystem
-        Implements Global.Telbetra.Framework.ISimpleCloneable(Of THSflgsystem)
+        Implements ISimpleCloneable(Of THSflgsystem)
 
         Private m_kz As Global.System.Char
 
@@ -341,7 +341,7 @@ Namespace Types
         ''' own arrays, so later writes to either object's arrays do not reach the other. Strings
         ''' are shared, which is harmless because .NET strings are immutable.
         ''' </summary>
-        Public Function Clone() As THSflgsystem Implements Framework.ISimpleCloneable(Of THSflgsystem).Clone
+        Public Function Clone() As THSflgsystem Implements ISimpleCloneable(Of THSflgsystem).Clone
             Dim retval As New THSflgsystem
 
             retval.kz = Me.kz

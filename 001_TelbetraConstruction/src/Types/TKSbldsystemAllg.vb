@@ -5,7 +5,7 @@ Namespace Types
     ''' dort weiter verwendet werden.
     ''' </summary>
     Public NotInheritable Class TKSbldsystemAllg
-        Implements Utility.ISimpleCloneable(Of TKSbldsystemAllg)
+        Implements ISimpleCloneable(Of TKSbldsystemAllg)
 
         ''' <summary>
         ''' None of the Single limits in this class are range-checked. Zero, negative or NaN values
@@ -186,7 +186,7 @@ Namespace Types
         ''' shares no changeable state with the source. A field added to the class must also be
         ''' added here, or clones carry its default.
         ''' </summary>
-        Public Function Clone() As TKSbldsystemAllg Implements Utility.ISimpleCloneable(Of TKSbldsystemAllg).Clone
+        Public Function Clone() As TKSbldsystemAllg Implements ISimpleCloneable(Of TKSbldsystemAllg).Clone
             Dim oClone As New TKSbldsystemAllg()
 
             oClone.eUfWert = Me.eUfWert

@@ -4,7 +4,7 @@ Namespace Types
     ''' dort weiter verwendet werden.
     ''' </summary>
     Public NotInheritable Class TKSbldsystemProfil
-        Implements Utility.ISimpleCloneable(Of TKSbldsystemProfil)
+        Implements ISimpleCloneable(Of TKSbldsystemProfil)
 
         Private m_iStdPtr As Short
 
@@ -89,7 +89,7 @@ Namespace Types
         ''' The clone gets its own yEckPtr array. Array.Copy fills the array that the new instance
         ''' created, not Me's array.
         ''' </summary>
-        Public Function Clone() As TKSbldsystemProfil Implements Utility.ISimpleCloneable(Of TKSbldsystemProfil).Clone
+        Public Function Clone() As TKSbldsystemProfil Implements ISimpleCloneable(Of TKSbldsystemProfil).Clone
             Dim oClone As New TKSbldsystemProfil()
 
             oClone.iStdPtr = Me.iStdPtr

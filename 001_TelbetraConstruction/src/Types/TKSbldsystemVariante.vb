@@ -6,7 +6,7 @@ Namespace Types
     ''' arrays, and Clone gives the copy its own arrays.
     ''' </summary>
     Public NotInheritable Class TKSbldsystemVariante
-        Implements Utility.ISimpleCloneable(Of TKSbldsystemVariante)
+        Implements ISimpleCloneable(Of TKSbldsystemVariante)
 
         Private m_iPtrAllg As Short
         '   EX-Box: "Systeme" KS_BLD_SYSTEM_VAR
@@ -181,7 +181,7 @@ Namespace Types
         ''' Scalars and strings go through the setters. The byte table is copied into the clone's
         ''' own array, so later writes to one record's table do not reach the other.
         ''' </summary>
-        Public Function Clone() As TKSbldsystemVariante Implements Utility.ISimpleCloneable(Of TKSbldsystemVariante).Clone
+        Public Function Clone() As TKSbldsystemVariante Implements ISimpleCloneable(Of TKSbldsystemVariante).Clone
             Dim oClone As New TKSbldsystemVariante()
             oClone.iPtrAllg = Me.iPtrAllg
             oClone.iPtrEgBl = Me.iPtrEgBl

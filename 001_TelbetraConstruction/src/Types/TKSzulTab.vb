@@ -12,7 +12,7 @@ Namespace Types
     ''' codes. It can be turned into bytes and rebuilt from them.
     ''' </summary>
     Public NotInheritable Class TKSzulTab
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzulTab), Telbetra.Framework.Interfaces.ITransformable
+        Implements ISimpleCloneable(Of TKSzulTab), ITransformable
 
         Private m_iPtrWas As Int16
         Private m_iPtrWo As Int16
@@ -87,7 +87,7 @@ Namespace Types
         ''' <summary>
         ''' Ermittelt die aktuelle Versionskennung der Transformation.
         ''' </summary>
-        Public ReadOnly Property Version() As Int32 Implements Telbetra.Framework.Interfaces.ITransformable.Version
+        Public ReadOnly Property Version() As Int32 Implements ITransformable.Version
             Get
                 Return (s_Version)
             End Get
@@ -97,7 +97,7 @@ Namespace Types
         ''' <summary>
         ''' Wandelt die Undo-Daten zurück in Eigenschaften.
         ''' </summary>
-        Public Sub Deserialize(ByVal transformation As Byte()) Implements Telbetra.Framework.Interfaces.ITransformable.Deserialize
+        Public Sub Deserialize(ByVal transformation As Byte()) Implements ITransformable.Deserialize
             Dim arch As New ArchiveStream(transformation)
 
             Try
@@ -119,7 +119,7 @@ Namespace Types
         ''' <summary>
         ''' Erstellt eine Duplikat des aktuellen Objekts.
         ''' </summary>
-        Public Function Clone() As TKSzulTab Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzulTab).Clone
+        Public Function Clone() As TKSzulTab Implements ISimpleCloneable(Of TKSzulTab).Clone
             ' Every field is a value type, so the copy shares nothing with the original.
             Return (New TKSzulTab With {.iPtrWas = iPtrWas, .iPtrWo = iPtrWo, .bZulaessig = bZulaessig, .yWas = yWas, .yWo = yWo})
         End Function
@@ -128,7 +128,7 @@ Namespace Types
         ''' <summary>
         ''' Ermittelt die Größe der Object-Transformation in Bytes.
         ''' </summary>
-        Public Function SizeOf() As Int32 Implements Telbetra.Framework.Interfaces.ITransformable.SizeOf
+        Public Function SizeOf() As Int32 Implements ITransformable.SizeOf
             ' Must cover the same fields as Serialize, which passes this sum to the ArchiveStream
             ' constructor.
             Return ((Utility.SizeOf(Of Int16)(iPtrWas) + Utility.SizeOf(Of Int16)(iPtrWo) + Utility.SizeOf(Of Boolean)(bZulaessig) + Utility.SizeOf(Of Byte)(yWas) + Utility.SizeOf(Of Byte)(yWo)))
@@ -138,7 +138,7 @@ Namespace Types
         ''' <summary>
         ''' Wandelt die Eigenschaften in Undo-Daten um.
         ''' </summary>
-        Public Function Serialize() As Byte() Implements Telbetra.Framework.Interfaces.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim arch As New ArchiveStream(Me.SizeOf())
             Dim returnValue As Byte() = Nothing
 

@@ -9,7 +9,7 @@ Namespace Types
     ''' pair. It offers copying only and has no byte form.
     ''' </summary>
     Public NotInheritable Class TKSzusatzZumObjekt
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzusatzZumObjekt)
+        Implements ISimpleCloneable(Of TKSzusatzZumObjekt)
 
         Private m_iStdPtr As Int16
         Private m_iPtrZus As Int16
@@ -138,7 +138,7 @@ Namespace Types
         ''' <summary>
         ''' Erstellt eine Duplikat des aktuellen Objekts.
         ''' </summary>
-        Public Function Clone() As TKSzusatzZumObjekt Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzusatzZumObjekt).Clone
+        Public Function Clone() As TKSzusatzZumObjekt Implements ISimpleCloneable(Of TKSzusatzZumObjekt).Clone
             ' Every field is a value or an immutable string, so this shallow copy is independent
             ' of the original. A new field must be added here, or the copy keeps its default.
             Return (New TKSzusatzZumObjekt With {.iStdPtr = iStdPtr, .iPtrZus = iPtrZus, .iOperator = iOperator, .iLieferArt = iLieferArt, .sProfArt = sProfArt, .yWinkel = yWinkel, .yLage = yLage, .sFormel = sFormel, .sOnline = sOnline, .sEigenKey = sEigenKey, _

@@ -12,7 +12,7 @@ Namespace Types
     ''' copying only and has no byte form.
     ''' </summary>
     Public NotInheritable Class TKSzusatzprofil
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzusatzprofil)
+        Implements ISimpleCloneable(Of TKSzusatzprofil)
 
         Private m_eBreite As Single
         Private m_eBrI As Single
@@ -314,7 +314,7 @@ Namespace Types
         ''' <summary>
         ''' Erstellt eine Duplikat des aktuellen Objekts.
         ''' </summary>
-        Public Function Clone() As TKSzusatzprofil Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TKSzusatzprofil).Clone
+        Public Function Clone() As TKSzusatzprofil Implements ISimpleCloneable(Of TKSzusatzprofil).Clone
             ' Every field must be set here. A field left out keeps its constructor default in the
             ' copy.
             Dim returnValue As New TKSzusatzprofil

@@ -12,7 +12,7 @@ Namespace Types
     ''' angle. It can be turned into bytes and rebuilt from them.
     ''' </summary>
     Public NotInheritable Class TMK3punkte
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TMK3punkte), Telbetra.Framework.Interfaces.ITransformable
+        Implements ISimpleCloneable(Of TMK3punkte), ITransformable
 
         Private m_satzart As Int16
         Private m_lgtype As Int16
@@ -130,7 +130,7 @@ Namespace Types
         ''' <summary>
         ''' Ermittelt die aktuelle Versionskennung der Transformation.
         ''' </summary>
-        Public ReadOnly Property Version() As Int32 Implements Telbetra.Framework.Interfaces.ITransformable.Version
+        Public ReadOnly Property Version() As Int32 Implements ITransformable.Version
             Get
                 Return (s_Version)
             End Get
@@ -140,7 +140,7 @@ Namespace Types
         ''' <summary>
         ''' Wandelt die Undo-Daten zurück in Eigenschaften.
         ''' </summary>
-        Public Sub Deserialize(ByVal transformation As Byte()) Implements Telbetra.Framework.Interfaces.ITransformable.Deserialize
+        Public Sub Deserialize(ByVal transformation As Byte()) Implements ITransformable.Deserialize
             Dim arch As New ArchiveStream(transformation)
 
             Try
@@ -165,7 +165,7 @@ Namespace Types
         End Sub
 
 
-        Public Function Clone() As TMK3punkte Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TMK3punkte).Clone
+        Public Function Clone() As TMK3punkte Implements ISimpleCloneable(Of TMK3punkte).Clone
             Dim returnValue As New TMK3punkte
 
             With returnValue
@@ -188,7 +188,7 @@ Namespace Types
         ''' <summary>
         ''' Ermittelt die Größe der Object-Transformation in Bytes.
         ''' </summary>
-        Public Function SizeOf() As Int32 Implements Telbetra.Framework.Interfaces.ITransformable.SizeOf
+        Public Function SizeOf() As Int32 Implements ITransformable.SizeOf
             ' Must cover the same fields as Serialize, which passes this sum to the ArchiveStream
             ' constructor.
             Return (Utility.SizeOf(Of Int16)(satzart) + _
@@ -205,7 +205,7 @@ Namespace Types
         ''' <summary>
         ''' Wandelt die Eigenschaften in Undo-Daten um.
         ''' </summary>
-        Public Function Serialize() As Byte() Implements Telbetra.Framework.Interfaces.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim arch As New ArchiveStream(Me.SizeOf())
             Dim returnValue As Byte() = Nothing
 

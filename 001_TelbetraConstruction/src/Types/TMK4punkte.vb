@@ -9,7 +9,7 @@ Namespace Types
     ''' fold value. It offers copying only and has no byte form.
     ''' </summary>
     Public NotInheritable Class TMK4punkte
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TMK4punkte)
+        Implements ISimpleCloneable(Of TMK4punkte)
 
         Private m_satzart As Int16
         Private m_lgtype As Int16
@@ -166,7 +166,7 @@ Namespace Types
         ''' Every field must be listed here. A field left out keeps its constructor default in the
         ''' copy.
         ''' </summary>
-        Public Function Clone() As TMK4punkte Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TMK4punkte).Clone
+        Public Function Clone() As TMK4punkte Implements ISimpleCloneable(Of TMK4punkte).Clone
             Dim returnValue As New TMK4punkte
 
             With returnValue

@@ -9,7 +9,7 @@ Namespace Types
     ''' corner joints.
     ''' </summary>
     Public NotInheritable Class TleisteLR
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TleisteLR)
+        Implements ISimpleCloneable(Of TleisteLR)
 
         Private m_iIdx As Int16
         Private m_iIdLR As Int16
@@ -111,7 +111,7 @@ Namespace Types
         ''' <summary>
         ''' Erstellt eine Duplikat des aktuellen Objekts.
         ''' </summary>
-        Public Function Clone() As TleisteLR Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TleisteLR).Clone
+        Public Function Clone() As TleisteLR Implements ISimpleCloneable(Of TleisteLR).Clone
             ' Every field must be set here. A field left out keeps its default in the copy.
             Dim returnValue As New TleisteLR
 

@@ -8,7 +8,7 @@ Namespace Types
     ''' Strip record with an index, a length, coordinates and two corner joints.
     ''' </summary>
     Public NotInheritable Class TleisteO
-        Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TleisteO)
+        Implements ISimpleCloneable(Of TleisteO)
 
         Private m_iIdx As Int16
         Private m_iIdOben As Int16
@@ -81,7 +81,7 @@ Namespace Types
         ''' <summary>
         ''' Erstellt eine Duplikat des aktuellen Objekts.
         ''' </summary>
-        Public Function Clone() As TleisteO Implements Telbetra.Framework.Interfaces.ISimpleCloneable(Of TleisteO).Clone
+        Public Function Clone() As TleisteO Implements ISimpleCloneable(Of TleisteO).Clone
             Dim returnValue As New TleisteO
 
             With returnValue

@@ -13,7 +13,7 @@ Namespace Types
   ''' zutr.
   ''' </summary>
   Public NotInheritable Class UMecksatz
-    Implements ISimpleCloneable(Of UMecksatz), Gateways.ITransformable
+    Implements ISimpleCloneable(Of UMecksatz), ITransformable
 
 #Region "Fields:"
 
@@ -122,12 +122,12 @@ Namespace Types
     ''' The value is 1 for every instance. Neither Deserialize overload reads or checks it.
     ''' </summary>
     Private Const s_Version As Integer = 1
-    Public ReadOnly Property Version() As Integer Implements Gateways.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
       Get
         Return UMecksatz.s_Version
       End Get
     End Property
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Gateways.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
 
       ' Reads the whole buffer. The overload below can also read a record that starts inside a
       ' larger buffer.
@@ -167,7 +167,7 @@ Namespace Types
 
       Return copy
     End Function
-    Public Function SizeOf() As Integer Implements Gateways.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       ' Sum of the member sizes. The leading 0 lets each term sit on its own line. zutr
       ' contributes the size of all eight corner sides.
       Return _
@@ -177,7 +177,7 @@ Namespace Types
         + Utility.SizeOf(Me.anz) _
         + Utility.SizeOf(Me.zutr)
     End Function
-    Public Function Serialize() As Byte() Implements Gateways.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
       ' The stream is preallocated from SizeOf. Keep SizeOf in step with the writes below.
       Dim archiveStream As New ArchiveStream(Me.SizeOf)
       Dim transformation() As Byte = Nothing
@@ -211,7 +211,7 @@ Namespace Types
   ''' whole buffer.
   ''' </summary>
   Public NotInheritable Class UMecksatzX
-    Implements ISimpleCloneable(Of UMecksatzX), Gateways.ITransformable
+    Implements ISimpleCloneable(Of UMecksatzX), ITransformable
 
 #Region "Fields:"
 
@@ -308,12 +308,12 @@ Namespace Types
 #Region "ITransformable:"
 
     Private Const s_Version As Integer = 1
-    Public ReadOnly Property Version() As Integer Implements Gateways.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
       Get
         Return UMecksatzX.s_Version
       End Get
     End Property
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Gateways.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
       ' There is no index/length overload. The buffer must begin with this record.
       Dim archiveStream As New ArchiveStream(transformation)
       Try
@@ -340,7 +340,7 @@ Namespace Types
 
       Return copy
     End Function
-    Public Function SizeOf() As Integer Implements Gateways.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return _
         0 _
         + Utility.SizeOf(Me.ax) _
@@ -348,7 +348,7 @@ Namespace Types
         + Utility.SizeOf(Me.anz) _
         + Utility.SizeOf(Me.zutr)
     End Function
-    Public Function Serialize() As Byte() Implements Gateways.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
       Dim archiveStream As New ArchiveStream(Me.SizeOf)
       Dim transformation() As Byte = Nothing
       Try
@@ -379,7 +379,7 @@ Namespace Types
   ''' The four Byte fields copy by value.
   ''' </summary>
   Public NotInheritable Class UMeckseite
-    Implements ISimpleCloneable(Of UMeckseite), Gateways.ITransformable
+    Implements ISimpleCloneable(Of UMeckseite), ITransformable
 
 #Region "private fields:"
 
@@ -464,12 +464,12 @@ Namespace Types
 #Region "ITransformable:"
 
     Private Const s_Version As Integer = 1
-    Public ReadOnly Property Version() As Integer Implements Gateways.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
       Get
         Return UMeckseite.s_Version
       End Get
     End Property
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Gateways.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
       Dim archiveStream As New ArchiveStream(transformation)
       Try
         ' The order must match Serialize and SizeOf term for term. The Byte fields vb, zwischen
@@ -498,7 +498,7 @@ Namespace Types
 
       Return copy
     End Function
-    Public Function SizeOf() As Integer Implements Gateways.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return _
         0 _
         + Utility.SizeOf(Me.kenn) _
@@ -507,7 +507,7 @@ Namespace Types
         + Utility.SizeOf(Me.zwischen) _
         + Utility.SizeOf(Me.sitz)
     End Function
-    Public Function Serialize() As Byte() Implements Gateways.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
       ' The stream is preallocated from SizeOf. Keep SizeOf in step with the five writes below.
       Dim archiveStream As New ArchiveStream(Me.SizeOf)
       Dim transformation() As Byte = Nothing

@@ -10,7 +10,7 @@ Namespace Types
   '''User Memory Constant Part - variable Features    "Saftmerkmale", "Features Constant"
   '''</summary>
   Public NotInheritable Class UMCSaftmerkX
-    Implements ISimpleCloneable(Of UMCSaftmerkX), Gateways.ITransformable
+    Implements ISimpleCloneable(Of UMCSaftmerkX), ITransformable
 
 #Region "Fields:"
 
@@ -359,12 +359,12 @@ Namespace Types
     ''' The value is 1 for every instance. Deserialize never reads or checks it.
     ''' </summary>
     Private Const s_Version As Integer = 1
-    Public ReadOnly Property Version() As Integer Implements Gateways.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
       Get
         Return UMCSaftmerkX.s_Version
       End Get
     End Property
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Gateways.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
       ' Reads only a whole buffer. The record must start at its first byte.
       Dim archiveStream As New ArchiveStream(transformation)
       Try
@@ -436,7 +436,7 @@ Namespace Types
       copy.sStichEckigRund = Me.sStichEckigRund.Clone
       Return copy
     End Function
-    Public Function SizeOf() As Integer Implements Gateways.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       ' One term per member, 24 in all, in the same order as Serialize. A member added to the
       ' writes but not here puts the preallocated size out of step.
       Return _
@@ -466,7 +466,7 @@ Namespace Types
         + Utility.SizeOf(Me.iModusEckigRund) _
         + Utility.SizeOf(Me.sStichEckigRund)
     End Function
-    Public Function Serialize() As Byte() Implements Gateways.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
       ' The stream is preallocated from SizeOf, so SizeOf must count every member written below.
       Dim archiveStream As New ArchiveStream(Me.SizeOf)
       Dim transformation() As Byte = Nothing
@@ -516,7 +516,7 @@ Namespace Types
   '''Teil von Saftmerk für 2. Ebene SæftmerkPlatte
   '''</summary>
   Public NotInheritable Class UMEbeneMkTeil
-    Implements ISimpleCloneable(Of UMEbeneMkTeil), Gateways.ITransformable
+    Implements ISimpleCloneable(Of UMEbeneMkTeil), ITransformable
 
 #Region "Fields:"
 
@@ -632,12 +632,12 @@ Namespace Types
 #Region "ITransformable:"
 
     Private Const s_Version As Integer = 1
-    Public ReadOnly Property Version() As Integer Implements Gateways.ITransformable.Version
+    Public ReadOnly Property Version() As Integer Implements ITransformable.Version
       Get
         Return UMEbeneMkTeil.s_Version
       End Get
     End Property
-    Public Sub Deserialize(ByVal transformation() As Byte) Implements Gateways.ITransformable.Deserialize
+    Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
       ' Reads only a whole buffer, starting with sKenn at its first byte.
       Dim archiveStream As New ArchiveStream(transformation)
       Try
@@ -669,7 +669,7 @@ Namespace Types
       copy.eKoppl = Me.eKoppl.Clone
       Return copy
     End Function
-    Public Function SizeOf() As Integer Implements Gateways.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       ' One Byte1 followed by six Byte4 values, in the same order as Serialize.
       Return _
         0 _
@@ -681,7 +681,7 @@ Namespace Types
         + Utility.SizeOf(Me.eFalzR) _
         + Utility.SizeOf(Me.eKoppl)
     End Function
-    Public Function Serialize() As Byte() Implements Gateways.ITransformable.Serialize
+    Public Function Serialize() As Byte() Implements ITransformable.Serialize
       ' The stream is preallocated from SizeOf. Keep SizeOf in step with the seven writes below.
       Dim archiveStream As New ArchiveStream(Me.SizeOf)
       Dim transformation() As Byte = Nothing

@@ -186,13 +186,13 @@ Namespace Types
     ''' </summary>
     Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return 0 _
-           + Telbetra.Framework.Utility.SizeOf(iProfil) _
-           + Telbetra.Framework.Utility.SizeOf(iVglTab) _
-           + Telbetra.Framework.Utility.SizeOf(iVglDat) _
-           + Telbetra.Framework.Utility.SizeOf(iGlasl) _
-           + Telbetra.Framework.Utility.SizeOf(iVersieg) _
-           + Telbetra.Framework.Utility.SizeOf(iVorlege) _
-           + Telbetra.Framework.Utility.SizeOf(iDicht)
+           + Utility.SizeOf(iProfil) _
+           + Utility.SizeOf(iVglTab) _
+           + Utility.SizeOf(iVglDat) _
+           + Utility.SizeOf(iGlasl) _
+           + Utility.SizeOf(iVersieg) _
+           + Utility.SizeOf(iVorlege) _
+           + Utility.SizeOf(iDicht)
     End Function
 
     Public Function Serialize() As Byte() Implements ITransformable.Serialize

@@ -116,9 +116,9 @@ Namespace Types
     ''' </summary>
     Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return 0 _
-           + Telbetra.Framework.Utility.SizeOf(iAluSteg) _
-           + Telbetra.Framework.Utility.SizeOf(iSprHalter) _
-           + Telbetra.Framework.Utility.SizeOf(iKreuzVerb)
+           + Utility.SizeOf(iAluSteg) _
+           + Utility.SizeOf(iSprHalter) _
+           + Utility.SizeOf(iKreuzVerb)
     End Function
 
     Public Function Serialize() As Byte() Implements ITransformable.Serialize

@@ -173,12 +173,12 @@ Namespace Types
     ''' </summary>
     Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return 0 _
-           + Telbetra.Framework.Utility.SizeOf(kz) _
-           + Telbetra.Framework.Utility.SizeOf(ptr) _
-           + Telbetra.Framework.Utility.SizeOf(tnr) _
-           + Telbetra.Framework.Utility.SizeOf(x) _
-           + Telbetra.Framework.Utility.SizeOf(y) _
-           + Telbetra.Framework.Utility.SizeOf(knr)
+           + Utility.SizeOf(kz) _
+           + Utility.SizeOf(ptr) _
+           + Utility.SizeOf(tnr) _
+           + Utility.SizeOf(x) _
+           + Utility.SizeOf(y) _
+           + Utility.SizeOf(knr)
     End Function
 
     Public Function Serialize() As Byte() Implements ITransformable.Serialize

@@ -136,10 +136,10 @@ Namespace Types
     ''' </summary>
     Public Function SizeOf() As Integer Implements ITransformable.SizeOf
       Return 0 _
-           + Telbetra.Framework.Utility.SizeOf(iIdx1) _
-           + Telbetra.Framework.Utility.SizeOf(iLage1) _
-           + Telbetra.Framework.Utility.SizeOf(iIdx2) _
-           + Telbetra.Framework.Utility.SizeOf(iLage2)
+           + Utility.SizeOf(iIdx1) _
+           + Utility.SizeOf(iLage1) _
+           + Utility.SizeOf(iIdx2) _
+           + Utility.SizeOf(iLage2)
     End Function
 
     Public Function Serialize() As Byte() Implements ITransformable.Serialize

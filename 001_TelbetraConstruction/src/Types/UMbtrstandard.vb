@@ -69,13 +69,13 @@ Public NotInheritable Class UMbtrstandard
     ''' declarations.
     ''' </summary>
     Public Sub New()
-        Types.Utility.Initialize(Of Byte1)(sFiller)
-        Types.Utility.Initialize(Of Byte2)(iDicke)
-        Types.Utility.Initialize(Of Byte6)(sArithm)
-        Types.Utility.Initialize(Of Byte2)(iZulHoeh)
-        Types.Utility.Initialize(Of Byte2)(iZulBrei)
-        Types.Utility.Initialize(Of Byte2)(iSverh)
-        Types.Utility.Initialize(Of Byte1)(sFrei)
+        Utility.Initialize(Of Byte1)(sFiller)
+        Utility.Initialize(Of Byte2)(iDicke)
+        Utility.Initialize(Of Byte6)(sArithm)
+        Utility.Initialize(Of Byte2)(iZulHoeh)
+        Utility.Initialize(Of Byte2)(iZulBrei)
+        Utility.Initialize(Of Byte2)(iSverh)
+        Utility.Initialize(Of Byte1)(sFrei)
     End Sub
 
     ''' <summary>
@@ -437,42 +437,42 @@ Public NotInheritable Class UMbtrstandard
         ' length check here.
         Dim tis As New ArchiveStream(transformation)
         Try
-            Types.Utility.Deserialize(tis, sKennung)
-            Types.Utility.Deserialize(tis, iLaufNr)
-            Types.Utility.Deserialize(tis, sKurzBez)
-            Types.Utility.Deserialize(tis, sBez)
-            Types.Utility.Deserialize(tis, iRabstufe)
-            Types.Utility.Deserialize(tis, sFolgeGlas)
-            Types.Utility.Deserialize(tis, iSkzNr)
-            Types.Utility.Deserialize(tis, sFuellkz)
-            Types.Utility.Deserialize(tis, sSortkz)
-            Types.Utility.Deserialize(tis, sFiller)
-            Types.Utility.Deserialize(tis, iDicke)
-            Types.Utility.Deserialize(tis, iGesDicke)
-            Types.Utility.Deserialize(tis, iRaster)
-            Types.Utility.Deserialize(tis, sArithm)
-            Types.Utility.Deserialize(tis, iZulHoeh)
-            Types.Utility.Deserialize(tis, iZulBrei)
-            Types.Utility.Deserialize(tis, iSverh)
-            Types.Utility.Deserialize(tis, iKante)
-            Types.Utility.Deserialize(tis, eOberfl)
-            Types.Utility.Deserialize(tis, iGewicht)
-            Types.Utility.Deserialize(tis, eMehrPrLzr1)
-            Types.Utility.Deserialize(tis, iVglmmLzr1)
-            Types.Utility.Deserialize(tis, eMehrPrLzr2)
-            Types.Utility.Deserialize(tis, iVglmmLzr2)
-            Types.Utility.Deserialize(tis, eMehrPr3f)
-            Types.Utility.Deserialize(tis, eMehrPrUV)
-            Types.Utility.Deserialize(tis, iPrBerArt)
-            Types.Utility.Deserialize(tis, ePrFuel)
-            Types.Utility.Deserialize(tis, eMindMass)
-            Types.Utility.Deserialize(tis, sBermodjn)
-            Types.Utility.Deserialize(tis, sKombi)
-            Types.Utility.Deserialize(tis, iMinZulBreite)
-            Types.Utility.Deserialize(tis, eMinKalkQm)
-            Types.Utility.Deserialize(tis, eUgWert)
-            Types.Utility.Deserialize(tis, ePsiWert)
-            Types.Utility.Deserialize(tis, sFrei)
+            Utility.Deserialize(tis, sKennung)
+            Utility.Deserialize(tis, iLaufNr)
+            Utility.Deserialize(tis, sKurzBez)
+            Utility.Deserialize(tis, sBez)
+            Utility.Deserialize(tis, iRabstufe)
+            Utility.Deserialize(tis, sFolgeGlas)
+            Utility.Deserialize(tis, iSkzNr)
+            Utility.Deserialize(tis, sFuellkz)
+            Utility.Deserialize(tis, sSortkz)
+            Utility.Deserialize(tis, sFiller)
+            Utility.Deserialize(tis, iDicke)
+            Utility.Deserialize(tis, iGesDicke)
+            Utility.Deserialize(tis, iRaster)
+            Utility.Deserialize(tis, sArithm)
+            Utility.Deserialize(tis, iZulHoeh)
+            Utility.Deserialize(tis, iZulBrei)
+            Utility.Deserialize(tis, iSverh)
+            Utility.Deserialize(tis, iKante)
+            Utility.Deserialize(tis, eOberfl)
+            Utility.Deserialize(tis, iGewicht)
+            Utility.Deserialize(tis, eMehrPrLzr1)
+            Utility.Deserialize(tis, iVglmmLzr1)
+            Utility.Deserialize(tis, eMehrPrLzr2)
+            Utility.Deserialize(tis, iVglmmLzr2)
+            Utility.Deserialize(tis, eMehrPr3f)
+            Utility.Deserialize(tis, eMehrPrUV)
+            Utility.Deserialize(tis, iPrBerArt)
+            Utility.Deserialize(tis, ePrFuel)
+            Utility.Deserialize(tis, eMindMass)
+            Utility.Deserialize(tis, sBermodjn)
+            Utility.Deserialize(tis, sKombi)
+            Utility.Deserialize(tis, iMinZulBreite)
+            Utility.Deserialize(tis, eMinKalkQm)
+            Utility.Deserialize(tis, eUgWert)
+            Utility.Deserialize(tis, ePsiWert)
+            Utility.Deserialize(tis, sFrei)
         Finally
             ' The stream is closed even if a read throws. In that case, fields read before the
             ' failure keep their new values and the rest keep their old ones.
@@ -488,7 +488,7 @@ Public NotInheritable Class UMbtrstandard
         Dim l_clone As UMbtrstandard
 
         ' Starting from the parameterless constructor gives the copy initialised arrays of the
-        ' right lengths. Both Array.Copy and Types.Utility.Clone write into those arrays.
+        ' right lengths. Both Array.Copy and Utility.Clone write into those arrays.
         l_clone = New UMbtrstandard
         l_clone.sKennung = sKennung
         l_clone.iLaufNr = iLaufNr.Clone()
@@ -500,15 +500,15 @@ Public NotInheritable Class UMbtrstandard
         l_clone.sFuellkz = sFuellkz
         l_clone.sSortkz = sSortkz
         ' sFiller and sFrei are copied with Array.Copy, which copies the elements as they are. The
-        ' other arrays go through Types.Utility.Clone.
+        ' other arrays go through Utility.Clone.
         Array.Copy(sFiller, l_clone.sFiller, sFiller.Length)
-        Types.Utility.Clone(Of Byte2)(iDicke, l_clone.iDicke)
+        Utility.Clone(Of Byte2)(iDicke, l_clone.iDicke)
         l_clone.iGesDicke = iGesDicke.Clone()
         l_clone.iRaster = iRaster.Clone()
-        Types.Utility.Clone(Of Byte6)(sArithm, l_clone.sArithm)
-        Types.Utility.Clone(Of Byte2)(iZulHoeh, l_clone.iZulHoeh)
-        Types.Utility.Clone(Of Byte2)(iZulBrei, l_clone.iZulBrei)
-        Types.Utility.Clone(Of Byte2)(iSverh, l_clone.iSverh)
+        Utility.Clone(Of Byte6)(sArithm, l_clone.sArithm)
+        Utility.Clone(Of Byte2)(iZulHoeh, l_clone.iZulHoeh)
+        Utility.Clone(Of Byte2)(iZulBrei, l_clone.iZulBrei)
+        Utility.Clone(Of Byte2)(iSverh, l_clone.iSverh)
         l_clone.iKante = iKante.Clone()
         l_clone.eOberfl = eOberfl.Clone()
         l_clone.iGewicht = iGewicht.Clone()
@@ -539,42 +539,42 @@ Public NotInheritable Class UMbtrstandard
     ''' </summary>
     Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         Return 0 _
-            + Types.Utility.SizeOf(sKennung) _
-            + Types.Utility.SizeOf(iLaufNr) _
-            + Types.Utility.SizeOf(sKurzBez) _
-            + Types.Utility.SizeOf(sBez) _
-            + Types.Utility.SizeOf(iRabstufe) _
-            + Types.Utility.SizeOf(sFolgeGlas) _
-            + Types.Utility.SizeOf(iSkzNr) _
-            + Types.Utility.SizeOf(sFuellkz) _
-            + Types.Utility.SizeOf(sSortkz) _
-            + Types.Utility.SizeOf(sFiller) _
-            + Types.Utility.SizeOf(iDicke) _
-            + Types.Utility.SizeOf(iGesDicke) _
-            + Types.Utility.SizeOf(iRaster) _
-            + Types.Utility.SizeOf(sArithm) _
-            + Types.Utility.SizeOf(iZulHoeh) _
-            + Types.Utility.SizeOf(iZulBrei) _
-            + Types.Utility.SizeOf(iSverh) _
-            + Types.Utility.SizeOf(iKante) _
-            + Types.Utility.SizeOf(eOberfl) _
-            + Types.Utility.SizeOf(iGewicht) _
-            + Types.Utility.SizeOf(eMehrPrLzr1) _
-            + Types.Utility.SizeOf(iVglmmLzr1) _
-            + Types.Utility.SizeOf(eMehrPrLzr2) _
-            + Types.Utility.SizeOf(iVglmmLzr2) _
-            + Types.Utility.SizeOf(eMehrPr3f) _
-            + Types.Utility.SizeOf(eMehrPrUV) _
-            + Types.Utility.SizeOf(iPrBerArt) _
-            + Types.Utility.SizeOf(ePrFuel) _
-            + Types.Utility.SizeOf(eMindMass) _
-            + Types.Utility.SizeOf(sBermodjn) _
-            + Types.Utility.SizeOf(sKombi) _
-            + Types.Utility.SizeOf(iMinZulBreite) _
-            + Types.Utility.SizeOf(eMinKalkQm) _
-            + Types.Utility.SizeOf(eUgWert) _
-            + Types.Utility.SizeOf(ePsiWert) _
-            + Types.Utility.SizeOf(sFrei)
+            + Utility.SizeOf(sKennung) _
+            + Utility.SizeOf(iLaufNr) _
+            + Utility.SizeOf(sKurzBez) _
+            + Utility.SizeOf(sBez) _
+            + Utility.SizeOf(iRabstufe) _
+            + Utility.SizeOf(sFolgeGlas) _
+            + Utility.SizeOf(iSkzNr) _
+            + Utility.SizeOf(sFuellkz) _
+            + Utility.SizeOf(sSortkz) _
+            + Utility.SizeOf(sFiller) _
+            + Utility.SizeOf(iDicke) _
+            + Utility.SizeOf(iGesDicke) _
+            + Utility.SizeOf(iRaster) _
+            + Utility.SizeOf(sArithm) _
+            + Utility.SizeOf(iZulHoeh) _
+            + Utility.SizeOf(iZulBrei) _
+            + Utility.SizeOf(iSverh) _
+            + Utility.SizeOf(iKante) _
+            + Utility.SizeOf(eOberfl) _
+            + Utility.SizeOf(iGewicht) _
+            + Utility.SizeOf(eMehrPrLzr1) _
+            + Utility.SizeOf(iVglmmLzr1) _
+            + Utility.SizeOf(eMehrPrLzr2) _
+            + Utility.SizeOf(iVglmmLzr2) _
+            + Utility.SizeOf(eMehrPr3f) _
+            + Utility.SizeOf(eMehrPrUV) _
+            + Utility.SizeOf(iPrBerArt) _
+            + Utility.SizeOf(ePrFuel) _
+            + Utility.SizeOf(eMindMass) _
+            + Utility.SizeOf(sBermodjn) _
+            + Utility.SizeOf(sKombi) _
+            + Utility.SizeOf(iMinZulBreite) _
+            + Utility.SizeOf(eMinKalkQm) _
+            + Utility.SizeOf(eUgWert) _
+            + Utility.SizeOf(ePsiWert) _
+            + Utility.SizeOf(sFrei)
     End Function
 
     ''' <summary>
@@ -587,42 +587,42 @@ Public NotInheritable Class UMbtrstandard
         Dim tos As New ArchiveStream(SizeOf())
         Dim result As Byte() = Nothing
         Try
-            tos.WriteBytes(Types.Utility.Serialize(sKennung))
-            tos.WriteBytes(Types.Utility.Serialize(iLaufNr))
-            tos.WriteBytes(Types.Utility.Serialize(sKurzBez))
-            tos.WriteBytes(Types.Utility.Serialize(sBez))
-            tos.WriteBytes(Types.Utility.Serialize(iRabstufe))
-            tos.WriteBytes(Types.Utility.Serialize(sFolgeGlas))
-            tos.WriteBytes(Types.Utility.Serialize(iSkzNr))
-            tos.WriteBytes(Types.Utility.Serialize(sFuellkz))
-            tos.WriteBytes(Types.Utility.Serialize(sSortkz))
-            tos.WriteBytes(Types.Utility.Serialize(sFiller))
-            tos.WriteBytes(Types.Utility.Serialize(iDicke))
-            tos.WriteBytes(Types.Utility.Serialize(iGesDicke))
-            tos.WriteBytes(Types.Utility.Serialize(iRaster))
-            tos.WriteBytes(Types.Utility.Serialize(sArithm))
-            tos.WriteBytes(Types.Utility.Serialize(iZulHoeh))
-            tos.WriteBytes(Types.Utility.Serialize(iZulBrei))
-            tos.WriteBytes(Types.Utility.Serialize(iSverh))
-            tos.WriteBytes(Types.Utility.Serialize(iKante))
-            tos.WriteBytes(Types.Utility.Serialize(eOberfl))
-            tos.WriteBytes(Types.Utility.Serialize(iGewicht))
-            tos.WriteBytes(Types.Utility.Serialize(eMehrPrLzr1))
-            tos.WriteBytes(Types.Utility.Serialize(iVglmmLzr1))
-            tos.WriteBytes(Types.Utility.Serialize(eMehrPrLzr2))
-            tos.WriteBytes(Types.Utility.Serialize(iVglmmLzr2))
-            tos.WriteBytes(Types.Utility.Serialize(eMehrPr3f))
-            tos.WriteBytes(Types.Utility.Serialize(eMehrPrUV))
-            tos.WriteBytes(Types.Utility.Serialize(iPrBerArt))
-            tos.WriteBytes(Types.Utility.Serialize(ePrFuel))
-            tos.WriteBytes(Types.Utility.Serialize(eMindMass))
-            tos.WriteBytes(Types.Utility.Serialize(sBermodjn))
-            tos.WriteBytes(Types.Utility.Serialize(sKombi))
-            tos.WriteBytes(Types.Utility.Serialize(iMinZulBreite))
-            tos.WriteBytes(Types.Utility.Serialize(eMinKalkQm))
-            tos.WriteBytes(Types.Utility.Serialize(eUgWert))
-            tos.WriteBytes(Types.Utility.Serialize(ePsiWert))
-            tos.WriteBytes(Types.Utility.Serialize(sFrei))
+            tos.WriteBytes(Utility.Serialize(sKennung))
+            tos.WriteBytes(Utility.Serialize(iLaufNr))
+            tos.WriteBytes(Utility.Serialize(sKurzBez))
+            tos.WriteBytes(Utility.Serialize(sBez))
+            tos.WriteBytes(Utility.Serialize(iRabstufe))
+            tos.WriteBytes(Utility.Serialize(sFolgeGlas))
+            tos.WriteBytes(Utility.Serialize(iSkzNr))
+            tos.WriteBytes(Utility.Serialize(sFuellkz))
+            tos.WriteBytes(Utility.Serialize(sSortkz))
+            tos.WriteBytes(Utility.Serialize(sFiller))
+            tos.WriteBytes(Utility.Serialize(iDicke))
+            tos.WriteBytes(Utility.Serialize(iGesDicke))
+            tos.WriteBytes(Utility.Serialize(iRaster))
+            tos.WriteBytes(Utility.Serialize(sArithm))
+            tos.WriteBytes(Utility.Serialize(iZulHoeh))
+            tos.WriteBytes(Utility.Serialize(iZulBrei))
+            tos.WriteBytes(Utility.Serialize(iSverh))
+            tos.WriteBytes(Utility.Serialize(iKante))
+            tos.WriteBytes(Utility.Serialize(eOberfl))
+            tos.WriteBytes(Utility.Serialize(iGewicht))
+            tos.WriteBytes(Utility.Serialize(eMehrPrLzr1))
+            tos.WriteBytes(Utility.Serialize(iVglmmLzr1))
+            tos.WriteBytes(Utility.Serialize(eMehrPrLzr2))
+            tos.WriteBytes(Utility.Serialize(iVglmmLzr2))
+            tos.WriteBytes(Utility.Serialize(eMehrPr3f))
+            tos.WriteBytes(Utility.Serialize(eMehrPrUV))
+            tos.WriteBytes(Utility.Serialize(iPrBerArt))
+            tos.WriteBytes(Utility.Serialize(ePrFuel))
+            tos.WriteBytes(Utility.Serialize(eMindMass))
+            tos.WriteBytes(Utility.Serialize(sBermodjn))
+            tos.WriteBytes(Utility.Serialize(sKombi))
+            tos.WriteBytes(Utility.Serialize(iMinZulBreite))
+            tos.WriteBytes(Utility.Serialize(eMinKalkQm))
+            tos.WriteBytes(Utility.Serialize(eUgWert))
+            tos.WriteBytes(Utility.Serialize(ePsiWert))
+            tos.WriteBytes(Utility.Serialize(sFrei))
             ' result is only set once every field has been written. If a write throws, the
             ' exception propagates after the stream is closed in Finally.
             result = tos.ToArray()

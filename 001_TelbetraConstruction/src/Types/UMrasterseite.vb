@@ -156,7 +156,7 @@ Namespace Types
 			End Get
 		End Property
 
-		Public ReadOnly Property Version As Integer Implements Telbetra.ITransformable.Version
+		Public ReadOnly Property Version As Integer Implements ITransformable.Version
 			Get
 				Return s_Version
 			End Get
@@ -165,7 +165,7 @@ Namespace Types
 		''' Reads the whole array. A Nothing array fails on .Length here before any stream is
 		''' opened.
 		''' </summary>
-		Public Sub Deserialize(transformation() As Byte) Implements Telbetra.ITransformable.Deserialize
+		Public Sub Deserialize(transformation() As Byte) Implements ITransformable.Deserialize
 			Deserialize(transformation, 0, transformation.Length)
 		End Sub
 		''' <summary>
@@ -199,7 +199,7 @@ Namespace Types
 		''' Each nested value is cloned, so the copy shares no objects with this record. The
 		''' initializer goes through the setters and their Nothing checks.
 		''' </summary>
-		Public Function Clone() As UMrasterseite Implements Telbetra.ISimpleCloneable(Of Telbetra.Construction.Types.UMrasterseite).Clone
+		Public Function Clone() As UMrasterseite Implements ISimpleCloneable(Of Telbetra.Construction.Types.UMrasterseite).Clone
 			Return New UMrasterseite _
 			With { _
 				.ax = ax.Clone, _
@@ -215,7 +215,7 @@ Namespace Types
 				.vorrang = vorrang _
 			}
 		End Function
-		Public Function SizeOf() As Integer Implements Telbetra.ITransformable.SizeOf
+		Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 			' Must cover the same fields as Serialize, because the stream there is created with
 			' this size.
 			Return _
@@ -232,7 +232,7 @@ Namespace Types
 				Utility.SizeOf(DirectCast(endwinkel, ITransformable)) + _
 				Utility.SizeOf(vorrang)
 		End Function
-		Public Function Serialize() As Byte() Implements Telbetra.ITransformable.Serialize
+		Public Function Serialize() As Byte() Implements ITransformable.Serialize
 			Dim stream As New Framework.IO.ArchiveStream(SizeOf)
 			Dim result As Byte() = Nothing
 

@@ -154,12 +154,12 @@ Namespace Types
 			End Get
 		End Property
 
-		Public ReadOnly Property Version As Integer Implements Telbetra.ITransformable.Version
+		Public ReadOnly Property Version As Integer Implements ITransformable.Version
 			Get
 				Return s_Version
 			End Get
 		End Property
-		Public Sub Deserialize(transformation() As Byte) Implements Telbetra.ITransformable.Deserialize
+		Public Sub Deserialize(transformation() As Byte) Implements ITransformable.Deserialize
 			' Reads from the start of the array. There is no index and length overload as in
 			' UMrasterseite.
 			Dim stream As New Framework.IO.ArchiveStream(transformation)
@@ -187,7 +187,7 @@ Namespace Types
 		''' Deep copy through the setters: every nested Byte2 is cloned, so the copy shares nothing
 		''' with this record.
 		''' </summary>
-		Public Function Clone() As UMrasterseiteX Implements Telbetra.ISimpleCloneable(Of Telbetra.Construction.Types.UMrasterseiteX).Clone
+		Public Function Clone() As UMrasterseiteX Implements ISimpleCloneable(Of Telbetra.Construction.Types.UMrasterseiteX).Clone
 			Return New UMrasterseiteX _
 			With { _
 				.ax = ax.Clone, _
@@ -203,7 +203,7 @@ Namespace Types
 				.vorrang = vorrang _
 			}
 		End Function
-		Public Function SizeOf() As Integer Implements Telbetra.ITransformable.SizeOf
+		Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 			' Must list the same fields as Serialize, since Serialize sizes its stream from this
 			' value.
 			Return _
@@ -220,7 +220,7 @@ Namespace Types
 				Utility.SizeOf(DirectCast(endwinkel, ITransformable)) + _
 				Utility.SizeOf(vorrang)
 		End Function
-		Public Function Serialize() As Byte() Implements Telbetra.ITransformable.Serialize
+		Public Function Serialize() As Byte() Implements ITransformable.Serialize
 			Dim stream As New Framework.IO.ArchiveStream(SizeOf)
 			Dim result As Byte() = Nothing
 

@@ -5,7 +5,7 @@ Namespace Types
     ''' present.
     ''' </summary>
     Public NotInheritable Class UMrolladenansobenX
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenansobenX), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenansobenX), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -147,15 +147,15 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.iZwNr)
-                Type.Utility.Deserialize(archivestream, Me.sAnsOben)
-                Type.Utility.Deserialize(archivestream, Me.sAnsObenNr)
-                Type.Utility.Deserialize(archivestream, Me.sFormel)
-                Type.Utility.Deserialize(archivestream, Me.eKorrektur)
-                Type.Utility.Deserialize(archivestream, Me.sFormelFl)
-                Type.Utility.Deserialize(archivestream, Me.eKorrFl)
-                Type.Utility.Deserialize(archivestream, Me.sFormelAb)
-                Type.Utility.Deserialize(archivestream, Me.eKorrAb)
+                Utility.Deserialize(archivestream, Me.iZwNr)
+                Utility.Deserialize(archivestream, Me.sAnsOben)
+                Utility.Deserialize(archivestream, Me.sAnsObenNr)
+                Utility.Deserialize(archivestream, Me.sFormel)
+                Utility.Deserialize(archivestream, Me.eKorrektur)
+                Utility.Deserialize(archivestream, Me.sFormelFl)
+                Utility.Deserialize(archivestream, Me.eKorrFl)
+                Utility.Deserialize(archivestream, Me.sFormelAb)
+                Utility.Deserialize(archivestream, Me.eKorrAb)
             Finally
                 ' Runs on success and on failure, so the stream is closed even when a read throws.
                 archivestream.Flush()
@@ -169,7 +169,7 @@ Namespace Types
         ''' Byte fields are value types and copy directly. Each object field is given its own Clone
         ''' instead of the same reference, so the copy and this record do not share those instances.
         ''' </summary>
-        Public Function Clone() As UMrolladenansobenX Implements ComponentModel.ISimpleCloneable(Of UMrolladenansobenX).Clone
+        Public Function Clone() As UMrolladenansobenX Implements ISimpleCloneable(Of UMrolladenansobenX).Clone
             Return New UMrolladenansobenX() With { _
                 .iZwNr = Me.iZwNr.Clone, _
                 .sAnsOben = Me.sAnsOben.Clone, _
@@ -189,30 +189,30 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.iZwNr) + _
-                Type.Utility.SizeOf(Me.sAnsOben) + _
-                Type.Utility.SizeOf(Me.sAnsObenNr) + _
-                Type.Utility.SizeOf(Me.sFormel) + _
-                Type.Utility.SizeOf(Me.eKorrektur) + _
-                Type.Utility.SizeOf(Me.sFormelFl) + _
-                Type.Utility.SizeOf(Me.eKorrFl) + _
-                Type.Utility.SizeOf(Me.sFormelAb) + _
-                Type.Utility.SizeOf(Me.eKorrAb) + _
+                Utility.SizeOf(Me.iZwNr) + _
+                Utility.SizeOf(Me.sAnsOben) + _
+                Utility.SizeOf(Me.sAnsObenNr) + _
+                Utility.SizeOf(Me.sFormel) + _
+                Utility.SizeOf(Me.eKorrektur) + _
+                Utility.SizeOf(Me.sFormelFl) + _
+                Utility.SizeOf(Me.eKorrFl) + _
+                Utility.SizeOf(Me.sFormelAb) + _
+                Utility.SizeOf(Me.eKorrAb) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iZwNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsOben))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsObenNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sFormel))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eKorrektur))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sFormelFl))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eKorrFl))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sFormelAb))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eKorrAb))
+                archivestream.WriteBytes(Utility.Serialize(Me.iZwNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsOben))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsObenNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sFormel))
+                archivestream.WriteBytes(Utility.Serialize(Me.eKorrektur))
+                archivestream.WriteBytes(Utility.Serialize(Me.sFormelFl))
+                archivestream.WriteBytes(Utility.Serialize(Me.eKorrFl))
+                archivestream.WriteBytes(Utility.Serialize(Me.sFormelAb))
+                archivestream.WriteBytes(Utility.Serialize(Me.eKorrAb))
                 ' Assigned inside Try, so a failed write leaves result unset and the exception
                 ' passes on after Finally has closed the stream.
                 result = archivestream.ToArray()

@@ -5,7 +5,7 @@ Namespace Types
     ''' does not fit the other.
     ''' </summary>
     Public NotInheritable Class UMrolladenansunten
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenansunten), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenansunten), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -124,13 +124,13 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.iZwNr)
-                Type.Utility.Deserialize(archivestream, Me.sAnsUnten)
-                Type.Utility.Deserialize(archivestream, Me.sAnsUntenNr)
-                Type.Utility.Deserialize(archivestream, Me.sFormel)
-                Type.Utility.Deserialize(archivestream, Me.eKorrektur)
-                Type.Utility.Deserialize(archivestream, Me.eSchnittwink)
-                Type.Utility.Deserialize(archivestream, Me.sAnsUntenErw)
+                Utility.Deserialize(archivestream, Me.iZwNr)
+                Utility.Deserialize(archivestream, Me.sAnsUnten)
+                Utility.Deserialize(archivestream, Me.sAnsUntenNr)
+                Utility.Deserialize(archivestream, Me.sFormel)
+                Utility.Deserialize(archivestream, Me.eKorrektur)
+                Utility.Deserialize(archivestream, Me.eSchnittwink)
+                Utility.Deserialize(archivestream, Me.sAnsUntenErw)
             Finally
                 ' Runs whether the reads succeed or throw, so the stream is always closed.
                 archivestream.Flush()
@@ -144,7 +144,7 @@ Namespace Types
         ''' Byte fields copy by value; the object fields are each cloned so the new record does not
         ''' hold the same instances as this one.
         ''' </summary>
-        Public Function Clone() As UMrolladenansunten Implements ComponentModel.ISimpleCloneable(Of UMrolladenansunten).Clone
+        Public Function Clone() As UMrolladenansunten Implements ISimpleCloneable(Of UMrolladenansunten).Clone
             Return New UMrolladenansunten() With { _
                 .iZwNr = Me.iZwNr.Clone, _
                 .sAnsUnten = Me.sAnsUnten.Clone, _
@@ -162,26 +162,26 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.iZwNr) + _
-                Type.Utility.SizeOf(Me.sAnsUnten) + _
-                Type.Utility.SizeOf(Me.sAnsUntenNr) + _
-                Type.Utility.SizeOf(Me.sFormel) + _
-                Type.Utility.SizeOf(Me.eKorrektur) + _
-                Type.Utility.SizeOf(Me.eSchnittwink) + _
-                Type.Utility.SizeOf(Me.sAnsUntenErw) + _
+                Utility.SizeOf(Me.iZwNr) + _
+                Utility.SizeOf(Me.sAnsUnten) + _
+                Utility.SizeOf(Me.sAnsUntenNr) + _
+                Utility.SizeOf(Me.sFormel) + _
+                Utility.SizeOf(Me.eKorrektur) + _
+                Utility.SizeOf(Me.eSchnittwink) + _
+                Utility.SizeOf(Me.sAnsUntenErw) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iZwNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsUnten))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsUntenNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sFormel))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eKorrektur))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eSchnittwink))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsUntenErw))
+                archivestream.WriteBytes(Utility.Serialize(Me.iZwNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsUnten))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsUntenNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sFormel))
+                archivestream.WriteBytes(Utility.Serialize(Me.eKorrektur))
+                archivestream.WriteBytes(Utility.Serialize(Me.eSchnittwink))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsUntenErw))
                 ' Taken inside Try, so a failing write skips it and the exception leaves after the
                 ' stream is closed.
                 result = archivestream.ToArray()

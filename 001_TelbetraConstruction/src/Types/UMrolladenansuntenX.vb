@@ -4,7 +4,7 @@ Namespace Types
     ''' sAnsUntenErw, so its buffers differ from those of UMrolladenansunten.
     ''' </summary>
     Public NotInheritable Class UMrolladenansuntenX
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenansuntenX), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenansuntenX), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -111,12 +111,12 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.iZwNr)
-                Type.Utility.Deserialize(archivestream, Me.sAnsUnten)
-                Type.Utility.Deserialize(archivestream, Me.sAnsUntenNr)
-                Type.Utility.Deserialize(archivestream, Me.sFormel)
-                Type.Utility.Deserialize(archivestream, Me.eKorrektur)
-                Type.Utility.Deserialize(archivestream, Me.eSchnittwink)
+                Utility.Deserialize(archivestream, Me.iZwNr)
+                Utility.Deserialize(archivestream, Me.sAnsUnten)
+                Utility.Deserialize(archivestream, Me.sAnsUntenNr)
+                Utility.Deserialize(archivestream, Me.sFormel)
+                Utility.Deserialize(archivestream, Me.eKorrektur)
+                Utility.Deserialize(archivestream, Me.eSchnittwink)
             Finally
                 ' Runs on success and failure alike, so the stream is closed in both cases.
                 archivestream.Flush()
@@ -130,7 +130,7 @@ Namespace Types
         ''' Byte fields are copied as values; every object field is cloned so no instance is shared
         ''' between the two records.
         ''' </summary>
-        Public Function Clone() As UMrolladenansuntenX Implements ComponentModel.ISimpleCloneable(Of UMrolladenansuntenX).Clone
+        Public Function Clone() As UMrolladenansuntenX Implements ISimpleCloneable(Of UMrolladenansuntenX).Clone
             Return New UMrolladenansuntenX() With { _
                 .iZwNr = Me.iZwNr.Clone, _
                 .sAnsUnten = Me.sAnsUnten.Clone, _
@@ -147,24 +147,24 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.iZwNr) + _
-                Type.Utility.SizeOf(Me.sAnsUnten) + _
-                Type.Utility.SizeOf(Me.sAnsUntenNr) + _
-                Type.Utility.SizeOf(Me.sFormel) + _
-                Type.Utility.SizeOf(Me.eKorrektur) + _
-                Type.Utility.SizeOf(Me.eSchnittwink) + _
+                Utility.SizeOf(Me.iZwNr) + _
+                Utility.SizeOf(Me.sAnsUnten) + _
+                Utility.SizeOf(Me.sAnsUntenNr) + _
+                Utility.SizeOf(Me.sFormel) + _
+                Utility.SizeOf(Me.eKorrektur) + _
+                Utility.SizeOf(Me.eSchnittwink) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iZwNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsUnten))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sAnsUntenNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sFormel))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eKorrektur))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eSchnittwink))
+                archivestream.WriteBytes(Utility.Serialize(Me.iZwNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsUnten))
+                archivestream.WriteBytes(Utility.Serialize(Me.sAnsUntenNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.sFormel))
+                archivestream.WriteBytes(Utility.Serialize(Me.eKorrektur))
+                archivestream.WriteBytes(Utility.Serialize(Me.eSchnittwink))
                 ' Inside Try, so when a write throws, result stays unset and the exception passes
                 ' on after Finally.
                 result = archivestream.ToArray()

@@ -5,7 +5,7 @@ Namespace Types
     ''' are not interchangeable.
     ''' </summary>
     Public NotInheritable Class UMrolladenbediengruppe
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenbediengruppe), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenbediengruppe), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -117,12 +117,12 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.sBediensystem)
-                Type.Utility.Deserialize(archivestream, Me.sBedienung)
-                Type.Utility.Deserialize(archivestream, Me.iBedienSeite)
-                Type.Utility.Deserialize(archivestream, Me.eGurthoehe)
-                Type.Utility.Deserialize(archivestream, Me.sBediensystemErw)
-                Type.Utility.Deserialize(archivestream, Me.sBedienungErw)
+                Utility.Deserialize(archivestream, Me.sBediensystem)
+                Utility.Deserialize(archivestream, Me.sBedienung)
+                Utility.Deserialize(archivestream, Me.iBedienSeite)
+                Utility.Deserialize(archivestream, Me.eGurthoehe)
+                Utility.Deserialize(archivestream, Me.sBediensystemErw)
+                Utility.Deserialize(archivestream, Me.sBedienungErw)
             Finally
                 ' Runs whether reading succeeds or throws, so the stream is always closed.
                 archivestream.Flush()
@@ -136,7 +136,7 @@ Namespace Types
         ''' Every field here is an object, and each is cloned so the copy holds no instance of this
         ''' record.
         ''' </summary>
-        Public Function Clone() As UMrolladenbediengruppe Implements ComponentModel.ISimpleCloneable(Of UMrolladenbediengruppe).Clone
+        Public Function Clone() As UMrolladenbediengruppe Implements ISimpleCloneable(Of UMrolladenbediengruppe).Clone
             Return New UMrolladenbediengruppe() With { _
                 .sBediensystem = Me.sBediensystem.Clone, _
                 .sBedienung = Me.sBedienung.Clone, _
@@ -153,24 +153,24 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.sBediensystem) + _
-                Type.Utility.SizeOf(Me.sBedienung) + _
-                Type.Utility.SizeOf(Me.iBedienSeite) + _
-                Type.Utility.SizeOf(Me.eGurthoehe) + _
-                Type.Utility.SizeOf(Me.sBediensystemErw) + _
-                Type.Utility.SizeOf(Me.sBedienungErw) + _
+                Utility.SizeOf(Me.sBediensystem) + _
+                Utility.SizeOf(Me.sBedienung) + _
+                Utility.SizeOf(Me.iBedienSeite) + _
+                Utility.SizeOf(Me.eGurthoehe) + _
+                Utility.SizeOf(Me.sBediensystemErw) + _
+                Utility.SizeOf(Me.sBedienungErw) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBediensystem))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBedienung))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iBedienSeite))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eGurthoehe))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBediensystemErw))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBedienungErw))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBediensystem))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBedienung))
+                archivestream.WriteBytes(Utility.Serialize(Me.iBedienSeite))
+                archivestream.WriteBytes(Utility.Serialize(Me.eGurthoehe))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBediensystemErw))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBedienungErw))
                 ' Assigned inside Try, so a failed write leaves result unset and the exception
                 ' leaves after the stream is closed.
                 result = archivestream.ToArray()

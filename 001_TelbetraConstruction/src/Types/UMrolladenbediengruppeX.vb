@@ -4,7 +4,7 @@ Namespace Types
     ''' fields are absent, so its buffers differ from those of UMrolladenbediengruppe.
     ''' </summary>
     Public NotInheritable Class UMrolladenbediengruppeX
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenbediengruppeX), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenbediengruppeX), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -92,10 +92,10 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.sBediensystem)
-                Type.Utility.Deserialize(archivestream, Me.sBedienung)
-                Type.Utility.Deserialize(archivestream, Me.iBedienSeite)
-                Type.Utility.Deserialize(archivestream, Me.eGurthoehe)
+                Utility.Deserialize(archivestream, Me.sBediensystem)
+                Utility.Deserialize(archivestream, Me.sBedienung)
+                Utility.Deserialize(archivestream, Me.iBedienSeite)
+                Utility.Deserialize(archivestream, Me.eGurthoehe)
             Finally
                 ' Runs on success and on failure, so the stream is always closed.
                 archivestream.Flush()
@@ -109,7 +109,7 @@ Namespace Types
         ''' All four fields are objects and each is cloned, so the copy shares no instance with this
         ''' record.
         ''' </summary>
-        Public Function Clone() As UMrolladenbediengruppeX Implements ComponentModel.ISimpleCloneable(Of UMrolladenbediengruppeX).Clone
+        Public Function Clone() As UMrolladenbediengruppeX Implements ISimpleCloneable(Of UMrolladenbediengruppeX).Clone
             Return New UMrolladenbediengruppeX() With { _
                 .sBediensystem = Me.sBediensystem.Clone, _
                 .sBedienung = Me.sBedienung.Clone, _
@@ -124,20 +124,20 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.sBediensystem) + _
-                Type.Utility.SizeOf(Me.sBedienung) + _
-                Type.Utility.SizeOf(Me.iBedienSeite) + _
-                Type.Utility.SizeOf(Me.eGurthoehe) + _
+                Utility.SizeOf(Me.sBediensystem) + _
+                Utility.SizeOf(Me.sBedienung) + _
+                Utility.SizeOf(Me.iBedienSeite) + _
+                Utility.SizeOf(Me.eGurthoehe) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBediensystem))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sBedienung))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iBedienSeite))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eGurthoehe))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBediensystem))
+                archivestream.WriteBytes(Utility.Serialize(Me.sBedienung))
+                archivestream.WriteBytes(Utility.Serialize(Me.iBedienSeite))
+                archivestream.WriteBytes(Utility.Serialize(Me.eGurthoehe))
                 ' Inside Try, so a failing write leaves result unset and the exception passes on
                 ' after Finally.
                 result = archivestream.ToArray()

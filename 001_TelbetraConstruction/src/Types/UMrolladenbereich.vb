@@ -5,7 +5,7 @@ Namespace Types
     ''' length and is kept as one instance for the record's lifetime.
     ''' </summary>
     Public NotInheritable Class UMrolladenbereich
-        Implements Telbetra.ComponentModel.ISimpleCloneable(Of UMrolladenbereich), ITransformable
+        Implements ISimpleCloneable(Of UMrolladenbereich), ITransformable
 
 #Region "Ctor"
         ''' <summary>
@@ -15,7 +15,7 @@ Namespace Types
             ' m_eMasse is an array of a class type, so its elements start as Nothing; Initialize
             ' is called on it here for that reason. The byte-array constructor does not make this
             ' call.
-            Type.Utility.Initialize(Me.eMasse)
+            Utility.Initialize(Me.eMasse)
         End Sub
         ''' <summary>
         ''' Initializes a new instance of the <see cref="UMrolladenbereich"/> class.
@@ -181,16 +181,16 @@ Namespace Types
         Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim archivestream As New Framework.IO.ArchiveStream(transformation)
             Try
-                Type.Utility.Deserialize(archivestream, Me.sKz)
-                Type.Utility.Deserialize(archivestream, Me.iUrNr)
-                Type.Utility.Deserialize(archivestream, Me.iIdL)
-                Type.Utility.Deserialize(archivestream, Me.iIdR)
-                Type.Utility.Deserialize(archivestream, Me.eMasse)
-                Type.Utility.Deserialize(archivestream, Me.sPanzer)
-                Type.Utility.Deserialize(archivestream, Me.iBedienGruppe)
-                Type.Utility.Deserialize(archivestream, Me.iBedienBereich)
-                Type.Utility.Deserialize(archivestream, Me.iLieferArtPanzer)
-                Type.Utility.Deserialize(archivestream, Me.sPanzerErw)
+                Utility.Deserialize(archivestream, Me.sKz)
+                Utility.Deserialize(archivestream, Me.iUrNr)
+                Utility.Deserialize(archivestream, Me.iIdL)
+                Utility.Deserialize(archivestream, Me.iIdR)
+                Utility.Deserialize(archivestream, Me.eMasse)
+                Utility.Deserialize(archivestream, Me.sPanzer)
+                Utility.Deserialize(archivestream, Me.iBedienGruppe)
+                Utility.Deserialize(archivestream, Me.iBedienBereich)
+                Utility.Deserialize(archivestream, Me.iLieferArtPanzer)
+                Utility.Deserialize(archivestream, Me.sPanzerErw)
             Finally
                 ' Runs whether the reads succeed or throw, so the stream is always closed.
                 archivestream.Flush()
@@ -203,7 +203,7 @@ Namespace Types
         ''' <summary>
         ''' sKz copies as a value and every other object field is cloned.
         ''' </summary>
-        Public Function Clone() As UMrolladenbereich Implements ComponentModel.ISimpleCloneable(Of UMrolladenbereich).Clone
+        Public Function Clone() As UMrolladenbereich Implements ISimpleCloneable(Of UMrolladenbereich).Clone
             Dim result As New UMrolladenbereich()
             result.sKz = Me.sKz
             result.iUrNr = Me.iUrNr.Clone
@@ -212,7 +212,7 @@ Namespace Types
             ' The eMasse setter copies into the existing array, so the result's own array, already
             ' initialized by its constructor, is passed as the target instead of assigning a new
             ' one.
-            Type.Utility.Clone(Me.eMasse, result.eMasse)
+            Utility.Clone(Me.eMasse, result.eMasse)
             result.sPanzer = Me.sPanzer.Clone
             result.iBedienGruppe = Me.iBedienGruppe.Clone
             result.iBedienBereich = Me.iBedienBereich.Clone
@@ -227,32 +227,32 @@ Namespace Types
         ''' </summary>
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Return 0 + _
-                Type.Utility.SizeOf(Me.sKz) + _
-                Type.Utility.SizeOf(Me.iUrNr) + _
-                Type.Utility.SizeOf(Me.iIdL) + _
-                Type.Utility.SizeOf(Me.iIdR) + _
-                Type.Utility.SizeOf(Me.eMasse) + _
-                Type.Utility.SizeOf(Me.sPanzer) + _
-                Type.Utility.SizeOf(Me.iBedienGruppe) + _
-                Type.Utility.SizeOf(Me.iBedienBereich) + _
-                Type.Utility.SizeOf(Me.iLieferArtPanzer) + _
-                Type.Utility.SizeOf(Me.sPanzerErw) + _
+                Utility.SizeOf(Me.sKz) + _
+                Utility.SizeOf(Me.iUrNr) + _
+                Utility.SizeOf(Me.iIdL) + _
+                Utility.SizeOf(Me.iIdR) + _
+                Utility.SizeOf(Me.eMasse) + _
+                Utility.SizeOf(Me.sPanzer) + _
+                Utility.SizeOf(Me.iBedienGruppe) + _
+                Utility.SizeOf(Me.iBedienBereich) + _
+                Utility.SizeOf(Me.iLieferArtPanzer) + _
+                Utility.SizeOf(Me.sPanzerErw) + _
                 0
         End Function
         Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim archivestream As New Framework.IO.ArchiveStream(Me.SizeOf)
             Dim result() As Byte = Nothing
             Try
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sKz))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iUrNr))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iIdL))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iIdR))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.eMasse))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sPanzer))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iBedienGruppe))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iBedienBereich))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.iLieferArtPanzer))
-                archivestream.WriteBytes(Type.Utility.Serialize(Me.sPanzerErw))
+                archivestream.WriteBytes(Utility.Serialize(Me.sKz))
+                archivestream.WriteBytes(Utility.Serialize(Me.iUrNr))
+                archivestream.WriteBytes(Utility.Serialize(Me.iIdL))
+                archivestream.WriteBytes(Utility.Serialize(Me.iIdR))
+                archivestream.WriteBytes(Utility.Serialize(Me.eMasse))
+                archivestream.WriteBytes(Utility.Serialize(Me.sPanzer))
+                archivestream.WriteBytes(Utility.Serialize(Me.iBedienGruppe))
+                archivestream.WriteBytes(Utility.Serialize(Me.iBedienBereich))
+                archivestream.WriteBytes(Utility.Serialize(Me.iLieferArtPanzer))
+                archivestream.WriteBytes(Utility.Serialize(Me.sPanzerErw))
                 ' Assigned inside Try, so a failed write leaves result unset and the exception
                 ' passes on after the stream is closed.
                 result = archivestream.ToArray()

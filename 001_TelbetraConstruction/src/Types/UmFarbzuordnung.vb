@@ -233,13 +233,13 @@ Namespace Types
             ' without the other assigns the wrong bytes to every later field.
             Dim objStream As New ArchiveStream(transformation)
             Try
-                Framework.IO.Utility.Deserialize(objStream, sSchluessel)
-                Framework.IO.Utility.Deserialize(objStream, sAusfText)
-                Framework.IO.Utility.Deserialize(objStream, sPalettenNr)
-                Framework.IO.Utility.Deserialize(objStream, sAusfGrp)
-                Framework.IO.Utility.Deserialize(objStream, sPalettenNrZusatzprof)
-                Framework.IO.Utility.Deserialize(objStream, sAusfTextZusatzprofil)
-                Framework.IO.Utility.Deserialize(objStream, sFrei)
+                Utility.Deserialize(objStream, sSchluessel)
+                Utility.Deserialize(objStream, sAusfText)
+                Utility.Deserialize(objStream, sPalettenNr)
+                Utility.Deserialize(objStream, sAusfGrp)
+                Utility.Deserialize(objStream, sPalettenNrZusatzprof)
+                Utility.Deserialize(objStream, sAusfTextZusatzprofil)
+                Utility.Deserialize(objStream, sFrei)
 
             Finally
                 ' The stream is closed even when a read fails. Fields read before the failure are
@@ -279,13 +279,13 @@ Namespace Types
             Dim ret As Integer = 0
             ' This must count the same fields as Serialize, because Serialize sizes its stream
             ' from this total.
-            ret += Framework.IO.Utility.SizeOf(sSchluessel)
-            ret += Framework.IO.Utility.SizeOf(sAusfText)
-            ret += Framework.IO.Utility.SizeOf(sPalettenNr)
-            ret += Framework.IO.Utility.SizeOf(sAusfGrp)
-            ret += Framework.IO.Utility.SizeOf(sPalettenNrZusatzprof)
-            ret += Framework.IO.Utility.SizeOf(sAusfTextZusatzprofil)
-            ret += Framework.IO.Utility.SizeOf(sFrei)
+            ret += Utility.SizeOf(sSchluessel)
+            ret += Utility.SizeOf(sAusfText)
+            ret += Utility.SizeOf(sPalettenNr)
+            ret += Utility.SizeOf(sAusfGrp)
+            ret += Utility.SizeOf(sPalettenNrZusatzprof)
+            ret += Utility.SizeOf(sAusfTextZusatzprofil)
+            ret += Utility.SizeOf(sFrei)
 
 
             Return ret
@@ -295,13 +295,13 @@ Namespace Types
             Dim Transformation As Byte() = Nothing
 
             Try
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sSchluessel))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sAusfText))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sPalettenNr))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sAusfGrp))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sPalettenNrZusatzprof))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sAusfTextZusatzprofil))
-                objStream.WriteBytes(Framework.IO.Utility.Serialize(sFrei))
+                objStream.WriteBytes(Utility.Serialize(sSchluessel))
+                objStream.WriteBytes(Utility.Serialize(sAusfText))
+                objStream.WriteBytes(Utility.Serialize(sPalettenNr))
+                objStream.WriteBytes(Utility.Serialize(sAusfGrp))
+                objStream.WriteBytes(Utility.Serialize(sPalettenNrZusatzprof))
+                objStream.WriteBytes(Utility.Serialize(sAusfTextZusatzprofil))
+                objStream.WriteBytes(Utility.Serialize(sFrei))
 
                 Transformation = objStream.ToArray()
             Finally

@@ -303,12 +303,12 @@ Namespace Types
 			End Get
 		End Property
 
-		Public ReadOnly Property Version As Integer Implements Telbetra.ITransformable.Version
+		Public ReadOnly Property Version As Integer Implements ITransformable.Version
 			Get
 				Return s_Version
 			End Get
 		End Property
-		Public Sub Deserialize(ByVal transformation() As Byte) Implements Telbetra.ITransformable.Deserialize
+		Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
 			' Reads from the start of the array, in the field order Serialize writes.
 			Dim stream As New Framework.IO.ArchiveStream(transformation)
 
@@ -348,7 +348,7 @@ Namespace Types
 		''' <summary>
 		''' Deep copy: nested objects are cloned, so changes to the copy never reach this record.
 		''' </summary>
-		Public Function Clone() As UMrahmenupdateX Implements Telbetra.ISimpleCloneable(Of Telbetra.Construction.Types.UMrahmenupdateX).Clone
+		Public Function Clone() As UMrahmenupdateX Implements ISimpleCloneable(Of Telbetra.Construction.Types.UMrahmenupdateX).Clone
 			Dim updateX As New UMrahmenupdateX
 			updateX.typ = typ
 			updateX.idnr1 = idnr1.Clone
@@ -378,7 +378,7 @@ Namespace Types
 
 			Return updateX
 		End Function
-		Public Function SizeOf() As Integer Implements Telbetra.ITransformable.SizeOf
+		Public Function SizeOf() As Integer Implements ITransformable.SizeOf
 			' The leading 0 only lets every field line end in "+". This must list exactly the
 			' fields Serialize writes, since Serialize sizes its stream from this value.
 			Return _
@@ -407,7 +407,7 @@ Namespace Types
 				Utility.SizeOf(DirectCast(tNF, ITransformable())) + _
 				Utility.SizeOf(DirectCast(sVarNF, ITransformable))
 		End Function
-		Public Function Serialize() As Byte() Implements Telbetra.ITransformable.Serialize
+		Public Function Serialize() As Byte() Implements ITransformable.Serialize
 			' The stream is created with capacity SizeOf, so a field added here but not to SizeOf
 			' makes the two disagree.
 			Dim stream As New Framework.IO.ArchiveStream(SizeOf)

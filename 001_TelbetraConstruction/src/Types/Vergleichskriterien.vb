@@ -45,7 +45,7 @@ Namespace Types
         ''' <summary>
         ''' Version of Vergleichskriterien
         ''' </summary>
-        Public ReadOnly Property Version As Integer Implements Framework.IO.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
                 Return s_Version
             End Get

@@ -125,7 +125,7 @@ Public NotInheritable Class berechnungbildgrenzen
     ''' </summary>
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
@@ -135,7 +135,7 @@ Public NotInheritable Class berechnungbildgrenzen
     ''' Fields are read in exactly the order Serialize writes them. The layout has no names or tags,
     ''' so changing one list without the other misreads every later field.
     ''' </summary>
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -175,7 +175,7 @@ Public NotInheritable Class berechnungbildgrenzen
     ''' This must sum the same fields as Serialize, because its result sizes the stream that
     ''' Serialize writes into.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.typ) _
                  + Utility.SizeOf(Me.kurs) _

@@ -51,13 +51,13 @@ Public NotInheritable Class bermodusINT
 #Region " ITransformable "
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
     End Property
 
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -79,7 +79,7 @@ Public NotInheritable Class bermodusINT
 #End Region
 
 #Region " SizeOf "
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.sPuffer)
     End Function

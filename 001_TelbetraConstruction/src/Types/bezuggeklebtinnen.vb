@@ -54,13 +54,13 @@ Public NotInheritable Class bezuggeklebtinnen
 #Region " ITransformable "
     Private Const s_Version As Integer = 1
 
-    Public ReadOnly Property Version As Integer Implements Telbetra.Framework.IO.ITransformable.Version
+    Public ReadOnly Property Version As Integer Implements ITransformable.Version
         Get
             Return s_Version
         End Get
     End Property
 
-    Public Sub Deserialize(transformation As Byte()) Implements Telbetra.Framework.IO.ITransformable.Deserialize
+    Public Sub Deserialize(transformation As Byte()) Implements ITransformable.Deserialize
         Dim oStream As New Telbetra.Framework.IO.ArchiveStream(transformation)
 
         Try
@@ -88,7 +88,7 @@ Public NotInheritable Class bezuggeklebtinnen
     ''' This must cover the same fields as Serialize, because the sum sizes the stream that
     ''' Serialize writes into.
     ''' </summary>
-    Public Function SizeOf() As Integer Implements Telbetra.Framework.IO.ITransformable.SizeOf
+    Public Function SizeOf() As Integer Implements ITransformable.SizeOf
         '--- determine size of serialized stream
         Return 0 + Utility.SizeOf(Me.geklebt) _
                  + Utility.SizeOf(Me.innen)

@@ -270,7 +270,7 @@ Namespace Types
 
 
         ' Klonfunktion
-        Public Function Clone() As btrsandwich Implements Framework.ISimpleCloneable(Of btrsandwich).Clone
+        Public Function Clone() As btrsandwich Implements ISimpleCloneable(Of btrsandwich).Clone
             Clone = New btrsandwich()
 
             ' Felder

@@ -245,7 +245,7 @@ Namespace Types
 
 
         ' Klonfunktion
-        Public Function Clone() As btrsandwichCache Implements Framework.ISimpleCloneable(Of btrsandwichCache).Clone
+        Public Function Clone() As btrsandwichCache Implements ISimpleCloneable(Of btrsandwichCache).Clone
             ' The constructor runs first, so the clone already has its own 11-slot arrays and two
             ' print lines to copy into.
             Clone = New btrsandwichCache()

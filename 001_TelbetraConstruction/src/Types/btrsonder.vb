@@ -277,7 +277,7 @@ Namespace Types
 
 
         ' Klonfunktion
-        Public Function Clone() As btrsonder Implements Framework.ISimpleCloneable(Of btrsonder).Clone
+        Public Function Clone() As btrsonder Implements ISimpleCloneable(Of btrsonder).Clone
             Clone = New btrsonder()
 
             ' Felder

@@ -5,7 +5,7 @@ Namespace Types
 ''' live storage for the whole life of the instance.
 ''' </summary>
 Public NotInheritable Class Tgllseite
-    Implements Telbetra.Framework.ISimpleCloneable(Of Tgllseite)
+    Implements ISimpleCloneable(Of Tgllseite)
 
     Public Property sKz As Char
     Public Property sJz As Char
@@ -404,7 +404,7 @@ Public NotInheritable Class Tgllseite
     ''' writes into arrays the clone owns, and no array is shared with this instance. A property
     ''' added to the class also needs a line here, or the clone keeps the value set by New.
     ''' </summary>
-    Public Function Clone() As Tgllseite Implements Telbetra.Framework.ISimpleCloneable(Of Tgllseite).Clone
+    Public Function Clone() As Tgllseite Implements ISimpleCloneable(Of Tgllseite).Clone
         Dim result As Tgllseite = New Tgllseite
 
         result.sKz = Me.sKz
@@ -449,7 +449,7 @@ End Class
 ''' member-wise copy in Clone is a complete copy.
 ''' </summary>
 Public NotInheritable Class Tgllseiteupd
-    Implements Telbetra.Framework.ISimpleCloneable(Of Tgllseiteupd)
+    Implements ISimpleCloneable(Of Tgllseiteupd)
 
     Public Property sEbene As Char
     Public Property sRang As Char
@@ -467,7 +467,7 @@ Public NotInheritable Class Tgllseiteupd
     ''' Each property needs its own line here. Any property left out comes back at its type default
     ''' in the clone: Chr(0), False or 0.
     ''' </summary>
-    Public Function Clone() As Tgllseiteupd Implements Telbetra.Framework.ISimpleCloneable(Of Tgllseiteupd).Clone
+    Public Function Clone() As Tgllseiteupd Implements ISimpleCloneable(Of Tgllseiteupd).Clone
         Dim result As Tgllseiteupd = New Tgllseiteupd
 
         result.sEbene = Me.sEbene
@@ -488,7 +488,7 @@ End Class
 ''' them one by one.
 ''' </summary>
 Public NotInheritable Class TGSzaehler
-    Implements Telbetra.Framework.ISimpleCloneable(Of TGSzaehler)
+    Implements ISimpleCloneable(Of TGSzaehler)
 
     Public Property iStd As Short
     Public Property iSo As Short
@@ -498,7 +498,7 @@ Public NotInheritable Class TGSzaehler
     Public Sub New()
     End Sub
 
-    Public Function Clone() As TGSzaehler Implements Telbetra.Framework.ISimpleCloneable(Of TGSzaehler).Clone
+    Public Function Clone() As TGSzaehler Implements ISimpleCloneable(Of TGSzaehler).Clone
         Dim result As TGSzaehler = New TGSzaehler
 
         result.iStd = Me.iStd
@@ -515,7 +515,7 @@ End Class
 ''' start at 0 because New sets nothing.
 ''' </summary>
 Public NotInheritable Class Tgzaehler
-    Implements Telbetra.Framework.ISimpleCloneable(Of Tgzaehler)
+    Implements ISimpleCloneable(Of Tgzaehler)
 
     Public Property iAnzFS As Short
     Public Property iVarUpd As Short
@@ -596,7 +596,7 @@ Public NotInheritable Class Tgzaehler
     ''' Seventy properties, each copied by its own line. A property added to the class without a
     ''' matching line here comes back as 0 in the clone, and nothing reports the omission.
     ''' </summary>
-    Public Function Clone() As Tgzaehler Implements Telbetra.Framework.ISimpleCloneable(Of Tgzaehler).Clone
+    Public Function Clone() As Tgzaehler Implements ISimpleCloneable(Of Tgzaehler).Clone
         Dim result As Tgzaehler = New Tgzaehler
 
         result.iAnzFS = Me.iAnzFS

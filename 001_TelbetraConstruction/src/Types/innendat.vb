@@ -70,7 +70,7 @@ Namespace Types
 
         Private Const s_Version As Integer = 1
 
-        Public ReadOnly Property Version() As Integer Implements Framework.IO.ITransformable.Version
+        Public ReadOnly Property Version() As Integer Implements ITransformable.Version
             Get
                 Return s_Version
             End Get
@@ -78,7 +78,7 @@ Namespace Types
         ''' <summary>
         ''' Reads in the order Serialize writes: pnr, kz, ecke. No length check is made.
         ''' </summary>
-        Public Sub Deserialize(ByVal transformation() As Byte) Implements Framework.IO.ITransformable.Deserialize
+        Public Sub Deserialize(ByVal transformation() As Byte) Implements ITransformable.Deserialize
             Dim Stream As New ArchiveStream(transformation)
             Try
                 Utility.Deserialize(Stream, pnr)
@@ -97,14 +97,14 @@ Namespace Types
             Array.Copy(Me.ecke, copy.ecke, Me.ecke.Length)
             Return copy
         End Function
-        Public Function SizeOf() As Integer Implements Framework.IO.ITransformable.SizeOf
+        Public Function SizeOf() As Integer Implements ITransformable.SizeOf
             Dim length As Integer = 0
             length += Utility.SizeOf(pnr)
             length += Utility.SizeOf(kz)
             length += Utility.SizeOf(ecke)
             Return length
         End Function
-        Public Function Serialize() As Byte() Implements Framework.IO.ITransformable.Serialize
+        Public Function Serialize() As Byte() Implements ITransformable.Serialize
             Dim Stream As New ArchiveStream(SizeOf)
             Dim result() As Byte = Nothing
             Try

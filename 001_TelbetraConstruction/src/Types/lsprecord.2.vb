@@ -62,7 +62,6 @@ Namespace Types
         ''' replacement, so without New here the setter would fail with a NullReferenceException
         ''' before any value is set. The same holds for every FixedString field that has a property.
         ''' </summary>
-        Private m_atnr As New FixedString(8)
 
         Public Property atnrind as short 
             Get
@@ -97,7 +96,6 @@ Namespace Types
                 m_pos = New FixedString(m_pos.Length, value)
             End Set
         End Property
-        Private m_pos As New FixedString(8)
 
         Public Property posind as short 
             Get
@@ -137,7 +135,6 @@ Namespace Types
                 m_profilgr = New FixedString(m_profilgr.Length, value)
             End Set
         End Property
-        Private m_profilgr As New FixedString(20)
 
         Public Property ausf As FixedString
             Get
@@ -150,7 +147,6 @@ Namespace Types
                 m_ausf = New FixedString(m_ausf.Length, value)
             End Set
         End Property
-        Private m_ausf As New FixedString(4)
 
         Public Property sAusfTextIA As FixedStringCollection
             Get
@@ -171,7 +167,6 @@ Namespace Types
         ''' These are the dimensions the record starts with. They stay in place only until the
         ''' setter is given another collection.
         ''' </summary>
-        Private m_sAusfTextIA As New FixedStringCollection(1, 25)
 
         Public Property sTrennKz As FixedString
             Get
@@ -184,7 +179,6 @@ Namespace Types
                 m_sTrennKz = New FixedString(m_sTrennKz.Length, value)
             End Set
         End Property
-        Private m_sTrennKz As New FixedString(15)
 
         Public Property iRGBinnen as Int16() 
             Get
@@ -205,7 +199,6 @@ Namespace Types
                 Array.Copy(value, m_iRGBinnen, value.Length)
             End Set
         End Property
-        Private m_iRGBinnen(2) as Int16
 
         Public Property iRGBaussen as Int16() 
             Get
@@ -220,7 +213,6 @@ Namespace Types
                 Array.Copy(value, m_iRGBaussen, value.Length)
             End Set
         End Property
-        Private m_iRGBaussen(2) as Int16
 
         Public Property stck as single 
             Get
@@ -282,7 +274,6 @@ Namespace Types
                 m_prnr = New FixedString(m_prnr.Length, value)
             End Set
         End Property
-        Private m_prnr As New FixedString(20)
 
         Public Property sProfilNr As FixedString
             Get
@@ -295,7 +286,6 @@ Namespace Types
                 m_sProfilNr = New FixedString(m_sProfilNr.Length, value)
             End Set
         End Property
-        Private m_sProfilNr As New FixedString(20)
 
         Public Property iVariantenNr as int32 
             Get
@@ -321,7 +311,6 @@ Namespace Types
         ''' This is the longest FixedString with a property apart from the two 100-character and
         ''' 65-character fields. Text is held at 60 characters whatever the setter is given.
         ''' </summary>
-        Private m_bez As New FixedString(60)
 
         Public Property quernr As FixedString
             Get
@@ -334,7 +323,6 @@ Namespace Types
                 m_quernr = New FixedString(m_quernr.Length, value)
             End Set
         End Property
-        Private m_quernr As New FixedString(20)
 
         Public Property typ as short 
             Get
@@ -419,7 +407,6 @@ Namespace Types
                 m_verb = value
             End Set
         End Property
-        Private m_verb As New FixedStringCollection(1, 11)
 
         Public Property verbart As FixedStringCollection
             Get
@@ -432,7 +419,6 @@ Namespace Types
                 m_verbart = value
             End Set
         End Property
-        Private m_verbart As New FixedStringCollection(1, 1)
 
         Public Property verbform As FixedStringCollection
             Get
@@ -445,7 +431,6 @@ Namespace Types
                 m_verbform = value
             End Set
         End Property
-        Private m_verbform As New FixedStringCollection(1, 3)
 
         Public Property laenge as Single() 
             Get
@@ -751,7 +736,6 @@ Namespace Types
         ''' <summary>
         ''' This is the largest fixed text length among the properties, 100 characters.
         ''' </summary>
-        Private m_sBestellkodeAllg As New FixedString(100)
 
         Public Property sBestellkodeAusf As FixedString
             Get
@@ -764,7 +748,6 @@ Namespace Types
                 m_sBestellkodeAusf = New FixedString(m_sBestellkodeAusf.Length, value)
             End Set
         End Property
-        Private m_sBestellkodeAusf As New FixedString(50)
 
         Public Property sBestellkodeProf As FixedString
             Get
@@ -777,7 +760,6 @@ Namespace Types
                 m_sBestellkodeProf = New FixedString(m_sBestellkodeProf.Length, value)
             End Set
         End Property
-        Private m_sBestellkodeProf As New FixedString(50)
 
         Public Property sBestellkodeBeschichter As FixedStringCollection
             Get
@@ -790,7 +772,6 @@ Namespace Types
                 m_sBestellkodeBeschichter = value
             End Set
         End Property
-        Private m_sBestellkodeBeschichter As New FixedStringCollection(1, 20)
 
         Public Property ptrSKO as int32 
             Get
@@ -884,7 +865,6 @@ Namespace Types
                 m_einh = New FixedString(m_einh.Length, value)
             End Set
         End Property
-        Private m_einh As New FixedString(20)
 
         Public Property einhnr as char 
             Get
@@ -906,7 +886,6 @@ Namespace Types
                 m_bem = New FixedString(m_bem.Length, value)
             End Set
         End Property
-        Private m_bem As New FixedString(20)
 
         Public Property element as short 
             Get
@@ -964,7 +943,6 @@ Namespace Types
                 m_glsdicht = New FixedString(m_glsdicht.Length, value)
             End Set
         End Property
-        Private m_glsdicht As New FixedString(20)
 
         Public Property sLageLO as char 
             Get
@@ -1052,7 +1030,6 @@ Namespace Types
                 m_sArtNrIntern = New FixedString(m_sArtNrIntern.Length, value)
             End Set
         End Property
-        Private m_sArtNrIntern As New FixedString(20)
 
         Public Property sHolzartbez As FixedString
             Get
@@ -1065,7 +1042,6 @@ Namespace Types
                 m_sHolzartbez = New FixedString(m_sHolzartbez.Length, value)
             End Set
         End Property
-        Private m_sHolzartbez As New FixedString(50)
 
         Public Property lPtrProfTeil as int32 
             Get
@@ -1090,7 +1066,6 @@ Namespace Types
         ''' <summary>
         ''' Its length of 65 is the same as m_oberfl and m_sAusftextorg below.
         ''' </summary>
-        Private m_sAusfAnstrGrd As New FixedString(65)
 
         Public Property sAusfAnstrGrdIA As FixedStringCollection
             Get
@@ -1103,7 +1078,6 @@ Namespace Types
                 m_sAusfAnstrGrdIA = value
             End Set
         End Property
-        Private m_sAusfAnstrGrdIA As New FixedStringCollection(1, 25)
 
         Public Property iLieferArt as short 
             Get
@@ -1134,7 +1108,6 @@ Namespace Types
                 m_sRaltonIA = value
             End Set
         End Property
-        Private m_sRaltonIA As New FixedStringCollection(1, 15)
 
         Public Property sVentNr As FixedString
             Get
@@ -1147,7 +1120,6 @@ Namespace Types
                 m_sVentNr = New FixedString(m_sVentNr.Length, value)
             End Set
         End Property
-        Private m_sVentNr As New FixedString(4)
 
         Public Property sVentSkz As FixedString
             Get
@@ -1160,7 +1132,6 @@ Namespace Types
                 m_sVentSkz = New FixedString(m_sVentSkz.Length, value)
             End Set
         End Property
-        Private m_sVentSkz As New FixedString(8)
 
         Public Property eVentBreite as single 
             Get
@@ -1190,89 +1161,14 @@ Namespace Types
         End Property
 
 
-        Private m_sPrfSystem As New FixedString(20)
-        Private m_sPrfSystemVariante As New FixedString(20)
-        Private m_sPrfPreisgruppe As New FixedString(20)
-        Private m_sPrfPreisgruppeOberfl As New FixedString(20)
         ''' <summary>
         ''' This collection has no property in this block, so its 1, 20 dimensions are changed only
         ''' by code that writes the field directly.
         ''' </summary>
-        Private m_sPrfPreisgruppeBeschichter As New FixedStringCollection(1, 20)
-        Private m_sPrfVstvar As New FixedString(11)
-        Private m_sPrfNutfalzvar As New FixedString(11)
-        Private m_sPrfHolzart As New FixedString(3)
-        Private m_sQusAP As New FixedString(25)
-        Private m_sQusEP As New FixedString(25)
-        Private m_sQusMP As New FixedString(25)
-        Private m_sHersteller As New FixedString(20)
-        Private m_sFrei1 As New FixedString(73)
-        Private m_skznr As New FixedStringCollection(3, 8)
-        Private m_gfalz As New FixedStringCollection(3, 11)
-        Private m_afalz As New FixedStringCollection(3, 11)
-        Private m_falz As New FixedStringCollection(1, 20)
-        Private m_anstrichnr As New FixedString(20)
-        Private m_oberfl As New FixedString(65)
-        Private m_sAusftextorg As New FixedString(65)
-        Private m_anlagelu As New FixedString(3)
-        Private m_anlagero As New FixedString(3)
-        Private m_KantelNr As New FixedString(20)
-        Private m_Holzausf As New FixedString(20)
-        Private m_sFalzwechsel As New FixedStringCollection(1, 1)
-        Private m_sKantForm As New FixedStringCollection(1, 3)
-        Private m_sSkizzeBereich As New FixedString(2)
-        Private m_sHornSkz As New FixedString(8)
-        Private m_sHornSkzUO As New FixedStringCollection(1, 8)
-        Private m_sKantelAufbau As New FixedString(20)
-        Private m_sKantelLieferant As New FixedString(20)
-        Private m_iTeileVerbinden(1) as Int16
-        Private m_sFrei2 As New FixedString(90)
-        Private m_nrerg As New FixedString(50)
-        Private m_ancode As New FixedStringCollection(1, 10)
-        Private m_abcode As New FixedStringCollection(1, 10)
-        Private m_entwabstand As New FixedString(2)
-        Private m_bemEntw As New FixedString(100)
-        Private m_duebeln As New FixedString(2)
-        Private m_bemDueb As New FixedString(100)
-        Private m_sAusfnrorg As New FixedString(4)
-        Private m_sAusftextorgIA As New FixedStringCollection(1, 25)
-        Private m_sTrennKzorg As New FixedString(15)
-        Private m_sDichtvar As New FixedString(4)
-        Private m_sKennung As New FixedString(3)
-        Private m_sAusfInnenText As New FixedString(25)
-        Private m_sAusfInnenAttr As New FixedString(25)
-        Private m_sAusfAussenText As New FixedString(25)
-        Private m_sAusfAussenAttr As New FixedString(25)
-        Private m_sGrdKoerperText As New FixedString(25)
-        Private m_sGrdKoerperAttr As New FixedString(25)
-        Private m_sGlsDichtAusfText As New FixedString(20)
-        Private m_sRabattGrp As New FixedString(20)
-        Private m_sRabattGrpOberfl As New FixedString(20)
-        Private m_sBeschichter As New FixedStringCollection(1, 20)
-        Private m_sAusfVariante As New FixedStringCollection(1, 20)
-        Private m_sVerbinderKz As New FixedString(20)
-        Private m_iBeschichterAusfPaletteEloxal(1) as Int16
-        Private m_sFrei3 As New FixedString(85)
-        Private m_sFalzTiefeWechsel As New FixedStringCollection(1, 1)
-        Private m_bRollDatenDa(1) as Int16
-        Private m_lPtrLSProllfuehr(1) as Int32
-        Private m_sFrei4 As New FixedString(100)
-        Private m_prgrnr As New FixedStringCollection(3, 3)
-        Private m_prgtyp As New FixedString(3)
-        Private m_weiterb As New FixedString(3)
         ''' <summary>
         ''' The text length of each entry is the last argument, 11 here. The two Dimension arguments
         ''' set the shape.
         ''' </summary>
-        Private m_sZusVerb As New FixedStringArray2D(New Dimension(2 - 1), New Dimension(2), 11)
-        Private m_sZusAfalz As New FixedStringArray2D(New Dimension(2 - 1), New Dimension(2), 11)
-        Private m_sZusSkznr As New FixedStringArray2D(New Dimension(2 - 1), New Dimension(2), 8)
-        Private m_sZusPrgnr As New FixedStringArray2D(New Dimension(2 - 1), New Dimension(2), 3)
-        Private m_lPtrLSPnutfalz(3) as Int32
-        Private m_sKoppsys As New FixedString(20)
-        Private m_sFrei5 As New FixedString(91)
-        Private m_sPrsKantelNr As New FixedStringCollection(15, 11)
-        Private m_sPrsHolzausf As New FixedStringCollection(15, 7)
 
 #End Region
 

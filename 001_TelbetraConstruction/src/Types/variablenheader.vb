@@ -50,7 +50,7 @@ Namespace Types
         ''' <summary>
         ''' Version of variablenheader
         ''' </summary>
-        Public ReadOnly Property Version As Integer Implements Framework.IO.ITransformable.Version
+        Public ReadOnly Property Version As Integer Implements ITransformable.Version
             Get
                 Return s_Version
             End Get
