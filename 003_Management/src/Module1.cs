@@ -7,10 +7,8 @@ using Telbetra.Framework.Data.Management;
 
 sealed unsafe class Module1
 {
-	[DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true)]
-	[MethodImpl(MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal static extern char* GetStringBuffer(dl* p0);
+	internal static char* GetStringBuffer(dl* p0) => p0->Buffer;
 
 	[SecuritySafeCritical]
 	internal static DatabaseServerLogin GetManagedServerLogin(void* root)

@@ -13,7 +13,7 @@ namespace Telbetra.Framework.Data.Management
     {
         DataOnly,
         DataAndIndexes,
-        IndexOnly
+        PhysicalOnly
     }
 
     public class DatabaseValidation : Database
@@ -72,9 +72,9 @@ namespace Telbetra.Framework.Data.Management
                     {
                         // With RepairStructure.None the check only reports. The database is never
                         // modified. AllErrorMessages reports every error, while
-                        // NoInformationalMessages drops the informational lines.
+                        // NoInformationMessages drops the informational lines.
                         result = databaseValidationParams.CheckTablesDataOnly(
-                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
                             RepairStructure.None);
 
                         break;
@@ -85,17 +85,17 @@ namespace Telbetra.Framework.Data.Management
                         // read-only check of both table data and indexes.
                         result = databaseValidationParams.CheckTables(
                             RepairType.None,
-                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
                             RepairStructure.None);
 
                         break;
                     }
-                case DatabaseValidationMode.IndexOnly:
+                case DatabaseValidationMode.PhysicalOnly:
                     {
                         result = databaseValidationParams.CheckTables(
                             RepairType.None,
-                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationalMessages,
-                            RepairStructure.None);
+                            RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
+                            RepairStructure.PhysicalOnly);
 
                         break;
                     }
