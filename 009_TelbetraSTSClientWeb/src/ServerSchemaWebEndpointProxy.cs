@@ -11,11 +11,11 @@ namespace Telbetra.STS.Client.Web
     public class ServerSchemaWebEndpointProxy : System.ServiceModel.ClientBase<Shared.Web.IServerSchemaWebEndpoint>, Shared.Web.IServerSchemaWebEndpoint
     {
         /// <summary>
-        /// The public constructor always uses a default BasicHttpBinding. Changing the binding
-        /// means changing this constructor chain.
+        /// The public constructor always uses a BasicHttpBinding whose message size limit holds a
+        /// long release list. Changing the binding means changing this constructor chain.
         /// </summary>
         public ServerSchemaWebEndpointProxy(string remoteAddress)
-            : this(remoteAddress, new System.ServiceModel.BasicHttpBinding())
+            : this(remoteAddress, new System.ServiceModel.BasicHttpBinding() { MaxReceivedMessageSize = 16 * 1024 * 1024, MaxBufferSize = 16 * 1024 * 1024 })
         {
         }
 
