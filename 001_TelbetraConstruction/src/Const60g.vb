@@ -3,6 +3,15 @@
 ''' so a change here only takes effect after those assemblies are rebuilt.
 ''' </summary>
 Public Module Const60g
+    ' Bitwerte 0 bis 7 eines Kennzeichenbytes.
+    Public Const BIT0 As Integer = 1
+    Public Const BIT1 As Integer = 2
+    Public Const BIT2 As Integer = 4
+    Public Const BIT3 As Integer = 8
+    Public Const BIT4 As Integer = 16
+    Public Const BIT5 As Integer = 32
+    Public Const BIT6 As Integer = 64
+    Public Const BIT7 As Integer = 128
     Public Const kiCharLg As Integer = 2
     Public Const ksDateiSuffix As String = "_U"
     Public Const kiSkizzensatzKopfLg As Short = 144

@@ -14,7 +14,7 @@ Public Module Dec60g
     ''' </summary>
     Private m_Lock As New Object
 
-    Public Function BTRCALL(ByVal operationCode As Short, ByVal positionBlock As Byte(),
+    Public Function BTRCALL(ByVal operationCode As Integer, ByVal positionBlock As Byte(),
                              ByVal dataBuffer As Byte(),
                              ByRef dataLength As Integer,
                              ByVal keyBuffer As Byte(),
@@ -22,7 +22,7 @@ Public Module Dec60g
                              ByVal keyNumber As Short) As Short
 
         ' CByte throws OverflowException if the key length or key number is outside 0 to 255.
-        Return BTRCALL(operationCode, positionBlock, dataBuffer, dataLength, keyBuffer, CByte(keyLength), CByte(keyNumber))
+        Return BTRCALL(CShort(operationCode), positionBlock, dataBuffer, dataLength, keyBuffer, CByte(keyLength), CByte(keyNumber))
 
     End Function
 

@@ -1,6 +1,8 @@
 Imports Telbetra.Construction.Types
 
 Partial Public Module erf706
+    ' Dateinummer der Füllungs-/Glasdatei (CSoffen, CSblk 11).
+    Private Const outfll As Short = 11
 
 #Region "Deklarationen"
     Const klModul As Short = 6186

@@ -7,6 +7,22 @@ Module Erfz28
     Private Const klModul As Int16 = 6218 ' Nr. für Fehlerbehandlung
     Private Const klModulID As Int32 = 6218000 ' inkl. der ersten drei Stellen der Versionsnr.
 
+    ' Fehlerarten (Zeichencode von xtFehler().sKz), wie Fehlerart.
+    Private Const Fehlerart_Analyse As Int32 = Fehlerart.Analyse
+    Private Const Fehlerart_Direktmeldung As Int32 = Fehlerart.Direktmeldung
+    Private Const Fehlerart_Datei As Int32 = Fehlerart.Datei
+    Private Const Fehlerart_ErfassungErrorVorhanden As Int32 = 16
+    Private Const Fehlerart_ErfassungHinweisbehandelt As Int32 = Fehlerart.Hinweis
+    ' Stufe, auf die ALLG_FEHL_gesetzt die Id umrechnet.
+    Private Const Stufe_PLV As Int32 = 1
+    Private Const Stufe_Feld As Int32 = 2
+    Private Const Stufe_Glas As Int32 = 3
+    ' xiProgramm: 1 Erfassen, 2 Auswerten, 3 Prüflauf der Waage.
+    Private Const Programm_Erfassung As Int16 = 1
+    Private Const Programm_Waage As Int16 = 3
+    Private Const Aus As Int16 = 0
+    Private Const gcbOn As Integer = -1
+
     Public Sub ALLG_FEHL_aufnehmen(ByVal piFehlerart As Int32, ByVal piKlassNr As Int32, ByVal piIdNr As Int32, ByVal psSuchbegriff As String, ByVal piFehlerNr As Int32, Optional ByVal pbNichtLoeschen As Boolean = False)
         Dim lError As Int32 = csFehlerzeile
         ' Each routine sets csFehlerzeile to its own module id plus an offset and restores the

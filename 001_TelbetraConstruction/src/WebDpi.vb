@@ -8,7 +8,7 @@ Public Module WebDpi
     Const klModul As Short = 6363
     Const klModulID = klModul * 1000
 
-    Dim WithEvents WS As New DpiConfiguratorServiceEndpointClient
+    Dim WithEvents WS As New SolrelioConfiguratorServiceEndpointClient
 
 #Region "Internal DPI-Funktionen"
 

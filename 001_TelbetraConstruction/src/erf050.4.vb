@@ -454,7 +454,7 @@ Public Module erf050
 		csFehlerzeile = csErrLine
 	End Function
 	
-	Function PRDK_DickeAnKopp(ByRef psVerb As String, ByRef psProf As String, ByRef piIdx As Short, ByRef piLage As Short, ByRef BS0prs() As Tprs, ByRef BS0kz As Tpkzaehler, ByRef BS0koppueb() As Tkopplungueberblick, ByRef BS0koppteil() As Tkopplungteil, ByRef BS0koppkoord() As Tkopplungkoordinaten, ByRef BS0koppkopie() As Tkopplungkopie) As Single
+	Function PRDK_DickeAnKopp(ByRef psVerb As String, ByRef psProf As String, ByRef piIdx As Short, ByRef piLage As Short, ByRef BS0prs() As Tprs, ByRef BS0kz As Tkpzaehler, ByRef BS0koppueb() As Tkopplungueberblick, ByRef BS0koppteil() As Tkopplungteil, ByRef BS0koppkoord() As Tkopplungkoordinaten, ByRef BS0koppkopie() As Tkopplungkopie) As Single
 		Dim ip As Short
 		Dim ipr As Short
 		Dim ip4 As Short

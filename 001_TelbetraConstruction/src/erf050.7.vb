@@ -8,6 +8,37 @@ Imports STATIC_KASI
 
 Partial Public Module erf050
 
+    ' Kennungen der Plausibilitätsprüfungen dieses Teils.
+    Private Const csMethode_No As Integer = 6015000
+    ' xiProgramm im Auftrag (Auswertung) und Fehlerart der Strukturprüfung.
+    Private Const KNN_ANWPROGWERT_AUFTRAG As Short = 2
+    Private Const KNN_ANWPROGWERT_PLSTRUK As Integer = 32
+    ' Fehlerart und Bedingung (Klassenbereich) der Prüfungen.
+    Private Const KNN_FEHLERKLASSE_Pruefungen As Integer = Fehlerart.Analyse
+    Private Const KNN_FEHLERART_Nummer As Integer = 1
+    ' Untergruppen der Fehlerklassen (ALLG_FEHL_KlassNr).
+    Private Const KNN_ZUS_FEHLERKLASSE_BOCK_PF As Short = 1
+    Private Const KNN_ZUS_FEHLERKLASSE_PFTYP_BGRP As Short = 2
+    Private Const KNN_ZUL_FEHLERCODE_STDK As Short = 3
+    Private Const FS_PLS_FEHLERCODE_EINZELTYP As Short = 4
+    ' Fehlernummern.
+    Private Const KNN_FEHLERKLASSE_BOCKS_EINSTAND_ZU_FALZSCHNITT As Integer = 5105
+    Private Const KNN_FEHLERKLASSE_BGRP_INNEN_PFTYP As Integer = 5106
+    Private Const FS_ZULBES_SPR_FEHLERCODE_STDK As Integer = 5107
+    Private Const FS_PLS_FEHLERMELDUNG_EINZELTYP As Integer = 5108
+    ' Was/Wo der Zulässigkeitstabelle (SSKzul().yWas/yWo).
+    Private Const KNN_ZULTAB_PROFIL As Byte = 1
+    Private Const KNN_ZULTAB_SPRKOPP As Byte = 7
+    Private Const KNN_ZULTAB_ANSCH_ANLF As Byte = 6
+    ' Bits der Kennzeichen (kz) von Profil, Zwischenblendrahmen, Urfeldseite und Aufdopplung.
+    Private Const KNN_PROFIL_KZ_pos1_KLOTZ As Integer = 2
+    Private Const UD_Einstand_zu_Falzschnitt As Integer = 16
+    Private Const UD_Decklage_Rollo As Integer = 32
+    Private Const UD_variable_Deckl_padd As Integer = 64
+    ' Zulässigkeitsprüfungen von STDK_ZulOk.
+    Private Const SMZUL_FlgSysInSprfeld As Short = 102
+    Private Const SMZUL_AndereProfilkombi As Short = 103
+
 
     Public Sub PLSB_FertigbreiteMinMax_HoleFalzHoehen(ByVal pbNehmeKasten As Boolean, ByVal piKastenPtrAussenprofil As Short, ByVal piIdx As Short, ByRef piAnz As Short, ByRef peFalz() As Single)
         Const csMethode As String = "PLSB_FertigbreiteMinMax_HoleFalzHoehen"

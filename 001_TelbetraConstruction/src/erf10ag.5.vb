@@ -8,6 +8,8 @@ Imports Telbetra.Construction.Services.Outgoing
 Imports Telbetra.Framework
 
 Partial Public Module erf10ag
+    ' Anzahl der Uf-Wert-Meldungstexte (gsUfWertFehlerTexte).
+    Private Const MAXTEXTE As Short = 17
 	
 	Public Sub STDH_DatumZeit()
 		

@@ -67,7 +67,7 @@ Public Module erf181
     piFehler = 0
     iAnzsort = piAnzFuehr
 
-    For i = iHAM1 To iAnzsort
+    For i = kiHAM1 To iAnzsort
 
       ' Bereichsgrenzen bestimmen
       If ptDatenFuehr(i).tFuehrStd.bDoppelteFuehrung Then
@@ -88,7 +88,7 @@ Public Module erf181
         End If
 
         'Bestimmung der Bereichsgrenzen für Führung eines Bereichs
-        For iIndz = iHAM1 To BSrollz(iHAM1).iAnzBer
+        For iIndz = kiHAM1 To BSrollz(kiHAM1).iAnzBer
 
           ' Only areas not flagged "F" that share this rail's left/right id count. The last such
           ' area in index order with a higher doubling top wins iBereichO; it is not compared
@@ -140,7 +140,7 @@ Public Module erf181
     Next i
 
     ' oberen und unteren Anschluss des Bereichs bestimmen
-    For i = iHAM1 To piAnzFuehr
+    For i = kiHAM1 To piAnzFuehr
 
       ptDatenFuehr(i).iBereichOben = iBereichO(i)
 
@@ -191,10 +191,10 @@ Public Module erf181
       ' height. For example, ey 2000, visible 180 and height 200 give 1980.
       ptDatenFuehr(i).eOben(4) = ptDatenFuehr(i).eOben(1)
 
-      If BSrollallg(iHAM1).iPtrKasten > 0 Then
+      If BSrollallg(kiHAM1).iPtrKasten > 0 Then
 
         eAnsO = MBRO_sichtbareKastenhoehe(0)
-        ptDatenFuehr(i).eOben(4) = ptDatenFuehr(i).eOben(4) + eAnsO - SRSkasten(BSrollallg(iHAM1).iPtrKasten).eHoehe
+        ptDatenFuehr(i).eOben(4) = ptDatenFuehr(i).eOben(4) + eAnsO - SRSkasten(BSrollallg(kiHAM1).iPtrKasten).eHoehe
 
       End If
 
@@ -216,11 +216,11 @@ Public Module erf181
       ReDim tEcke(1)
 
       ' Anschluss unten bestimmen
-      AWRO_Rolladenbereich_AnschlussOU((i = iHAM1), iIndu, iBereichU(i), iHAM1, tEcke, BS0z, BS0zwbld, BS0aufdf, BS0aufd, BS0bld, piAnzAufd, piKastenNr, _
+      AWRO_Rolladenbereich_AnschlussOU((i = kiHAM1), iIndu, iBereichU(i), kiHAM1, tEcke, BS0z, BS0zwbld, BS0aufdf, BS0aufd, BS0bld, piAnzAufd, piKastenNr, _
                                        BSrollansU(iIndxU).eSchnittwink)
 
       ' Anschluss oben bestimmen
-      AWRO_Rolladenbereich_AnschlussOU((i = iHAM1), iIndz, iBereichO(i), iHAM2, tEcke, BS0z, BS0zwbld, BS0aufdf, BS0aufd, BS0bld, piAnzAufd, piKastenNr, 0)
+      AWRO_Rolladenbereich_AnschlussOU((i = kiHAM1), iIndz, iBereichO(i), kiHAM2, tEcke, BS0z, BS0zwbld, BS0aufdf, BS0aufd, BS0bld, piAnzAufd, piKastenNr, 0)
 
       ptDatenFuehr(i).tEckVb(0) = tEcke(0)
       ptDatenFuehr(i).tEckVb(1) = tEcke(1)
@@ -294,7 +294,7 @@ Public Module erf181
 
       If BS0zwbld(BSrollber(piBereichNr).iIdU).anzaufd = 0 Then
 
-        For i = iHAM1 To BS0z.bld
+        For i = kiHAM1 To BS0z.bld
 
           If BS0bld(i).fz <> "F" AndAlso BS0bld(i).snr = isnr Then
 
@@ -310,7 +310,7 @@ Public Module erf181
                 iAnzNF = SSHnfvar(j).iAnzNF
 
                 ' Holen der NF Liste
-                For iAnzsort = iHAM1 To iAnzNF
+                For iAnzsort = kiHAM1 To iAnzNF
                   ntyp(iAnzsort) = SSHnfvar(j).tNutFalz(iAnzsort).Clone
                 Next iAnzsort
               Else
@@ -318,7 +318,7 @@ Public Module erf181
                 iAnzNF = BSfbank(BS0bld(i).fbptr).iAnzNF
 
                 ' Holen der NF Liste
-                For iAnzsort = iHAM1 To iAnzNF
+                For iAnzsort = kiHAM1 To iAnzNF
                   ntyp(iAnzsort) = BSfbank(BS0bld(i).fbptr).tNutFalz(iAnzsort).Clone
                 Next iAnzsort
 
@@ -328,14 +328,14 @@ Public Module erf181
               iAnzNF = SSHnfvar(BS0bld(i).iPtrNF).iAnzNF
 
               ' Holen der NF Liste
-              For iAnzsort = iHAM1 To iAnzNF
+              For iAnzsort = kiHAM1 To iAnzNF
                 ntyp(iAnzsort) = SSHnfvar(BS0bld(i).iPtrNF).tNutFalz(iAnzsort).Clone
               Next iAnzsort
             ElseIf BS0bld(i).aptr > 0 Then
               iAnzNF = SSHblda(BS0bld(i).aptr).iAnzNF
 
               ' Holen der NF Liste
-              For iAnzsort = iHAM1 To iAnzNF
+              For iAnzsort = kiHAM1 To iAnzNF
                 ntyp(iAnzsort) = SSHblda(BS0bld(i).aptr).tNutFalz(iAnzsort).Clone
               Next iAnzsort
             End If
@@ -351,7 +351,7 @@ Public Module erf181
       Else
 
         ' Scanning from the last entry down, the highest-indexed matching doubling wins.
-        For i = ZaehlerWert To iHAM1 Step -1
+        For i = ZaehlerWert To kiHAM1 Step -1
 
           If BS0aufdf(i) > 0 Then
 
@@ -369,14 +369,14 @@ Public Module erf181
                     iAnzNF = SSHnfvar(j).iAnzNF
 
                     ' Holen der NF Liste
-                    For iAnzsort = iHAM1 To iAnzNF
+                    For iAnzsort = kiHAM1 To iAnzNF
                       ntyp(iAnzsort) = SSHnfvar(j).tNutFalz(iAnzsort).Clone
                     Next iAnzsort
                   Else
                     iAnzNF = BSfbank(BS0aufd(BS0aufdf(i)).fbptr).iAnzNF
 
                     ' Holen der NF Liste
-                    For iAnzsort = iHAM1 To iAnzNF
+                    For iAnzsort = kiHAM1 To iAnzNF
                       ntyp(iAnzsort) = BSfbank(BS0aufd(BS0aufdf(i)).fbptr).tNutFalz(iAnzsort).Clone
                     Next iAnzsort
 
@@ -386,14 +386,14 @@ Public Module erf181
                   iAnzNF = SSHnfvar(BS0aufd(BS0aufdf(i)).iPtrNF).iAnzNF
 
                   ' Holen der NF Liste
-                  For iAnzsort = iHAM1 To iAnzNF
+                  For iAnzsort = kiHAM1 To iAnzNF
                     ntyp(iAnzsort) = SSHnfvar(BS0aufd(BS0aufdf(i)).iPtrNF).tNutFalz(iAnzsort).Clone
                   Next iAnzsort
                 ElseIf BS0aufd(BS0aufdf(i)).aptr > 0 Then
                   iAnzNF = SSHblda(BS0aufd(BS0aufdf(i)).aptr).iAnzNF
 
                   ' Holen der NF Liste
-                  For iAnzsort = iHAM1 To iAnzNF
+                  For iAnzsort = kiHAM1 To iAnzNF
                     ntyp(iAnzsort) = SSHblda(BS0aufd(BS0aufdf(i)).aptr).tNutFalz(iAnzsort).Clone
                   Next iAnzsort
                 End If
@@ -423,7 +423,7 @@ Public Module erf181
 
         ' Aufdopplung gesucht
 
-        For i = ZaehlerWert To iHAM1 Step -1
+        For i = ZaehlerWert To kiHAM1 Step -1
 
           If BS0aufdf(i) > 0 Then
 
@@ -435,7 +435,7 @@ Public Module erf181
                 ' Bottom is the doubling bottom plus its width minus the coupling offset of its
                 ' first groove code. For example, 0 + 60 − 20 gives 40.
                 etu = BSrollber(piBereichNr).tAufd.ay + BS0aufd(BS0aufdf(i)).breite _
-                      - SSKhpfakz(SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).iPtrFalzKz(iHAM1)).eKpEkoppl
+                      - SSKhpfakz(SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).iPtrFalzKz(kiHAM1)).eKpEkoppl
                 Exit For
 
               End If
@@ -448,7 +448,7 @@ Public Module erf181
 
         ' The second pass overrides the first only when a matching doubling's main profile has
         ' yVerw bit 16.
-        For i = ZaehlerWert To iHAM1 Step -1
+        For i = ZaehlerWert To kiHAM1 Step -1
 
           If BS0aufdf(i) > 0 Then
 
@@ -457,10 +457,10 @@ Public Module erf181
 
               If BS0aufd(BS0aufdf(i)).snr = isnr Then
 
-                If (SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).yVerw(iHAM1) And 16) > 0 Then
+                If (SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).yVerw(kiHAM1) And 16) > 0 Then
 
                   etu = BSrollber(piBereichNr).tAufd.ay + BS0aufd(BS0aufdf(i)).breite _
-                        - SSKhpfakz(SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).iPtrFalzKz(iHAM1)).eKpEkoppl
+                        - SSKhpfakz(SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).iPtrFalzKz(kiHAM1)).eKpEkoppl
                   Exit For
 
                 End If
@@ -504,9 +504,9 @@ Public Module erf181
 
     eH = 0
 
-    For i = iHAM1 To piAnzNF
+    For i = kiHAM1 To piAnzNF
 
-      If ptNF(i).yLage = iHAM2 And ptNF(i).yArt = iHAM2 Then
+      If ptNF(i).yLage = kiHAM2 And ptNF(i).yArt = kiHAM2 Then
         If ptNF(i).eMass(1) > eH Then
           eH = ptNF(i).eMass(1)
 
@@ -545,7 +545,7 @@ Public Module erf181
     peDickeZusatz = 0
 
     ' Leisten Links
-    For i = iHAM1 To BSrollz(iHAM1).iAnzSonst
+    For i = kiHAM1 To BSrollz(kiHAM1).iAnzSonst
       ' Leiste zur Führung
       If BSrollsonst(i).sKz <> "F" And BSrollsonst(i).iId = piId Then
         ' Mask 160 keeps bits 32 and 128. The callers pass 32 for left and 128 for right.
@@ -571,11 +571,11 @@ Public Module erf181
               ' SRSsys info bit 8 is tested before bit 64. Bit 8 selects SRSleisteH, bit 64
               ' selects SSArollprof, and otherwise SRSleisteK is used. In the SRSleisteH branch
               ' only eDicke is set.
-              If (Asc_C(SRSsys(iHAM1).sInfo) And 8) > 0 Then
+              If (Asc_C(SRSsys(kiHAM1).sInfo) And 8) > 0 Then
                 ptZusatz(piAnzZusatz).eDicke = SRSleisteH(BSrollsonst(i).iPtr).eDicke(1)
 
                 ' neue SRS
-              ElseIf (Asc_C(SRSsys(iHAM1).sInfo) And 64) > 0 Then
+              ElseIf (Asc_C(SRSsys(kiHAM1).sInfo) And 64) > 0 Then
                 ptZusatz(piAnzZusatz).eDicke = SSArollprof(BSrollsonst(i).iPtr).eDicke
                 ptZusatz(piAnzZusatz).eEinstZusatz = SSArollprof(BSrollsonst(i).iPtr).eEinstZusatz
 
@@ -599,11 +599,11 @@ Public Module erf181
               ptAufsatz(piAnzAufsatz).iLage = piLage
               ptAufsatz(piAnzAufsatz).iLageFuehrung = iLage
 
-              If (Asc_C(SRSsys(iHAM1).sInfo) And 8) > 0 Then
+              If (Asc_C(SRSsys(kiHAM1).sInfo) And 8) > 0 Then
                 ptAufsatz(piAnzAufsatz).eDicke = SRSleisteH(BSrollsonst(i).iPtr).eDicke(1)
 
                 ' neue SRS
-              ElseIf (Asc_C(SRSsys(iHAM1).sInfo) And 64) > 0 Then
+              ElseIf (Asc_C(SRSsys(kiHAM1).sInfo) And 64) > 0 Then
                 ptAufsatz(piAnzAufsatz).eDicke = SSArollprof(BSrollsonst(i).iPtr).eDicke
 
               Else
@@ -657,9 +657,9 @@ Public Module erf181
 
     ' Top and bottom come from the left rail if its area is this one, otherwise from the right
     ' rail. Otherwise the area's own doubling edges are used with no correction.
-    If (ptDatenFuehr(iHAM1).iBereichOben = piBereichNr) Then
-      ePanzerO = ptDatenFuehr(iHAM1).eOben(ptDatenFuehr(iHAM1).iIdxOben)
-      eMassO = ptDatenFuehr(iHAM1).eMassOben
+    If (ptDatenFuehr(kiHAM1).iBereichOben = piBereichNr) Then
+      ePanzerO = ptDatenFuehr(kiHAM1).eOben(ptDatenFuehr(kiHAM1).iIdxOben)
+      eMassO = ptDatenFuehr(kiHAM1).eMassOben
 
     ElseIf (ptDatenFuehr(piAnzFuehr).iBereichOben = piBereichNr) Then
       ePanzerO = ptDatenFuehr(piAnzFuehr).eOben(ptDatenFuehr(piAnzFuehr).iIdxOben)
@@ -673,10 +673,10 @@ Public Module erf181
     End If
 
 
-    If (ptDatenFuehr(iHAM1).iBereichUnten = piBereichNr) Then
+    If (ptDatenFuehr(kiHAM1).iBereichUnten = piBereichNr) Then
 
-      ePanzerU = ptDatenFuehr(iHAM1).eUnten(ptDatenFuehr(iHAM1).iIdxUnten)
-      eMassU = ptDatenFuehr(iHAM1).eMassUnten
+      ePanzerU = ptDatenFuehr(kiHAM1).eUnten(ptDatenFuehr(kiHAM1).iIdxUnten)
+      eMassU = ptDatenFuehr(kiHAM1).eMassUnten
 
 
     ElseIf (ptDatenFuehr(piAnzFuehr).iBereichUnten = piBereichNr) Then
@@ -700,7 +700,7 @@ Public Module erf181
     'Die Panzerbezugshoehe ist gleich oberer Anschlag des Dämmkastens
     '25.06.98
     ' Wenn kein Kasten vorhanden, dann diesen Wert wieder abziehen
-    eZusatz = BSrollallg(iHAM1).ePanzerZugabe253 ' Gesamtrolladenprgramm beachten
+    eZusatz = BSrollallg(kiHAM1).ePanzerZugabe253 ' Gesamtrolladenprgramm beachten
 
     ' The angle is in degrees and is converted to radians. For example, top 2000, bottom 100,
     ' corrections 10 and 5, extra 0, thickness 10 and angle 0 give 1915. At 45° the thickness
@@ -793,12 +793,12 @@ Public Module erf181
     ALLG_FEHL_loeschen(3, iIndexWin, iIndex, piIdx, 0)
 
     ' Leisten links und rechts ermitteln
-    For iIndex = iHAM1 To piAnzFuehr
+    For iIndex = kiHAM1 To piAnzFuehr
 
       ' Doppelte Führung, andere Übergabe der Anschlussdaten der Leisten
       If ptDatenFuehr(iIndex).tFuehrStd.bDoppelteFuehrung Then
         ' links
-        If iIndex = iHAM1 Then
+        If iIndex = kiHAM1 Then
 
           ' With a double guide on the left, both sides of the left rail id are collected. Side
           ' 128 sums into ePanzerhoehe1 and side 32 into ePanzerhoehe2. A right rail with a
@@ -817,7 +817,7 @@ Public Module erf181
 
       Else
 
-        If iIndex = iHAM1 Then
+        If iIndex = kiHAM1 Then
           ' links
           AWRO_Rolladenbereich_HoleLeistenLR(32, ptDatenFuehr(iIndex).iIdLR, piAnzZusatz, ptZusatz, piAnzAufsatz, ptAufsatz, piAnzZubehoer, ptZubehoer, ePanzerhoehe1)
 
@@ -833,7 +833,7 @@ Public Module erf181
 
     ' With a double guide on the right, ePanzerhoehe2 is replaced by the add-on thickness of the
     ' right id. Without it, ePanzerhoehe2 comes from the strips collected at 759.
-    If ptDatenFuehr(iHAM2).tFuehrStd.bDoppelteFuehrung = True Then
+    If ptDatenFuehr(kiHAM2).tFuehrStd.bDoppelteFuehrung = True Then
       ''' Info. da bei zweifacher Schienenführung rechts eine weitere Leiste fehlt ???
       ePanzerhoehe2 = MBRO_Zusatzleistendicke(BSrollber(piBereichNr).iIdR, 128)
     End If
@@ -866,7 +866,7 @@ Public Module erf181
 
     MBRO_HoleIndexAnschlussOben = 0
 
-    For i = iHAM1 To BSrollz(iHAM1).iAnzAnsO
+    For i = kiHAM1 To BSrollz(kiHAM1).iAnzAnsO
       If BSrollansO(i).iZwNr = piZwNr Then
         MBRO_HoleIndexAnschlussOben = i
         Exit For
@@ -888,7 +888,7 @@ Public Module erf181
 
     MBRO_HoleIndexAnschlussUnten = 0
 
-    For i = iHAM1 To BSrollz(iHAM1).iAnzAnsU
+    For i = kiHAM1 To BSrollz(kiHAM1).iAnzAnsU
       If BSrollansU(i).iZwNr = piZwNr Then
         MBRO_HoleIndexAnschlussUnten = i
         Exit For
@@ -911,20 +911,20 @@ Public Module erf181
 
     MBRO_Zusatzleistendicke = 0
 
-    For i = iHAM1 To BSrollz(iHAM1).iAnzSonst
+    For i = kiHAM1 To BSrollz(kiHAM1).iAnzSonst
 
       ' Leiste zur Führung
       If BSrollsonst(i).sKz <> "F" And BSrollsonst(i).iId = piId _
-       And (Asc_C(BSrollsonst(i).sKz) And 7) = iHAM1 _
+       And (Asc_C(BSrollsonst(i).sKz) And 7) = kiHAM1 _
        And (Asc_C(BSrollsonst(i).sKz) And 160) <> piLage Then
         ' Leiste ist einer bestimmten Seite zugeordnet
         ' Leiste als Zusatzleiste
 
-        If (Asc_C(SRSsys(iHAM1).sInfo) And 8) > 0 Then
+        If (Asc_C(SRSsys(kiHAM1).sInfo) And 8) > 0 Then
           MBRO_Zusatzleistendicke = MBRO_Zusatzleistendicke + SRSleisteH(BSrollsonst(i).iPtr).eDicke(1)
 
           ' neue SRS
-        ElseIf (Asc_C(SRSsys(iHAM1).sInfo) And 64) > 0 Then
+        ElseIf (Asc_C(SRSsys(kiHAM1).sInfo) And 64) > 0 Then
           MBRO_Zusatzleistendicke = MBRO_Zusatzleistendicke + SSArollprof(BSrollsonst(i).iPtr).eDicke _
                                     - SSArollprof(BSrollsonst(i).iPtr).eEinstZusatz '10.03.97  1.10.97
 
@@ -978,7 +978,7 @@ Public Module erf181
 
 
     ' Anschluss oben oder unten?
-    If piLage = iHAM1 Then
+    If piLage = kiHAM1 Then
       iIndu = BSrollber(piBereichNr).iIdU
     Else
       iIndu = BSrollber(piBereichNr).iIdO
@@ -1001,13 +1001,13 @@ Public Module erf181
     End If
 
     ' Bereichskoordinaten
-    ptEckVb(piLage - iHAM1).iAnzStirn = iHAM1
+    ptEckVb(piLage - kiHAM1).iAnzStirn = kiHAM1
 
     ' The connection kind is encoded as 20 plus piBerArt; for example, 2 gives 22.
-    ptEckVb(piLage - iHAM1).iFormel = 20 + piBerArt
+    ptEckVb(piLage - kiHAM1).iFormel = 20 + piBerArt
 
     '21.04.2001
-    ptEckVb(piLage - iHAM1).eSchnittwink = peSchnittwinkel
+    ptEckVb(piLage - kiHAM1).eSchnittwink = peSchnittwinkel
 
     iIndex = 0
 
@@ -1018,10 +1018,10 @@ Public Module erf181
     If piBerArt = kiHAM4 Then
       '07.08.98
       ' innerer Anschluss am Stock Zaehler immer
-      ptEckVb(piLage - iHAM1).iId(0, 0) = iHAM1
-      ptEckVb(piLage - iHAM1).iId(0, 1) = piKastenNr
-      ptEckVb(piLage - iHAM1).iId(0, 2) = 0
-      ptEckVb(piLage - iHAM1).sKbez = "SZ"
+      ptEckVb(piLage - kiHAM1).iId(0, 0) = kiHAM1
+      ptEckVb(piLage - kiHAM1).iId(0, 1) = piKastenNr
+      ptEckVb(piLage - kiHAM1).iId(0, 2) = 0
+      ptEckVb(piLage - kiHAM1).sKbez = "SZ"
 
     Else
 
@@ -1030,7 +1030,7 @@ Public Module erf181
 
         ' Abstand Aufdopplung von Bereichsgrenze suchen
 
-        For i = iAnzAufd To iHAM1 Step -1
+        For i = iAnzAufd To kiHAM1 Step -1
 
           If BS0aufdf(i) > 0 Then
 
@@ -1046,9 +1046,9 @@ Public Module erf181
                 ' Left sides compare against the smaller edge and right sides against the larger
                 ' one, i.e. the outer edge toward that side.
                 If (pbLinks) Then
-                  eZwabst = Minimum(tAufd(iHAM1).ePx(1), tAufd(2).ePx(1))
+                  eZwabst = Minimum(tAufd(kiHAM1).ePx(1), tAufd(2).ePx(1))
                 Else
-                  eZwabst = Maximum(tAufd(iHAM1).ePx(1), tAufd(2).ePx(1))
+                  eZwabst = Maximum(tAufd(kiHAM1).ePx(1), tAufd(2).ePx(1))
                 End If
 
                 If iIndex = 0 Then
@@ -1071,9 +1071,9 @@ Public Module erf181
         Next i
 
         If iIndex > 0 Then
-          ptEckVb(piLage - iHAM1).iId(0, 0) = iHAM2
-          ptEckVb(piLage - iHAM1).iId(0, 1) = iIndex
-          ptEckVb(piLage - iHAM1).sKbez = "SD"
+          ptEckVb(piLage - kiHAM1).iId(0, 0) = kiHAM2
+          ptEckVb(piLage - kiHAM1).iId(0, 1) = iIndex
+          ptEckVb(piLage - kiHAM1).sKbez = "SD"
         End If
 
         ' For kind 3 a second search, limited to doublings with the guide property, overwrites
@@ -1090,7 +1090,7 @@ Public Module erf181
 
           Dim bFound As Boolean = False
 
-          For i = iAnzAufd To iHAM1 Step -1
+          For i = iAnzAufd To kiHAM1 Step -1
 
             If BS0aufdf(i) > 0 Then
 
@@ -1111,7 +1111,7 @@ Public Module erf181
                       bFound = True
                     End If
 
-                  ElseIf (SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).yVerw(iHAM1) And 16) > 0 Then
+                  ElseIf (SSKhp(SSKhpv(BS0aufd(BS0aufdf(i)).stdptr).iPtrHP).yVerw(kiHAM1) And 16) > 0 Then
                     bFound = True
                   End If
 
@@ -1123,10 +1123,10 @@ Public Module erf181
                     Call UMRI_Aufdopplung_DatenAusVerbindung(pbHolz, BS0aufdf(i), tAufd, BS0aufd, BS1iverb, BS1zkverb)
 
                     If (pbLinks) Then
-                      eZwabst = Minimum(tAufd(iHAM1).ePx(1), tAufd(2).ePx(1))
+                      eZwabst = Minimum(tAufd(kiHAM1).ePx(1), tAufd(2).ePx(1))
 
                     Else
-                      eZwabst = Maximum(tAufd(iHAM1).ePx(1), tAufd(2).ePx(1))
+                      eZwabst = Maximum(tAufd(kiHAM1).ePx(1), tAufd(2).ePx(1))
 
                     End If
 
@@ -1160,9 +1160,9 @@ Public Module erf181
           Next i
 
           If iIndex > 0 Then
-            ptEckVb(piLage - iHAM1).iId(0, 0) = iHAM2
-            ptEckVb(piLage - iHAM1).iId(0, 1) = iIndex
-            ptEckVb(piLage - iHAM1).sKbez = "SZ"
+            ptEckVb(piLage - kiHAM1).iId(0, 0) = kiHAM2
+            ptEckVb(piLage - kiHAM1).iId(0, 1) = iIndex
+            ptEckVb(piLage - kiHAM1).sKbez = "SZ"
           End If
 
         End If
@@ -1170,7 +1170,7 @@ Public Module erf181
       Else
 
         ' Anschluss am Bauöffnungsrahmen - Laibung
-        For i = iHAM1 To BS0z.bld
+        For i = kiHAM1 To BS0z.bld
           If BS0bld(i).fz <> "F" Then
 
             If BS0bld(i).snr = iIndu Then
@@ -1207,13 +1207,13 @@ Public Module erf181
             Dim iZaehler As Short = 0
             Dim iBlaufstlgNr(1) As Short
 
-            STDK_Wechselteile(iIndex, iZaehler, iBlaufstlgNr, BSstpz(iHAM1).iAnzTbl, BSteiltbl)
+            STDK_Wechselteile(iIndex, iZaehler, iBlaufstlgNr, BSstpz(kiHAM1).iAnzTbl, BSteiltbl)
 
             ' Suche nach Anschluss
             iIndex = 0
             eAbstand = 100000.0 ' große Zahl (!!)
 
-            For i = iHAM1 To iZaehler
+            For i = kiHAM1 To iZaehler
 
               If (pbLinks) Then
                 eZwabst = Minimum(BSblaustlg(iBlaufstlgNr(i)).innen.ax, BSblaustlg(iBlaufstlgNr(i)).innen.ex)
@@ -1238,13 +1238,13 @@ Public Module erf181
 
           Else
             ' Blendrahmen basierte Bauöffnung
-            ptEckVb(piLage - iHAM1).iId(0, 0) = 4 ' Anschluss am Wechselteil
+            ptEckVb(piLage - kiHAM1).iId(0, 0) = 4 ' Anschluss am Wechselteil
 
-            ptEckVb(piLage - iHAM1).iId(0, 1) = iIndex
+            ptEckVb(piLage - kiHAM1).iId(0, 1) = iIndex
 
           End If
 
-          ptEckVb(piLage - iHAM1).sKbez = "SD"
+          ptEckVb(piLage - kiHAM1).sKbez = "SD"
 
         End If
 

@@ -7,6 +7,10 @@ Imports Telbetra.Construction.Text.StringTools
 Imports Telbetra.Construction.Utility
 
 Public Module erf255
+    ' Vorzeichen (-1, 0, 1) wie VB6 Sgn.
+    Private Function Sgn(ByVal peWert As Double) As Integer
+        Return System.Math.Sign(peWert)
+    End Function
     '------------------------------------------------------------------
     ' erf255.BAS - Teilungen
     '------------------------------------------------------------------

@@ -4,6 +4,9 @@ Imports Telbetra.Construction.Types
 Imports Telbetra.Construction.Utility
 
 Partial Module erf260
+    ' Seite innen von BSbldfeld().iPtrSeite; Kennbit, über das Nachfolgerbld weitergeht.
+    Private Const iSeiteInn As Short = 1
+    Private Const iStNext As Short = 1
 
     Public Sub VTMF_ablauf(ByRef psEinstieg As String, _
                            ByRef piAnzind As Short, _

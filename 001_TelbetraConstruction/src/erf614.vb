@@ -1,4 +1,5 @@
 Public Module erf614
+    Private Const Phi As Double = System.Math.PI
     Private Const klModul As Short = 6168
     Private Const klModulID As Integer = klModul * 1000
 

@@ -10,6 +10,10 @@ Imports Telbetra.Construction.Text
 ''' SPR_B_Einzelsprosse picks the routine by typeingabe.
 ''' </summary>
 Public Module erf620
+    ' Fehlerangaben der zuletzt gescheiterten Sprossenberechnung: Fehlercode, Prozedur, Feld.
+    Private Fill_B_empty As Short
+    Private Fill_B_text As String = String.Empty
+    Private Fill_B_feld As String = String.Empty
 
     Private Const klModul As Short = 6172
     ''' <summary>

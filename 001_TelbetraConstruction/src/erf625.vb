@@ -6,6 +6,15 @@ Imports Telbetra.Construction.Types
 Imports Telbetra.Construction.Utility
 
 Public Module erf625
+    ' Bits von kz (KzBit1 bis KzBit8) und vom zweiten Kennzeichen jz (Kz2Bit2).
+    Private Const KzBit1 As Short = 1
+    Private Const KzBit2 As Short = 2
+    Private Const KzBit3 As Short = 4
+    Private Const KzBit4 As Short = 8
+    Private Const KzBit5 As Short = 16
+    Private Const KzBit6 As Short = 32
+    Private Const KzBit8 As Short = 128
+    Private Const Kz2Bit2 As Short = 2
     Private Const klModul As Short = 6174I
     Private Const klModulID As Integer = 6174000I ' Oberer und unterer Wert für Fehlerausgaben in dieser Datei (* 1000)
 

@@ -7,6 +7,8 @@ Imports Telbetra.Construction.Text
 ''' on each exit, including early Exit Sub and GoTo paths. New exits must restore it too.
 ''' </summary>
 Public Module erfb04g    '6318xxx
+    ' Seitentyp Linie (UMRI_SeiteAufnehmen), wie "l" in erfb05g.
+    Const LINIE As String = "l"
 
     Const klModul As Short = 6318
     Const klModulID As Integer = 6318000

@@ -9,6 +9,7 @@ Imports Telbetra.Construction.Utility
 ''' exit. A new exit path must restore it as well.
 ''' </summary>
 Public Module erfz07
+    Private Const pi As Double = System.Math.PI
 
     Private Const klModul As Short = 6197
     Private Const klModulID As Integer = 6197000

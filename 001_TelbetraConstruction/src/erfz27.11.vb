@@ -15,6 +15,8 @@ Imports Telbetra.Construction.Gateways.GatewayServices
 Imports Telbetra.Construction.TeileFertigung
 
 Partial Public Module erfz27
+    ' Bit 4 von BSfeldueb().hz: Blendrahmeneinleger im Feld.
+    Private Const f0004 As Integer = 4
 
 #Region "Unterprogramm für Profil bei UF-Wert"
 

@@ -5,6 +5,9 @@ Imports Telbetra.Construction.Constants
 Imports Telbetra.Construction.Types
 
 Partial Public Module erfz27
+    Private Const csRichtig As Boolean = True
+    Private Const csFalsch As Boolean = False
+    Private Const csNull As Short = 0
 
     ''' <summary>
     ''' Bounding box of an arc around (peMpx, peMpy) from start (peAX, peAy) to end (peEx, peEy),

@@ -20,7 +20,7 @@ Namespace Text
         ''' <summary>
         ''' Leerzeichen.
         ''' </summary>
-        Public Const Space As Char = " "c
+        Public Const SpaceChar As Char = " "c
 
         ''' <summary>
         ''' Nullzeichen.
@@ -231,7 +231,7 @@ Namespace Text
                 ' Every Null inside the range becomes a space, not only trailing ones, so the
                 ' length stays the same.
                 Dim sb As New StringBuilder(Result, Result.Length)
-                sb.Replace(Null, Space)
+                sb.Replace(Null, SpaceChar)
                 Result = sb.ToString()
             End If
             Return Result
@@ -1172,7 +1172,7 @@ Namespace Text
             Dim result As String = CollationConverter.OemToWideChar(value, index, length)
             If replaceNull Then
                 Dim sb As New StringBuilder(result, result.Length)
-                sb.Replace(Null, Space)
+                sb.Replace(Null, SpaceChar)
                 result = sb.ToString()
             End If
             Return result
