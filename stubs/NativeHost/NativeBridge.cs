@@ -11,6 +11,7 @@ using Microsoft.SqlServer.Management.Smo;
 using Telbetra.Framework.Data.Management;
 
 [assembly: InternalsVisibleTo("dbadmin")]
+[assembly: InternalsVisibleTo("Telbetra.Tests")]
 
 /// <summary>
 /// Native wide-string base: its buffer of wchar_t.

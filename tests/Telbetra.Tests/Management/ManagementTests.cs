@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Runtime.InteropServices;
 using Telbetra.Framework.Data.Management;
 using Xunit;
 
@@ -95,6 +96,38 @@ namespace Telbetra.Tests.Management
 
             Assert.Throws<UnauthorizedAccessException>(() => new DatabaseStatement(new DatabaseServerLogin("local", "admin", "wrong", false)).Execute("Sales", "SELECT 1", ""));
             Assert.Contains("Meier", new DatabaseStatement(new DatabaseServerLogin("local", "admin", "secret", false)).Execute("Sales", "SELECT Customer FROM Orders", ""));
+        }
+
+        [Fact]
+        public unsafe void NativeHostGetsTheBackupNoticesThroughTheBridge()
+        {
+            IntPtr text = Marshal.StringToHGlobalUni("Sales");
+            var name = new K_LStringW();
+            name.Base.Buffer = (char*)text;
+            GCHandle loginHandle = GCHandle.Alloc(m_Login);
+            IntPtr loginImpl = Marshal.AllocHGlobal(8);
+            Marshal.WriteInt32(loginImpl, 4, GCHandle.ToIntPtr(loginHandle).ToInt32());
+            var nativeLogin = new K_DatabaseServerLogin();
+            nativeLogin.Impl = (byte*)loginImpl;
+            var backup = new DatabaseBackup(Module1.ToManagedServerLogin(&nativeLogin));
+            GCHandle backupHandle = GCHandle.Alloc(backup);
+            var nativeBackup = new K_DatabaseBackupImpl();
+            nativeBackup.Root.Handle = GCHandle.ToIntPtr(backupHandle).ToInt32();
+            var calls = new List<string>();
+            ClassStatics.NativeCallback = (native, callback, sender, e) => calls.Add(callback);
+
+            using (new DatabaseBackupCallbackAdapter(&nativeBackup))
+            {
+                backup.Execute(Module1.ToManagedString(&name), Path.Combine(m_Store, "Sales.bkp"));
+            }
+            backup.Execute("Sales", Path.Combine(m_Store, "Sales.bkp"));
+            Assert.Equal(101, calls.Count);
+            Assert.Equal("OnComplete", calls[100]);
+            Assert.Equal(DatabaseValidationMode.PhysicalOnly, Module1.ToManagedValidationMode(AT_DatabaseValidationMode.PhysicalOnly));
+            backupHandle.Free();
+            loginHandle.Free();
+            Marshal.FreeHGlobal(loginImpl);
+            Marshal.FreeHGlobal(text);
         }
     }
 }
