@@ -153,18 +153,11 @@ namespace Telbetra.STS.Client.ExternalDownload
 				schemaId = endpoint.Id;
 
 				bool download = false;
-				if (schemaId == SchemaId.Hotfixes || schemaId == SchemaId.Updates || schemaId == SchemaId.Prerequisites)
+				// The EControl info is written with or without the EControl licence: the offline
+				// downloader opens it always, and the licence info it carries decides what is offered.
+				if (schemaId == SchemaId.Hotfixes || schemaId == SchemaId.Updates || schemaId == SchemaId.Prerequisites || schemaId == SchemaId.EControl)
 				{
 					download = true;
-				}
-
-				if (schemaId == SchemaId.EControl)
-				{
-					var license = new ClientLicenseInfo(License.GetRaw());
-					if (license.HasEControl)
-					{
-						download = true;
-					}
 				}
 
 				if (download)

@@ -86,6 +86,36 @@ namespace Telbetra.STS.Client.Settings
 		/// Starts null until a value is assigned; the setter refuses null, so it can be set but
 		/// never cleared.
 		/// </summary>
+		[XmlElement("SchemaServer")]
+		public SchemaServerSettings SchemaServer
+		{
+			[DebuggerStepThrough]
+			get
+			{
+				return m_SchemaServer;
+			}
+			[DebuggerStepThrough]
+			set
+			{
+				m_SchemaServer = value;
+			}
+		}
+
+		[XmlElement("ContentServer")]
+		public SelectedContentServerSettings ContentServer
+		{
+			[DebuggerStepThrough]
+			get
+			{
+				return m_ContentServer;
+			}
+			[DebuggerStepThrough]
+			set
+			{
+				m_ContentServer = value;
+			}
+		}
+
 		[XmlElement("SystemEndpoint")]
 		public SystemEndpointSettings SystemEndpoint
 		{

@@ -10,7 +10,7 @@ namespace Telbetra.STS.Client.Xml
         /// <summary>
         /// 名前空間。
         /// </summary>
-        public const string Namespace = "http://schemas.telbetra.com/STS/2015.04/configuration/client";
+        public const string Namespace = "http://schemas.vendor.example/STS/2015.04/configuration/client";
 
         /// <summary>
         /// ファイル名。
