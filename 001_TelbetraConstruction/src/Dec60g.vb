@@ -18,8 +18,8 @@ Public Module Dec60g
                              ByVal dataBuffer As Byte(),
                              ByRef dataLength As Integer,
                              ByVal keyBuffer As Byte(),
-                             ByVal keyLength As Short,
-                             ByVal keyNumber As Short) As Short
+                             ByVal keyLength As Integer,
+                             ByVal keyNumber As Integer) As Short
 
         ' CByte throws OverflowException if the key length or key number is outside 0 to 255.
         Return BTRCALL(CShort(operationCode), positionBlock, dataBuffer, dataLength, keyBuffer, CByte(keyLength), CByte(keyNumber))

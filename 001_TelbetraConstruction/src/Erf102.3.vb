@@ -45,7 +45,7 @@ Partial Public Module Erf102
 
             Dim buffer(lgumbldzusprof) As Byte
 
-            Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
+            System.Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
 
             zbzprof(0).Deserialize(buffer)
 
@@ -135,7 +135,7 @@ Partial Public Module Erf102
 
         Dim buffer(umaftmerk.SizeOf) As Byte
 
-        Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
+        System.Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
 
         umaftmerk.Deserialize(buffer)
 
@@ -389,7 +389,7 @@ Partial Public Module Erf102
 
             Dim buffer(lgmalaktion) As Byte
 
-            Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
+            System.Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
 
             zbmal(0).Deserialize(buffer)
 
@@ -444,7 +444,7 @@ Partial Public Module Erf102
 
             Dim buffer(lguecksatz) As Byte
 
-            Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
+            System.Buffer.BlockCopy(pyPuffer, ptPkopf.zeiger, buffer, 0, ptVkopf.lgtyp)
 
             ueckszbeck(0).Deserialize(buffer)
 

@@ -596,7 +596,7 @@ Partial Public Module Erf102
                             Dim BSaufduptemp As New Datenausbldupdate
                             ' The bit is cleared before the update is written, so a second call
                             ' does not write the same joint again.
-                            ALLG_SetzeBit(BS0aufd(BS0aufdf(i)).hz, 2S ^ (j + 2), 0)
+                            ALLG_SetzeBit(BS0aufd(BS0aufdf(i)).hz, CInt(2S ^ (j + 2)), 0)
                             'Sonderzweig f. Stulp  FixABL  AE Basis Aluplus01         07.822
                             sSeite = Chr(AufdStep(iSeite))
                             sAufd = Chr(j)

@@ -87,7 +87,7 @@ Public Module Erf124
     '=========================================================================================================================
     'Öffnet die *.SH3.SH3_U
     '=========================================================================================================================
-    Sub STDH_OeffneSH3(ByRef piDummy As Short)
+    Sub STDH_OeffneSH3(Optional ByRef piDummy As Short = 0)
 
         Dim iFehlerzeile As Integer = csFehlerzeile
         csFehlerzeile = 6032006
@@ -112,7 +112,7 @@ Public Module Erf124
     '=========================================================================================================================
     'Öffnet die *.SH4.SH4_U
     '=========================================================================================================================
-    Sub STDH_OeffneSH4(ByRef piDummy As Short)
+    Sub STDH_OeffneSH4(Optional ByRef piDummy As Short = 0)
 
         Dim iFehlerzeile As Integer = csFehlerzeile
         csFehlerzeile = 6032008
@@ -190,7 +190,7 @@ Public Module Erf124
     '==================================================================================================================
     'Öffnet die *.XH0.XH0_U
     ''==================================================================================================================
-    Sub STDH_OeffneXH0(ByRef piDummy As Short)
+    Sub STDH_OeffneXH0(Optional ByRef piDummy As Short = 0)
 
         Dim iFehlerzeile As Integer = csFehlerzeile
         csFehlerzeile = 6032014

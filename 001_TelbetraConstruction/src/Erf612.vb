@@ -843,7 +843,7 @@ Public Module erf612
         ' and side 2.
         Select Case BSspr(sprnr).typ(1)
             Case "l"
-                If Math.Abs((BSspr(sprnr).seiteLiRe(1).ax - BSspr(sprnr).seiteLiRe(1).ex < 0.1)) And Math.Abs((BSspr(sprnr).seiteLiRe(1).ay - BSspr(sprnr).seiteLiRe(1).ey < 0.1)) Then
+                If Math.Abs(BSspr(sprnr).seiteLiRe(1).ax - BSspr(sprnr).seiteLiRe(1).ex) < 0.1 And Math.Abs(BSspr(sprnr).seiteLiRe(1).ay - BSspr(sprnr).seiteLiRe(1).ey) < 0.1 Then
                     If Vonrechtsoderlinks("O", 0, _
                         BSspr(sprnr).seiteLiRe(2).ax, BSspr(sprnr).seiteLiRe(2).ay, _
                         BSspr(sprnr).seiteLiRe(2).ex, BSspr(sprnr).seiteLiRe(2).ey, _

@@ -351,7 +351,7 @@ Module Erfz28
         csFehlerzeile = lError
     End Function
 
-    Public Function ALLG_FEHL_KlassNr(ByVal pyByte1 As Int16, ByVal pyByte2 As Int16) As Int16
+    Public Function ALLG_FEHL_KlassNr(ByVal pyByte1 As Int32, ByVal pyByte2 As Int32) As Int16
         ' CByte raises an OverflowException for values outside 0 to 255.
         Return ALLG_FEHL_KlassNr(CByte(pyByte1), CByte(pyByte2))
     End Function

@@ -285,7 +285,7 @@ Public Module WebTorvavik
 
                 i = i + 1
                 iLogCtrl = iLogCtrl + 4
-                Callbacks.ProgressSetzen(iLogCtrl)
+                Callbacks.ProgressSetzen.Invoke(iLogCtrl)
                 If iLogCtrl >= 100 Then
                     iLogCtrl = 0
                 End If

@@ -75,10 +75,10 @@ Public Module erf000
                 ' When a call for this service key is still running, wait up to 2 seconds for it
                 ' to finish, checking every 50 ms (about 40 checks). If it is still busy after
                 ' that, return error 95 without sending the request.
-                dEnd = Timer() + 2
+                dEnd = DateAndTime.Timer + 2
                 Do
                     If gbServiceAktiv(piServKenn) = False Then Exit Do
-                    If Timer() > dEnd Then Exit Do
+                    If DateAndTime.Timer > dEnd Then Exit Do
                     System.Threading.Thread.Sleep(50)
                 Loop
                 If gbServiceAktiv(piServKenn) Then

@@ -130,11 +130,11 @@ Partial Module erf115
 
         ElseIf (Asc_C(CSaftmerk.merkmal1) And 32) = 0 Then
             ' Example: psKz "3" and status 4 give error number 5003 with value 104.
-            ALLG_FEHL_aufnehmen(2, 5000 + StringTools.Val(psKz), 18, psProfNr, uiStatus + 100, False)
+            ALLG_FEHL_aufnehmen(2, CInt(5000 + StringTools.Val(psKz)), 18, psProfNr, uiStatus + 100, False)
             ' In program 1, while positions are being read, the same error is also recorded under
             ' type 4.
             If xiProgramm = 1 And xbLesenPos Then
-                ALLG_FEHL_aufnehmen(4, 5000 + StringTools.Val(psKz), 18, psProfNr, uiStatus + 100, False)
+                ALLG_FEHL_aufnehmen(4, CInt(5000 + StringTools.Val(psKz)), 18, psProfNr, uiStatus + 100, False)
             End If
         End If
 

@@ -616,7 +616,7 @@ Partial Public Module erf166
                     ' For GFP output only the full segments are drawn; the arc clip is skipped
                     ' there.
                     If gtSchalter.bGFPausgabe Then
-                        GFP_LinieBogenKreis(1, 0, "l", 0, ptTemp(j), 0.0, False, False, 0.0, False)
+                        GFP_LinieBogenKreis.Invoke(1, 0, "l", 0, ptTemp(j), 0.0, False, False, 0.0, False)
                     Else
                         SKO_LinieBogenKreis(ptGesamt, peUmdreh, 1, _
                              iLayer2, False, "l", 0, _

@@ -50,7 +50,7 @@ Partial Module erf250
         ' the new last slot is marked used.
         BSz.iVbIdx = BSz.iVbIdx + 1
         ReDim Preserve BSvbIdx(BSz.iVbIdx)
-        Initialize(BSvbIdx)
+        Utility.Initialize(BSvbIdx)
         BSvbIdx(BSz.iVbIdx).bBelegt = True
         VBPR_HoleVerbinderProfilIndex = BSz.iVbIdx
         csFehlerzeile = lAlteFehlerzeile
@@ -76,7 +76,7 @@ Partial Module erf250
         Next
         BSz.iVbDaten = BSz.iVbDaten + 1
         ReDim Preserve BSvbDaten(BSz.iVbDaten)
-        Initialize(BSvbDaten)
+        Utility.Initialize(BSvbDaten)
         BSvbDaten(BSz.iVbDaten).bBelegt = True
         VBPR_HoleVerbinderProfil = BSz.iVbDaten
         csFehlerzeile = lAlteFehlerzeile
@@ -223,13 +223,13 @@ Partial Module erf250
         Dim iAnz As Short
 
         Dim tsVbProf(0) As TVerbinderListe
-        Initialize(Of TVerbinderListe)(tsVbProf)
+        Utility.Initialize(Of TVerbinderListe)(tsVbProf)
 
         ' Always appends a new entry; unlike the two VBPR_Hole functions, it never reuses a free
         ' slot.
         BSz.iVbZeiger = BSz.iVbZeiger + 1
         ReDim Preserve BSvbPtr(BSz.iVbZeiger)
-        Initialize(BSvbPtr)
+        Utility.Initialize(BSvbPtr)
         BSvbPtr(BSz.iVbZeiger).iWas = piWas
         ' piId must cover indexes 0 to 8, since all nine key values are copied.
         For i = 0 To 8
@@ -281,7 +281,7 @@ Partial Module erf250
         Dim sVbWinkel As Single
         Dim sVbTyp As String = String.Empty
         Dim tsVbProf(1) As TVerbinderAuswertungsProfile
-        Initialize(Of TVerbinderAuswertungsProfile)(tsVbProf)
+        Utility.Initialize(Of TVerbinderAuswertungsProfile)(tsVbProf)
 
         ' Object type 3 in the key is the code listed for couplings in the piWasG description.
         iObjAnz = 3
@@ -474,9 +474,9 @@ Partial Module erf250
         Dim sVbWinkel As Single
         Dim sVbTyp As String = String.Empty
         Dim tspRpt(1) As RahmenTeilungsZeile
-        Initialize(Of RahmenTeilungsZeile)(tspRpt)
+        Utility.Initialize(Of RahmenTeilungsZeile)(tspRpt)
         Dim tsVbProf(1) As TVerbinderAuswertungsProfile
-        Initialize(Of TVerbinderAuswertungsProfile)(tsVbProf)
+        Utility.Initialize(Of TVerbinderAuswertungsProfile)(tsVbProf)
         Dim bForceAuto(1) As Boolean
 
         For b = 1 To BS1z.bld Step 1
@@ -558,7 +558,7 @@ Partial Module erf250
                         Next l
                         '** Für den Verbinder an der RAhmenteilung ein Ende erzeugen!!
                         ReDim tspRpt(1)
-                        Initialize(Of RahmenTeilungsZeile)(tspRpt)
+                        Utility.Initialize(Of RahmenTeilungsZeile)(tspRpt)
                         bObere2 = False
                         Call RahmenTeilungen(b, bObere2, iAnzTeilungen, tspRpt, BS1z, BS1bld, BS1prs, BS1bldupd, BS1aufd, BS1zusaufd, False)
                         For idx = 1 To iAnzTeilungen

@@ -692,7 +692,7 @@ Partial Public Module erf258
 
             ' Bit 128 (2^7) is cleared first, so the test below sees only what MBZW_innen left in
             ' it.
-            ALLG_SetzeBit(CSaftmerk.merkmal6, 2 ^ 7, 0)
+            ALLG_SetzeBit(CSaftmerk.merkmal6, CInt(2 ^ 7), 0)
 
             MBZW_innen(BS2z.zwbld, BS2zwbld)
 

@@ -93,7 +93,7 @@ Partial Public Module erf635
 					If bWinkelBez Then _
 						ALLG_SetzeBit(mtAktion(mtGebilde(0).iAnzAkt).tEingabe.jz, 2, 1) 'Bezugslinie durch Mausauswahl vorgegeben
 					If gtSchalter.bLoeschenSprosse Then
-						Call ESP_PflickenBeiLoeschen(iBSakt, piFeldNr, mtAktion(mtGebilde(0).iAnzAkt).tEingabe)
+						Call ESP_PflickenBeiLoeschen.Invoke(iBSakt, piFeldNr, mtAktion(mtGebilde(0).iAnzAkt).tEingabe)
 					Else ' Sprossenpointer entsprechend setzen
 						mtAktion(mtGebilde(0).iAnzAkt).tEingabe.ezlage.seite1 =
 						SPR_seitennummersuchen(0, "", mtAktion(mtGebilde(0).iAnzAkt).tEingabe.ezlage.seite1,

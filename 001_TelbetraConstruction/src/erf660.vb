@@ -857,7 +857,7 @@ Public Module erf660
             ' Bit 2^5 of merkmal10 is set only around the intersection where an arc meets a
             ' straight side. It is cleared again after each such call, so it is never left set
             ' when this routine returns.
-            ALLG_SetzeBit(.merkmal10, 2 ^ 5, 0)
+            ALLG_SetzeBit(.merkmal10, CInt(2 ^ 5), 0)
         End With
 
 
@@ -925,7 +925,7 @@ Public Module erf660
         End If
         If nnborist Then
             With CSaftmerk
-                ALLG_SetzeBit(.merkmal10, 2 ^ 5, 1)
+                ALLG_SetzeBit(.merkmal10, CInt(2 ^ 5), 1)
             End With
         End If
 
@@ -939,7 +939,7 @@ Public Module erf660
         End If
 
         With CSaftmerk
-            ALLG_SetzeBit(.merkmal10, 2 ^ 5, 0)
+            ALLG_SetzeBit(.merkmal10, CInt(2 ^ 5), 0)
         End With
 
         klbr = 0
@@ -948,7 +948,7 @@ Public Module erf660
         End If
         If ikborist Then
             With CSaftmerk
-                ALLG_SetzeBit(.merkmal10, 2 ^ 5, 1)
+                ALLG_SetzeBit(.merkmal10, CInt(2 ^ 5), 1)
             End With
         End If
         ' Point 4 intersects k's inner line with n's outer line. The inner line is shifted by k's
@@ -961,7 +961,7 @@ Public Module erf660
         End If
 
         With CSaftmerk
-            ALLG_SetzeBit(.merkmal10, 2 ^ 5, 0)
+            ALLG_SetzeBit(.merkmal10, CInt(2 ^ 5), 0)
         End With
 
         '  ENDE DER VORSATZ-ROSETTE
@@ -1029,11 +1029,11 @@ Public Module erf660
                 End If
             End If
 
-            SPR_VSR_verbsetzen("E", BSvssprfeldseite(k).kz, BSvssprfeldseite(k).vbptr(2), 2 ^ 4, xpunkt1, ypunkt1, w, pexn1)
+            SPR_VSR_verbsetzen("E", BSvssprfeldseite(k).kz, BSvssprfeldseite(k).vbptr(2), CInt(2 ^ 4), xpunkt1, ypunkt1, w, pexn1)
             BSvssprfeldseite(n).vbptr(1) = BSvssprfeldseite(k).vbptr(2)
             ' Bit 2^3 on n's kz records that n's vbptr(1) points into BS1akverb. The matching bit
             ' 2^4 on k is set by SPR_VSR_verbsetzen.
-            ALLG_SetzeBit(BSvssprfeldseite(n).kz, 2 ^ 3, 1)
+            ALLG_SetzeBit(BSvssprfeldseite(n).kz, CInt(2 ^ 3), 1)
         End If
 
         'EXIT
@@ -1286,7 +1286,7 @@ Public Module erf660
         ' set give bits 2 and 128, character code 130.
         For i1 = 1 To 8
             If piPexn(i1) Then
-                ALLG_SetzeBit(bitcd, 2 ^ (i1 - 1), 1)
+                ALLG_SetzeBit(bitcd, CInt(2 ^ (i1 - 1)), 1)
             End If
         Next i1
 
@@ -1294,10 +1294,10 @@ Public Module erf660
             Case 0 ' Eckverbindung
                 BS1averb(piVbptr).kz = GetChar(bitcd)
                 If piPexn(9) Then
-                    ALLG_SetzeBit(BS1averb(piVbptr).kz, 2 ^ 3, 1)
+                    ALLG_SetzeBit(BS1averb(piVbptr).kz, CInt(2 ^ 3), 1)
                 End If
                 If piPexn(10) Then
-                    ALLG_SetzeBit(BS1averb(piVbptr).kz, 2 ^ 4, 1)
+                    ALLG_SetzeBit(BS1averb(piVbptr).kz, CInt(2 ^ 4), 1)
                 End If
                 ' Bits 1 and 2 mean point 3 or point 4 failed. Bit n-1 of erlaubt allows joint
                 ' type n, as tested in SPR_VSR_updateVerb. Example: no failure allows all types
@@ -1331,10 +1331,10 @@ Public Module erf660
             Case 2 ^ 2, 2 ^ 4 ' WHK
                 BS1akverb(piVbptr).kz = GetChar(bitcd)
                 If piPexn(9) Then
-                    ALLG_SetzeBit(BS1akverb(piVbptr).fz, 2 ^ 0, 1)
+                    ALLG_SetzeBit(BS1akverb(piVbptr).fz, CInt(2 ^ 0), 1)
                 End If
                 If piPexn(10) Then
-                    ALLG_SetzeBit(BS1akverb(piVbptr).fz, 2 ^ 1, 1)
+                    ALLG_SetzeBit(BS1akverb(piVbptr).fz, CInt(2 ^ 1), 1)
                 End If
                 ' For angle brackets bit 0 (point 2 failed) also restricts the allowed types.
                 Select Case Asc_C(BS1akverb(piVbptr).kz) And (2 ^ 0 + 2 ^ 1 + 2 ^ 2)

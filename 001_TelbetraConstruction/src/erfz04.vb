@@ -23,7 +23,7 @@ Private Const kiAnzAnzeigeFehler As Short = 12
 'Fehlerauswertungsroutine
 '---------------------------------------------------------------------------
 'Fehlerbehandlungsroutine des Programms
-Public Sub ALLG_FEHL_auswerten(ByRef piAktionWiederholen As Short)
+Public Sub ALLG_FEHL_auswerten(Optional ByRef piAktionWiederholen As Short = 0)
 
     ' iAusg bits: 1 and 4 ask OK/Cancel, 2 only shows the box. 8 raises 210 in display and
     ' evaluation, and in capture only after Cancel. 16 raises 210 in capture after OK.

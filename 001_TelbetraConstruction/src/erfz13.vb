@@ -340,7 +340,7 @@ Public Module erfz13
 
     Public Function Schnittkreiskreis(ByVal peMpx1 As Double, ByVal peMpy1 As Double, ByVal peRad1 As Double, ByVal peMpx2 As Double, ByVal peMpy2 As Double, _
                                     ByVal peRad2 As Double, ByRef peXS1 As Single, ByRef peYS1 As Single, ByRef peXS2 As Single, ByRef peYS2 As Single, _
-                                    ByVal peZerr As Double, Optional ByVal pbRunden As Boolean = False, Optional ByVal peGrenze As Single = 0.5) As Short
+                                    Optional ByVal peZerr As Double = 0, Optional ByVal pbRunden As Boolean = False, Optional ByVal peGrenze As Single = 0.5) As Short
         '
         'peMpx1,peMpy1: Mittelpunkt erster Kreis
         'peRad1: Radius erster Kreis
@@ -537,7 +537,7 @@ Public Module erfz13
 
     Public Function Schnittkreislinie(ByVal pdAx#, ByVal pdAy#, ByVal pdEx#, ByVal pdEy#,
                                  ByVal pdMpx#, ByVal pdMpy#, ByVal pdRadius#,
-                                 ByRef peXS1!, ByRef peYS1!, ByRef peXS2!, ByRef peYS2!, ByRef peZerr!, Optional ByRef pdXs1 As Double = 0#, Optional ByRef pdYs1 As Double = 0#, Optional ByRef pdXs2 As Double = 0#, Optional ByRef pdYs2 As Double = 0#, Optional ByVal pbRunden As Boolean = False, Optional ByVal peSchranke As Single = 0.01) As Short
+                                 ByRef peXS1!, ByRef peYS1!, ByRef peXS2!, ByRef peYS2!, Optional ByRef peZerr As Single = 0, Optional ByRef pdXs1 As Double = 0#, Optional ByRef pdYs1 As Double = 0#, Optional ByRef pdXs2 As Double = 0#, Optional ByRef pdYs2 As Double = 0#, Optional ByVal pbRunden As Boolean = False, Optional ByVal peSchranke As Single = 0.01) As Short
 
         ' Delegates to the Double overload and narrows the points to Single.
         Dim iKZ As Short
@@ -560,7 +560,7 @@ Public Module erfz13
     ''' </summary>
     Public Function Schnittkreislinie(ByVal pdAx#, ByVal pdAy#, ByVal pdEx#, ByVal pdEy#,
                                  ByVal pdMpx#, ByVal pdMpy#, ByVal pdRadius#,
-                                 ByRef peXS1#, ByRef peYS1#, ByRef peXS2#, ByRef peYS2#, ByRef peZerr!, Optional ByRef pdXs1 As Double = 0#, Optional ByRef pdYs1 As Double = 0#, Optional ByRef pdXs2 As Double = 0#, Optional ByRef pdYs2 As Double = 0#, Optional ByVal pbRunden As Boolean = False, Optional ByVal peSchranke As Single = 0.01) As Short
+                                 ByRef peXS1#, ByRef peYS1#, ByRef peXS2#, ByRef peYS2#, Optional ByRef peZerr As Single = 0, Optional ByRef pdXs1 As Double = 0#, Optional ByRef pdYs1 As Double = 0#, Optional ByRef pdXs2 As Double = 0#, Optional ByRef pdYs2 As Double = 0#, Optional ByVal pbRunden As Boolean = False, Optional ByVal peSchranke As Single = 0.01) As Short
         Dim iAlt_Err As Integer
 
         iAlt_Err = csFehlerzeile

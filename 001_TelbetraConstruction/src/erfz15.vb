@@ -69,7 +69,7 @@ Public Module erfz15
     ''' Returns a free index in BSbogen. A hole found by SuchinType_BSbogen is reused and reset to a
     ''' new Tbogen; otherwise the array grows by one and the new last index is returned.
     ''' </summary>
-    Public Function BOG_zeigerholen(ByRef dummy As Short) As Short
+    Public Function BOG_zeigerholen(Optional ByRef dummy As Short = 0) As Short
         '23.05.05 Zeigerverwendung für Methode aktivieren
         '18.07.97
         '************************************************************************
