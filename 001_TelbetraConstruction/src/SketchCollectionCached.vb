@@ -43,6 +43,15 @@ Public NotInheritable Class SketchCollectionCached
     End Property
 
     ''' <summary>
+    ''' Leerer Cache für die Skizzenart psSketchType (P, T, Z).
+    ''' </summary>
+    Public Sub New(ByVal psSketchType As String)
+        m_Cache = New Dictionary(Of String, SketchOut)
+        m_PreCache = New HashSet(Of String)
+        m_SketchType = psSketchType
+    End Sub
+
+    ''' <summary>
     ''' Counts requested keys before they are loaded, so Count can be larger than the number of
     ''' entries an enumeration returns once a Reload drops keys the service did not deliver.
     ''' </summary>
