@@ -69,6 +69,8 @@ Namespace Gateways
                 For Each item As Object In DirectCast(value, Array)
                     element.Add(ToXml("Item", item))
                 Next
+            ElseIf type.GetProperties(BindingFlags.Public Or BindingFlags.Instance).Length = 0 Then
+                element.Value = value.ToString()
             Else
                 For Each prop As PropertyInfo In type.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
                     If prop.CanRead AndAlso prop.GetIndexParameters().Length = 0 Then
@@ -100,6 +102,11 @@ Namespace Gateways
                     list.SetValue(FromXml(items(i), plain.GetElementType()), i)
                 Next
                 Return list
+            End If
+            ' A value written as plain text (an id) is made with the constructor that takes it.
+            Dim constructor As ConstructorInfo = plain.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().Length = 1 AndAlso IsScalar(c.GetParameters()(0).ParameterType))
+            If Not element.HasElements AndAlso element.Value.Length > 0 AndAlso constructor IsNot Nothing Then
+                Return constructor.Invoke({Convert.ChangeType(element.Value, constructor.GetParameters()(0).ParameterType, CultureInfo.InvariantCulture)})
             End If
             Dim value As Object = Activator.CreateInstance(plain, True)
             For Each child As XElement In element.Elements()

@@ -8,7 +8,7 @@ Namespace Gateways
     ''' </summary>
     Public Class GatewayProvider
 
-        Private Const s_DefaultAddress As String = "http://127.0.0.1:8731/gateways/"
+        Private Const s_DefaultAddress As String = "http://127.0.0.1:8747/gateways/"
 
         Private ReadOnly m_Channel As GatewayChannel
         Private ReadOnly m_Transformer As New ExchangeDataTransformer()
