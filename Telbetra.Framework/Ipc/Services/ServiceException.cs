@@ -38,19 +38,14 @@ namespace Telbetra.Framework.Ipc.Services
         public string ServiceName { get; private set; }
 
         /// <summary>
-        /// The error texts: the messages of the causes, or this message when there is no cause.
+        /// The error texts: this message, then the messages of the causes.
         /// </summary>
         public string[] GetErrors()
         {
-            var errors = new List<string>();
+            var errors = new List<string> { Message };
             for (Exception cause = InnerException; cause != null; cause = cause.InnerException)
             {
                 errors.Add(cause.Message);
-            }
-
-            if (errors.Count == 0)
-            {
-                errors.Add(Message);
             }
 
             return errors.ToArray();
