@@ -483,7 +483,7 @@ namespace Telbetra.Construction.Design.Forms
 		/// </summary>
 		public static char Merkmal5ZurueckSetzen(char merkmal5)
 		{
-			global::erfz25.ALLG_SetzeBit(ref merkmal5, 32, 0);
+			erfz25.ALLG_SetzeBit(ref merkmal5, 32, 0);
 			return merkmal5;
 		}
 
@@ -492,10 +492,10 @@ namespace Telbetra.Construction.Design.Forms
 		/// </summary>
 		public static void SetAuftragsmerkmalPostextOderSkizzeNeuberechnen()
 		{
-			char merkmal0 = global::Public50.CSaftmerk.gstatus;
-			global::erfz25.ALLG_SetzeBit(ref merkmal0, 128, 1);
+			char merkmal0 = Public50.CSaftmerk.gstatus;
+			erfz25.ALLG_SetzeBit(ref merkmal0, 128, 1);
 
-			global::Public50.CSaftmerk.gstatus = merkmal0;
+			Public50.CSaftmerk.gstatus = merkmal0;
 		}
 		
 		/// <summary>
@@ -504,9 +504,9 @@ namespace Telbetra.Construction.Design.Forms
 		public static void SetAuftragsmerkmalNeedQUSUpdate(bool pbSet)
 		{
 			int iSet = pbSet ? 1 : 0;
-			char merkmal11 = global::Public50.CSaftmerk.merkmal11;
-			global::erfz25.ALLG_SetzeBit(ref merkmal11, 8 /* 0x0008 Bit 3 QUS nachgeliefert */, iSet);
-			global::Public50.CSaftmerk.merkmal11 = merkmal11;
+			char merkmal11 = Public50.CSaftmerk.merkmal11;
+			erfz25.ALLG_SetzeBit(ref merkmal11, 8 /* 0x0008 Bit 3 QUS nachgeliefert */, iSet);
+			Public50.CSaftmerk.merkmal11 = merkmal11;
 		}
 
 		/// <summary>
@@ -756,7 +756,7 @@ namespace Telbetra.Construction.Design.Forms
         {
             try
             {
-                global::Publicg.gtBenutzer.iAnzNachkomma = nkstellen;
+                Publicg.gtBenutzer.iAnzNachkomma = nkstellen;
                 GuiCallbacks.Optionen_Nachkomma();
                 Instance.RefreshMassbild();
             }
@@ -774,7 +774,7 @@ namespace Telbetra.Construction.Design.Forms
         {
             try
             {
-                global::Publicg.gtBenutzer.iKlickAbstand = kipsize;
+                Publicg.gtBenutzer.iKlickAbstand = kipsize;
                 GuiCallbacks.Optionen_KlickAbstand();
                 Instance.RefreshMassbild();
             }
@@ -891,31 +891,31 @@ namespace Telbetra.Construction.Design.Forms
             KUIInterface.SetKUIExtension(m_k3tec2kui); 
 
             // Init K3T-Texstyles
-            global::Publicg.gtDarstPar.tTextStyleNummern.sName = GetResourceString("NUMMER", "Nummern");
-            global::Publicg.gtDarstPar.tTextStyleNummern.sFont = "Simplex";
-            global::Publicg.gtDarstPar.tTextStyleNummern.dSkalierung = 1;
-            global::Publicg.gtDarstPar.tTextStyleNummern.dHoehe = 30;
-            global::Publicg.gtDarstPar.tTextStyleNummern.bHoeheIstFest = false;
-            global::Publicg.gtDarstPar.tTextStyleProfilNamen.sName = GetResourceString("MGK_PROFILE", "Profile");
-            global::Publicg.gtDarstPar.tTextStyleProfilNamen.sFont = "Simplex";
-            global::Publicg.gtDarstPar.tTextStyleProfilNamen.dSkalierung = 1;
-            global::Publicg.gtDarstPar.tTextStyleProfilNamen.dHoehe = 20;
-            global::Publicg.gtDarstPar.tTextStyleProfilNamen.bHoeheIstFest = false;
-            global::Publicg.gtDarstPar.tTextStyleMasse.sName = GetResourceString("KLAESWOR_ERFASSNG.C0002_9", "Bemaßung");
-            global::Publicg.gtDarstPar.tTextStyleMasse.sFont = "Simplex";
-            global::Publicg.gtDarstPar.tTextStyleMasse.dSkalierung = 1;
-            global::Publicg.gtDarstPar.tTextStyleMasse.dHoehe = 5;
-            global::Publicg.gtDarstPar.tTextStyleMasse.bHoeheIstFest = false;
-            global::Publicg.gtDarstPar.tTextStyleSonstiges.sName = GetResourceString("KST_SONSTIGES", "Sonstiges");
-            global::Publicg.gtDarstPar.tTextStyleSonstiges.sFont = "Simplex";
-            global::Publicg.gtDarstPar.tTextStyleSonstiges.dSkalierung = 1;
-            global::Publicg.gtDarstPar.tTextStyleSonstiges.dHoehe = 20;
-            global::Publicg.gtDarstPar.tTextStyleSonstiges.bHoeheIstFest = false;
-            global::Publicg.gtDarstPar.tTextStyleEntwurf.sName = GetResourceString("FTCTRL_FT_PTAB_EDIT_ENTWURF", "Entwurf");
-            global::Publicg.gtDarstPar.tTextStyleEntwurf.sFont = "Simplex";
-            global::Publicg.gtDarstPar.tTextStyleEntwurf.dSkalierung = 1;
-            global::Publicg.gtDarstPar.tTextStyleEntwurf.dHoehe = 6;
-            global::Publicg.gtDarstPar.tTextStyleEntwurf.bHoeheIstFest = false;
+            Publicg.gtDarstPar.tTextStyleNummern.sName = GetResourceString("NUMMER", "Nummern");
+            Publicg.gtDarstPar.tTextStyleNummern.sFont = "Simplex";
+            Publicg.gtDarstPar.tTextStyleNummern.dSkalierung = 1;
+            Publicg.gtDarstPar.tTextStyleNummern.dHoehe = 30;
+            Publicg.gtDarstPar.tTextStyleNummern.bHoeheIstFest = false;
+            Publicg.gtDarstPar.tTextStyleProfilNamen.sName = GetResourceString("MGK_PROFILE", "Profile");
+            Publicg.gtDarstPar.tTextStyleProfilNamen.sFont = "Simplex";
+            Publicg.gtDarstPar.tTextStyleProfilNamen.dSkalierung = 1;
+            Publicg.gtDarstPar.tTextStyleProfilNamen.dHoehe = 20;
+            Publicg.gtDarstPar.tTextStyleProfilNamen.bHoeheIstFest = false;
+            Publicg.gtDarstPar.tTextStyleMasse.sName = GetResourceString("KLAESWOR_ERFASSNG.C0002_9", "Bemaßung");
+            Publicg.gtDarstPar.tTextStyleMasse.sFont = "Simplex";
+            Publicg.gtDarstPar.tTextStyleMasse.dSkalierung = 1;
+            Publicg.gtDarstPar.tTextStyleMasse.dHoehe = 5;
+            Publicg.gtDarstPar.tTextStyleMasse.bHoeheIstFest = false;
+            Publicg.gtDarstPar.tTextStyleSonstiges.sName = GetResourceString("KST_SONSTIGES", "Sonstiges");
+            Publicg.gtDarstPar.tTextStyleSonstiges.sFont = "Simplex";
+            Publicg.gtDarstPar.tTextStyleSonstiges.dSkalierung = 1;
+            Publicg.gtDarstPar.tTextStyleSonstiges.dHoehe = 20;
+            Publicg.gtDarstPar.tTextStyleSonstiges.bHoeheIstFest = false;
+            Publicg.gtDarstPar.tTextStyleEntwurf.sName = GetResourceString("FTCTRL_FT_PTAB_EDIT_ENTWURF", "Entwurf");
+            Publicg.gtDarstPar.tTextStyleEntwurf.sFont = "Simplex";
+            Publicg.gtDarstPar.tTextStyleEntwurf.dSkalierung = 1;
+            Publicg.gtDarstPar.tTextStyleEntwurf.dHoehe = 6;
+            Publicg.gtDarstPar.tTextStyleEntwurf.bHoeheIstFest = false;
 
             MainWindowProxy.CreateInstance();      
             EventHandlers.AddEventHandlers();
@@ -1205,11 +1205,11 @@ namespace Telbetra.Construction.Design.Forms
         {
             if (GetMainPanelActionsInterface() != null)
             {
-                global::Publicg.gtSchalter.bKeinPaint = true;
+                Publicg.gtSchalter.bKeinPaint = true;
                 PictureBox.SetNoPaintAllInstances(true);
                 GetMainPanelActionsInterface().FinishMultipleGuiElementUpdates();
                 PictureBox.SetNoPaintAllInstances(false);
-                global::Publicg.gtSchalter.bKeinPaint = false;
+                Publicg.gtSchalter.bKeinPaint = false;
             }
         }
 
@@ -1321,21 +1321,21 @@ namespace Telbetra.Construction.Design.Forms
         /// </summary>
         public void SetConstrViewInsideOutsideCommands()
         {
-            if (global::Publicg.gbViewAsFromOutsideCommandAlwaysVisible)
+            if (Publicg.gbViewAsFromOutsideCommandAlwaysVisible)
             {
                 Instance.SetCommandVisible((int)EnuCommandOverview.RecordedFromTheOutsideView, true);
                 Instance.SetCommandVisible((int)EnuCommandOverview.ReflectPosition, true);
                 return;
             }
 
-            if (global::Publicg.gbAllowViewAsFromOutside == false)
+            if (Publicg.gbAllowViewAsFromOutside == false)
             {
                 Instance.SetCommandVisible((int)EnuCommandOverview.RecordedFromTheOutsideView, false);
                 Instance.SetCommandVisible((int)EnuCommandOverview.ReflectPosition, true);
                 return;
             }
 
-            if (global::Public50.CSaftmerk.pgmversion.ToString() == "2")
+            if (Public50.CSaftmerk.pgmversion.ToString() == "2")
             {
                 Instance.SetCommandVisible((int)EnuCommandOverview.RecordedFromTheOutsideView, true);
                 Instance.SetCommandVisible((int)EnuCommandOverview.ReflectPosition, true);
@@ -1370,14 +1370,14 @@ namespace Telbetra.Construction.Design.Forms
             {
                 int index = MainWindowProxy.Instance.TabControl.SelectedIndex;
                 if (mainpanelactions != null)
-                    mainpanelactions.SetRibbonOnlyActiveCommandsVisible(global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
+                    mainpanelactions.SetRibbonOnlyActiveCommandsVisible(Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
 
                 if (Public60.giWorkModus == 2) // F1 Liste ist offen
                     m_bRibbonCommandVisibilityStateChangedWhileF1Modus = true;
 
                 if (!pbStartup && Public60.giWorkModus != 2) // F1 Liste ist NICHT offen
                 {
-                    if (!global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar)
+                    if (!Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar)
                     {
                         // Tabs 0 to 10 get all buttons shown; buttons of tabs other than the
                         // selected one are disabled.
@@ -1414,7 +1414,7 @@ namespace Telbetra.Construction.Design.Forms
         public void F1ListActivated(bool activated)
         {
             bool bvisible = false;
-            if (global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar && activated) bvisible = true;
+            if (Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar && activated) bvisible = true;
             if (!activated && m_bRibbonCommandVisibilityStateChangedWhileF1Modus)
             {
                 short tempWorkModus = Public60.giWorkModus;
@@ -1452,7 +1452,7 @@ namespace Telbetra.Construction.Design.Forms
                         if (zdListe != null)
                             zdListe.Remove("AU");
 
-                        global::Publicg.gtSchalter.bProgrammAenderung = true;
+                        Publicg.gtSchalter.bProgrammAenderung = true;
                     }
                     
                 }
@@ -1486,7 +1486,7 @@ namespace Telbetra.Construction.Design.Forms
                             canvas.ClearDrawingArea(true);
                             SetCommandVisible((int)EnuCommandCAD.DeleteUserElements, false); // Command für K3Tec-Toolbar
                             RefreshMassbild();
-                            global::Publicg.gtSchalter.bProgrammAenderung = true;
+                            Publicg.gtSchalter.bProgrammAenderung = true;
                             break;
                     }                    
                     ZeichnungsdatenListe zdListe = GetK3TecZeichnungsdatenListeForRead();
@@ -1627,11 +1627,11 @@ namespace Telbetra.Construction.Design.Forms
                 case EnuCommandProgram.Save:
                     try
                     {
-                        if ((global::erfz25.Asc_C(global::Public50.CSaftmerk.gstatus) & 32) == 0)
+                        if ((erfz25.Asc_C(Public50.CSaftmerk.gstatus) & 32) == 0)
                         {
                             short iNr = 0;
-                            global::Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 576, false);
-                            global::erfz04.ALLG_FEHL_auswerten(ref iNr);
+                            Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 576, false);
+                            erfz04.ALLG_FEHL_auswerten(ref iNr);
                             return;
                         }
                         VB6.ValidateControls(this);
@@ -1715,9 +1715,9 @@ namespace Telbetra.Construction.Design.Forms
                     return; // CAD                      
                 case EnuCommandCategory.K3Tec3D:
                     // The 3D flag is set only for the duration of the tab change.
-                    global::Publicg.gb3DAuswertung = true;
+                    Publicg.gb3DAuswertung = true;
                     ChangeTabPage(conK3tec3D);
-                    global::Publicg.gb3DAuswertung = false;
+                    Publicg.gb3DAuswertung = false;
                     return; // K3Tec 3D                    
                 case EnuCommandCategory.CADRibbon:
                     // nichts zu tun
@@ -1785,7 +1785,7 @@ namespace Telbetra.Construction.Design.Forms
                 case EnuCommandOverview.PositionSketchSettings:
                     if (canvas != null && canvas.ShowSketchSettingsDialog())
                     {
-                        global::Publicg.gtSchalter.bProgrammAenderung = true;
+                        Publicg.gtSchalter.bProgrammAenderung = true;
                         SetAuftragsmerkmalPostextOderSkizzeNeuberechnen();
 						m_bK3TecSketchCfgChanged = true;
 					}
@@ -2824,12 +2824,12 @@ namespace Telbetra.Construction.Design.Forms
             // field and the canvas output unit. It is run after either unit command.
             DelegateMasseinheitChanged DoMasseinheitChanged = delegate (Canvas canvas)
             {
-                if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && global::Publicg.gtBenutzer.bInchWithFoot)
+                if (Publicg.gtBenutzer.bMassAnzeigeInInch && Publicg.gtBenutzer.bInchWithFoot)
                 {
                     MainWindowProxy.Instance.Options.SubItems[28].Checked = false;
                     MainWindowProxy.Instance.Options.SubItems[29].Checked = true;
                 }
-                else if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && !global::Publicg.gtBenutzer.bInchWithFoot)
+                else if (Publicg.gtBenutzer.bMassAnzeigeInInch && !Publicg.gtBenutzer.bInchWithFoot)
                 {
                     MainWindowProxy.Instance.Options.SubItems[28].Checked = true;
                     MainWindowProxy.Instance.Options.SubItems[29].Checked = false;
@@ -2840,7 +2840,7 @@ namespace Telbetra.Construction.Design.Forms
                     MainWindowProxy.Instance.Options.SubItems[29].Checked = false;
                 }
                 // Inch entry additionally allows foot marks, '/', 'm' and spaces.
-                if (global::Publicg.gtBenutzer.bMassAnzeigeInInch)
+                if (Publicg.gtBenutzer.bMassAnzeigeInInch)
                 {
                     Public60.gsEingabeMenge[2] = "0123456789'.,/m ";
                     Public60.gsEingabeMenge[10] = "0123456789'.,/m- ";
@@ -2858,7 +2858,7 @@ namespace Telbetra.Construction.Design.Forms
                 GuiCallbacks.Masseinheit_Changed();
                 if (canvas != null)
                 {
-                    canvas.SetOutputUnitInch(global::Publicg.gtBenutzer.bMassAnzeigeInInch, global::Publicg.gtBenutzer.bInchWithFoot);
+                    canvas.SetOutputUnitInch(Publicg.gtBenutzer.bMassAnzeigeInInch, Publicg.gtBenutzer.bInchWithFoot);
                     RefreshMassbild();
                 }
             };
@@ -2924,15 +2924,15 @@ namespace Telbetra.Construction.Design.Forms
                         OptionKIPSize(8); // KIPSize_8
                         break;
                     case EnuCommandOptions.DSM_OnlyInAbandonTheItem:
-                        global::Publicg.gtBenutzer.iAnzeigeStatus = 0;
+                        Publicg.gtBenutzer.iAnzeigeStatus = 0;
                         GuiCallbacks.Optionen_AnzeigeStatus();
                         break;
                     case EnuCommandOptions.DSM_AbandonedTheInputArea:
-                        global::Publicg.gtBenutzer.iAnzeigeStatus = 1;
+                        Publicg.gtBenutzer.iAnzeigeStatus = 1;
                         GuiCallbacks.Optionen_AnzeigeStatus();
                         break;
                     case EnuCommandOptions.DSM_Immediatly:
-                        global::Publicg.gtBenutzer.iAnzeigeStatus = 2;
+                        Publicg.gtBenutzer.iAnzeigeStatus = 2;
                         GuiCallbacks.Optionen_AnzeigeStatus();
                         break;
                     case EnuCommandOptions.HotkeysNumberingInLayout:
@@ -2974,12 +2974,12 @@ namespace Telbetra.Construction.Design.Forms
                     case EnuCommandOptions.DimensionViewInInch:
                         {
                             iReturnVal = 0;
-                            if (!global::Publicg.gtBenutzer.bMassAnzeigeInInch && !global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = true; global::Publicg.gtBenutzer.bInchWithFoot = false; }
-                            else if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && !global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = false; global::Publicg.gtBenutzer.bInchWithFoot = false; }
-                            else if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = true; global::Publicg.gtBenutzer.bInchWithFoot = false; }
+                            if (!Publicg.gtBenutzer.bMassAnzeigeInInch && !Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = true; Publicg.gtBenutzer.bInchWithFoot = false; }
+                            else if (Publicg.gtBenutzer.bMassAnzeigeInInch && !Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = false; Publicg.gtBenutzer.bInchWithFoot = false; }
+                            else if (Publicg.gtBenutzer.bMassAnzeigeInInch && Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = true; Publicg.gtBenutzer.bInchWithFoot = false; }
                             DoMasseinheitChanged.Invoke(this.canvas());
                             break;
                         }
@@ -2988,52 +2988,52 @@ namespace Telbetra.Construction.Design.Forms
                     case EnuCommandOptions.DimensionViewInFootInch:
                         {
                             iReturnVal = 0;
-                            if (!global::Publicg.gtBenutzer.bMassAnzeigeInInch && !global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = true; global::Publicg.gtBenutzer.bInchWithFoot = true; }
-                            else if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && !global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = true; global::Publicg.gtBenutzer.bInchWithFoot = true; }
-                            else if (global::Publicg.gtBenutzer.bMassAnzeigeInInch && global::Publicg.gtBenutzer.bInchWithFoot)
-                            { global::Publicg.gtBenutzer.bMassAnzeigeInInch = false; global::Publicg.gtBenutzer.bInchWithFoot = false; }
+                            if (!Publicg.gtBenutzer.bMassAnzeigeInInch && !Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = true; Publicg.gtBenutzer.bInchWithFoot = true; }
+                            else if (Publicg.gtBenutzer.bMassAnzeigeInInch && !Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = true; Publicg.gtBenutzer.bInchWithFoot = true; }
+                            else if (Publicg.gtBenutzer.bMassAnzeigeInInch && Publicg.gtBenutzer.bInchWithFoot)
+                            { Publicg.gtBenutzer.bMassAnzeigeInInch = false; Publicg.gtBenutzer.bInchWithFoot = false; }
                             DoMasseinheitChanged.Invoke(this.canvas());
                             break;
                         }
                     case EnuCommandOptions.OnlyActiveCommandsVisible:
                         //Der Benutzer möchte nur die verfügbaren aktiven Ribbon Kommandos sehen oder alle Komandos sichtbar haben
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar = !global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar;
-                        MainWindowProxy.Instance.Options.SubItems[30].Checked = global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar;
+                        Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar = !Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar;
+                        MainWindowProxy.Instance.Options.SubItems[30].Checked = Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar;
                         DoRibbonCommandVisibility(false);
                         break;
                     case EnuCommandOptions.CADTopToolbarVisible:
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bCADToolbarSichtbarOben = !global::Publicg.gtBenutzer.bCADToolbarSichtbarOben;
-                        MainWindowProxy.Instance.Options.SubItems[32].Checked = global::Publicg.gtBenutzer.bCADToolbarSichtbarOben;
+                        Publicg.gtBenutzer.bCADToolbarSichtbarOben = !Publicg.gtBenutzer.bCADToolbarSichtbarOben;
+                        MainWindowProxy.Instance.Options.SubItems[32].Checked = Publicg.gtBenutzer.bCADToolbarSichtbarOben;
                         if (this.canvas() != null)
-                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Top, global::Publicg.gtBenutzer.bCADToolbarSichtbarOben);
+                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Top, Publicg.gtBenutzer.bCADToolbarSichtbarOben);
                         break;
                     case EnuCommandOptions.CADLeftToolbarVisible:
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bCADToolbarSichtbarLinks = !global::Publicg.gtBenutzer.bCADToolbarSichtbarLinks;
-                        MainWindowProxy.Instance.Options.SubItems[33].Checked = global::Publicg.gtBenutzer.bCADToolbarSichtbarLinks;
+                        Publicg.gtBenutzer.bCADToolbarSichtbarLinks = !Publicg.gtBenutzer.bCADToolbarSichtbarLinks;
+                        MainWindowProxy.Instance.Options.SubItems[33].Checked = Publicg.gtBenutzer.bCADToolbarSichtbarLinks;
                         if (this.canvas() != null)
-                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Left, global::Publicg.gtBenutzer.bCADToolbarSichtbarLinks);
+                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Left, Publicg.gtBenutzer.bCADToolbarSichtbarLinks);
                         break;
                     case EnuCommandOptions.CADBottomToolbarVisible:
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bCADToolbarSichtbarUnten = !global::Publicg.gtBenutzer.bCADToolbarSichtbarUnten;
-                        MainWindowProxy.Instance.Options.SubItems[34].Checked = global::Publicg.gtBenutzer.bCADToolbarSichtbarUnten;
+                        Publicg.gtBenutzer.bCADToolbarSichtbarUnten = !Publicg.gtBenutzer.bCADToolbarSichtbarUnten;
+                        MainWindowProxy.Instance.Options.SubItems[34].Checked = Publicg.gtBenutzer.bCADToolbarSichtbarUnten;
                         if (this.canvas() != null)
-                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Bottom, global::Publicg.gtBenutzer.bCADToolbarSichtbarUnten);
+                            this.canvas().SetCADComponentVisibility(Canvas.EnuCadComponent.Bottom, Publicg.gtBenutzer.bCADToolbarSichtbarUnten);
                         break;
                     case EnuCommandOptions.CADSketchIntegrated:
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bCADAuswertungIntegriert = !global::Publicg.gtBenutzer.bCADAuswertungIntegriert;
-                        MainWindowProxy.Instance.Options.SubItems[35].Checked = global::Publicg.gtBenutzer.bCADAuswertungIntegriert;
+                        Publicg.gtBenutzer.bCADAuswertungIntegriert = !Publicg.gtBenutzer.bCADAuswertungIntegriert;
+                        MainWindowProxy.Instance.Options.SubItems[35].Checked = Publicg.gtBenutzer.bCADAuswertungIntegriert;
                         break;
                     case EnuCommandOptions.CADClickFocus2Input:
                         iReturnVal = 0;
-                        global::Publicg.gtBenutzer.bCADClickFocusInsEingabefeld = !global::Publicg.gtBenutzer.bCADClickFocusInsEingabefeld;
-                        MainWindowProxy.Instance.Options.SubItems[36].Checked = global::Publicg.gtBenutzer.bCADClickFocusInsEingabefeld;
+                        Publicg.gtBenutzer.bCADClickFocusInsEingabefeld = !Publicg.gtBenutzer.bCADClickFocusInsEingabefeld;
+                        MainWindowProxy.Instance.Options.SubItems[36].Checked = Publicg.gtBenutzer.bCADClickFocusInsEingabefeld;
                         break;
                     // Recolours dock panels 0 to 10, the range rahMain accepts.
                     case EnuCommandOptions.CustomiveView:
@@ -3069,14 +3069,14 @@ namespace Telbetra.Construction.Design.Forms
                         GuiCallbacks.Optionen_KurzText();
                         break;
                     case EnuCommandStatusBar.ShowConstructionSafety:
-                        if (global::Publicg.gtSpezDat.bErfErrVorhanden)
+                        if (Publicg.gtSpezDat.bErfErrVorhanden)
                         {
                             bool _b_not_used = false;
                             GuiCallbacks.KS_Anzeige(false, ref _b_not_used);
                         }
                         break;
                     case EnuCommandStatusBar.ShowNotes:
-                        if (global::Public50.xiAnzHinw > 0)
+                        if (Public50.xiAnzHinw > 0)
                         {
                             bool _b_not_used = false;
                             GuiCallbacks.Hinweis_Anzeige(false, ref _b_not_used);
@@ -3188,7 +3188,7 @@ namespace Telbetra.Construction.Design.Forms
             le.Enabled = pbEnabled;
             mainpanelactions.SetRibbonOnlyActiveCommandsVisible(false);
             DoUpdateCommand(le);
-            mainpanelactions.SetRibbonOnlyActiveCommandsVisible(global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
+            mainpanelactions.SetRibbonOnlyActiveCommandsVisible(Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
         }
 
         public void SetListDownCommandEnabled(bool pbEnabled)
@@ -3197,7 +3197,7 @@ namespace Telbetra.Construction.Design.Forms
             le.Enabled = pbEnabled;
             mainpanelactions.SetRibbonOnlyActiveCommandsVisible(false);
             DoUpdateCommand(le);
-            mainpanelactions.SetRibbonOnlyActiveCommandsVisible(global::Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
+            mainpanelactions.SetRibbonOnlyActiveCommandsVisible(Publicg.gtBenutzer.bRibbonNurEnabledCommandsSichtbar);
         }
 
         //END ACTION PERFORMING FUNCTIONS
@@ -3446,7 +3446,7 @@ namespace Telbetra.Construction.Design.Forms
                 var lastTabIndex = MainWindowProxy.Instance.TabControl.SelectedIndex;
                 var newTabIndex = page.Index;
                 // True when bit value 8 of feature byte 11 is set.
-                bool bAuswertungBereitsDa = (((global::erfz25.Asc_C(global::Public50.CSaftmerk.merkmal11) & 8/* 0x0008 Bit 3 '*** Änderung: Bit 3*/) == 8) ? 1 : 0) != 0;
+                bool bAuswertungBereitsDa = (((erfz25.Asc_C(Public50.CSaftmerk.merkmal11) & 8/* 0x0008 Bit 3 '*** Änderung: Bit 3*/) == 8) ? 1 : 0) != 0;
                 if (m_bFirstTabChange || lastTabIndex != newTabIndex) {
                     // Dockable Pane anzeigen oder Ausblenden      
                     if (newTabIndex == 11 || newTabIndex == 12) // CAD    
@@ -3459,15 +3459,15 @@ namespace Telbetra.Construction.Design.Forms
                     // that evaluation's own category switch from re-entering this block.
                     if (newTabIndex == 12 && !m_bInChangeTabPageTo3DAuswertung) // K3Tec3D
                     {
-						if (!page.GetCanvas().Has3dConstruction() || bAuswertungBereitsDa || !global::Publicg.gtSchalter.b3DAuswertungBereitsDa) // Bei "Änderung" erneutes Auswerten aller CAD-TabPages
+						if (!page.GetCanvas().Has3dConstruction() || bAuswertungBereitsDa || !Publicg.gtSchalter.b3DAuswertungBereitsDa) // Bei "Änderung" erneutes Auswerten aller CAD-TabPages
 						{
 							m_bInChangeTabPageTo3DAuswertung = true;
-							global::Publicg.gtSchalter.bCADAuswertungUpdateExisting = true;
-							global::Publicg.gtSchalter.bAuswertungBereitsDa = false;
+							Publicg.gtSchalter.bCADAuswertungUpdateExisting = true;
+							Publicg.gtSchalter.bAuswertungBereitsDa = false;
 							Instance.DoCommand(8005, EnuCommandOverview.CadAnalysis.ToString(), false, false);
 							DoSelectCategory(12); // K3Tec3D
-							global::Publicg.gtSchalter.bCADAuswertungUpdateExisting = false;
-							global::Publicg.gtSchalter.b3DAuswertungBereitsDa = true;
+							Publicg.gtSchalter.bCADAuswertungUpdateExisting = false;
+							Publicg.gtSchalter.b3DAuswertungBereitsDa = true;
 							m_bInChangeTabPageTo3DAuswertung = false;
 						}
                     }              
@@ -3610,11 +3610,11 @@ namespace Telbetra.Construction.Design.Forms
 				// Sichern der Instanzen, mit denen später neu gezeichnet werden soll
 				m_lastMassbild = Public60.gpicMassbild;
 				m_lastMassbildOrK3Tec = Public60.gpicMassbildPBoxOrK3Tec;
-                m_bLastK3TecDarstellung = global::Publicg.gtDarstPar.bK3TecDarstellung;
+                m_bLastK3TecDarstellung = Publicg.gtDarstPar.bK3TecDarstellung;
 				Public60.gpicMassbild = currentMassbild;
 				m_pushedMassbild = currentMassbild;
 				Public60.gpicMassbildPBoxOrK3Tec = currentMassbild;
-                global::Publicg.gtDarstPar.bK3TecDarstellung = false;
+                Publicg.gtDarstPar.bK3TecDarstellung = false;
 			}
 			catch (System.Exception) { }
 		}
@@ -3627,7 +3627,7 @@ namespace Telbetra.Construction.Design.Forms
 				if (m_iMassbildStack != 0) return;
 				Public60.gpicMassbild = m_lastMassbild;
 				Public60.gpicMassbildPBoxOrK3Tec = m_lastMassbildOrK3Tec;
-                global::Publicg.gtDarstPar.bK3TecDarstellung = m_bLastK3TecDarstellung;
+                Publicg.gtDarstPar.bK3TecDarstellung = m_bLastK3TecDarstellung;
                 m_lastMassbild = null;
 				m_lastMassbildOrK3Tec = null;
 				m_pushedMassbild = null;
@@ -3909,11 +3909,11 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				if (canvas_in != null)
 				{
-					canvas_in.AddTextStyle(global::Publicg.gtDarstPar.tTextStyleNummern.sName, global::Publicg.gtDarstPar.tTextStyleNummern.sFont, global::Publicg.gtDarstPar.tTextStyleNummern.dHoehe, global::Publicg.gtDarstPar.tTextStyleNummern.bHoeheIstFest);
-					canvas_in.AddTextStyle(global::Publicg.gtDarstPar.tTextStyleProfilNamen.sName, global::Publicg.gtDarstPar.tTextStyleProfilNamen.sFont, global::Publicg.gtDarstPar.tTextStyleProfilNamen.dHoehe, global::Publicg.gtDarstPar.tTextStyleProfilNamen.bHoeheIstFest);
-					canvas_in.AddTextStyle(global::Publicg.gtDarstPar.tTextStyleMasse.sName, global::Publicg.gtDarstPar.tTextStyleMasse.sFont, global::Publicg.gtDarstPar.tTextStyleMasse.dHoehe, global::Publicg.gtDarstPar.tTextStyleMasse.bHoeheIstFest);
-					canvas_in.AddTextStyle(global::Publicg.gtDarstPar.tTextStyleSonstiges.sName, global::Publicg.gtDarstPar.tTextStyleSonstiges.sFont, global::Publicg.gtDarstPar.tTextStyleSonstiges.dHoehe, global::Publicg.gtDarstPar.tTextStyleSonstiges.bHoeheIstFest);
-					canvas_in.AddTextStyle(global::Publicg.gtDarstPar.tTextStyleEntwurf.sName, global::Publicg.gtDarstPar.tTextStyleEntwurf.sFont, global::Publicg.gtDarstPar.tTextStyleEntwurf.dHoehe, global::Publicg.gtDarstPar.tTextStyleEntwurf.bHoeheIstFest);
+					canvas_in.AddTextStyle(Publicg.gtDarstPar.tTextStyleNummern.sName, Publicg.gtDarstPar.tTextStyleNummern.sFont, Publicg.gtDarstPar.tTextStyleNummern.dHoehe, Publicg.gtDarstPar.tTextStyleNummern.bHoeheIstFest);
+					canvas_in.AddTextStyle(Publicg.gtDarstPar.tTextStyleProfilNamen.sName, Publicg.gtDarstPar.tTextStyleProfilNamen.sFont, Publicg.gtDarstPar.tTextStyleProfilNamen.dHoehe, Publicg.gtDarstPar.tTextStyleProfilNamen.bHoeheIstFest);
+					canvas_in.AddTextStyle(Publicg.gtDarstPar.tTextStyleMasse.sName, Publicg.gtDarstPar.tTextStyleMasse.sFont, Publicg.gtDarstPar.tTextStyleMasse.dHoehe, Publicg.gtDarstPar.tTextStyleMasse.bHoeheIstFest);
+					canvas_in.AddTextStyle(Publicg.gtDarstPar.tTextStyleSonstiges.sName, Publicg.gtDarstPar.tTextStyleSonstiges.sFont, Publicg.gtDarstPar.tTextStyleSonstiges.dHoehe, Publicg.gtDarstPar.tTextStyleSonstiges.bHoeheIstFest);
+					canvas_in.AddTextStyle(Publicg.gtDarstPar.tTextStyleEntwurf.sName, Publicg.gtDarstPar.tTextStyleEntwurf.sFont, Publicg.gtDarstPar.tTextStyleEntwurf.dHoehe, Publicg.gtDarstPar.tTextStyleEntwurf.bHoeheIstFest);
 				}
 			}
 			catch (System.Exception) { }
@@ -3940,21 +3940,21 @@ namespace Telbetra.Construction.Design.Forms
 				};
                 if (canvas_in != null)
                 {
-                    DarstParamK3TecTextStyle tEntw = global::Publicg.gtDarstPar.tTextStyleNummern;
+                    DarstParamK3TecTextStyle tEntw = Publicg.gtDarstPar.tTextStyleNummern;
                     FillTxtStyle(canvas_in, ref tEntw);
-                    global::Publicg.gtDarstPar.tTextStyleNummern = tEntw;
-                    tEntw = global::Publicg.gtDarstPar.tTextStyleProfilNamen;
+                    Publicg.gtDarstPar.tTextStyleNummern = tEntw;
+                    tEntw = Publicg.gtDarstPar.tTextStyleProfilNamen;
                     FillTxtStyle(canvas_in, ref tEntw);
-                    global::Publicg.gtDarstPar.tTextStyleProfilNamen = tEntw;
-                    tEntw = global::Publicg.gtDarstPar.tTextStyleMasse;
+                    Publicg.gtDarstPar.tTextStyleProfilNamen = tEntw;
+                    tEntw = Publicg.gtDarstPar.tTextStyleMasse;
                     FillTxtStyle(canvas_in, ref tEntw);
-                    global::Publicg.gtDarstPar.tTextStyleMasse = tEntw;
-                    tEntw = global::Publicg.gtDarstPar.tTextStyleSonstiges;
+                    Publicg.gtDarstPar.tTextStyleMasse = tEntw;
+                    tEntw = Publicg.gtDarstPar.tTextStyleSonstiges;
                     FillTxtStyle(canvas_in, ref tEntw);
-                    global::Publicg.gtDarstPar.tTextStyleSonstiges = tEntw;
-                    tEntw = global::Publicg.gtDarstPar.tTextStyleEntwurf;
+                    Publicg.gtDarstPar.tTextStyleSonstiges = tEntw;
+                    tEntw = Publicg.gtDarstPar.tTextStyleEntwurf;
                     FillTxtStyle(canvas_in, ref tEntw);
-                    global::Publicg.gtDarstPar.tTextStyleEntwurf = tEntw;
+                    Publicg.gtDarstPar.tTextStyleEntwurf = tEntw;
 
                 }
             }
@@ -3973,12 +3973,12 @@ namespace Telbetra.Construction.Design.Forms
 				{
 					return txtstyle.sFont + ";" + txtstyle.dHoeheOrig.ToString() + ";" + txtstyle.bHoeheIstFest.ToString();
 				};
-				string sPathFromUserData = Path.Combine(SystemSettings.Instance.DataPath, $"user_Erf_K3Tec_{(global::Public50.CSaftmerk.bearbeiter.ToString().Trim())}.ini");
-				Kernel32.WritePrivateProfileString("Textstyles", "Numbers", DataToString(global::Publicg.gtDarstPar.tTextStyleNummern), sPathFromUserData);
-				Kernel32.WritePrivateProfileString("Textstyles", "ProfileNames", DataToString(global::Publicg.gtDarstPar.tTextStyleProfilNamen), sPathFromUserData);
-				Kernel32.WritePrivateProfileString("Textstyles", "Dimensions", DataToString(global::Publicg.gtDarstPar.tTextStyleMasse), sPathFromUserData);
-				Kernel32.WritePrivateProfileString("Textstyles", "Layout", DataToString(global::Publicg.gtDarstPar.tTextStyleEntwurf), sPathFromUserData);
-				Kernel32.WritePrivateProfileString("Textstyles", "Other", DataToString(global::Publicg.gtDarstPar.tTextStyleSonstiges), sPathFromUserData);
+				string sPathFromUserData = Path.Combine(SystemSettings.Instance.DataPath, $"user_Erf_K3Tec_{(Public50.CSaftmerk.bearbeiter.ToString().Trim())}.ini");
+				Kernel32.WritePrivateProfileString("Textstyles", "Numbers", DataToString(Publicg.gtDarstPar.tTextStyleNummern), sPathFromUserData);
+				Kernel32.WritePrivateProfileString("Textstyles", "ProfileNames", DataToString(Publicg.gtDarstPar.tTextStyleProfilNamen), sPathFromUserData);
+				Kernel32.WritePrivateProfileString("Textstyles", "Dimensions", DataToString(Publicg.gtDarstPar.tTextStyleMasse), sPathFromUserData);
+				Kernel32.WritePrivateProfileString("Textstyles", "Layout", DataToString(Publicg.gtDarstPar.tTextStyleEntwurf), sPathFromUserData);
+				Kernel32.WritePrivateProfileString("Textstyles", "Other", DataToString(Publicg.gtDarstPar.tTextStyleSonstiges), sPathFromUserData);
 			}
 			catch (Exception) { }
 		}
@@ -4011,24 +4011,24 @@ namespace Telbetra.Construction.Design.Forms
                         }
                     }
                 };
-                string sPathFromUserData = Path.Combine(SystemSettings.Instance.DataPath, $"user_Erf_K3Tec_{(global::Public50.CSaftmerk.bearbeiter.ToString().Trim())}.ini");
+                string sPathFromUserData = Path.Combine(SystemSettings.Instance.DataPath, $"user_Erf_K3Tec_{(Public50.CSaftmerk.bearbeiter.ToString().Trim())}.ini");
 				if (File.Exists(sPathFromUserData))
 				{
-					DarstParamK3TecTextStyle tEntw = global::Publicg.gtDarstPar.tTextStyleNummern;
+					DarstParamK3TecTextStyle tEntw = Publicg.gtDarstPar.tTextStyleNummern;
 					TextStyleDataFromIniFile(ref tEntw, "Numbers", sPathFromUserData);
-					global::Publicg.gtDarstPar.tTextStyleNummern = tEntw;
-					tEntw = global::Publicg.gtDarstPar.tTextStyleProfilNamen;
+					Publicg.gtDarstPar.tTextStyleNummern = tEntw;
+					tEntw = Publicg.gtDarstPar.tTextStyleProfilNamen;
 					TextStyleDataFromIniFile(ref tEntw, "ProfileNames", sPathFromUserData);
-					global::Publicg.gtDarstPar.tTextStyleProfilNamen = tEntw;
-					tEntw = global::Publicg.gtDarstPar.tTextStyleMasse;
+					Publicg.gtDarstPar.tTextStyleProfilNamen = tEntw;
+					tEntw = Publicg.gtDarstPar.tTextStyleMasse;
 					TextStyleDataFromIniFile(ref tEntw, "Dimensions", sPathFromUserData);
-					global::Publicg.gtDarstPar.tTextStyleMasse = tEntw;
-					tEntw = global::Publicg.gtDarstPar.tTextStyleEntwurf;
+					Publicg.gtDarstPar.tTextStyleMasse = tEntw;
+					tEntw = Publicg.gtDarstPar.tTextStyleEntwurf;
 					TextStyleDataFromIniFile(ref tEntw, "Layout", sPathFromUserData);
-					global::Publicg.gtDarstPar.tTextStyleEntwurf = tEntw;
-					tEntw = global::Publicg.gtDarstPar.tTextStyleSonstiges;
+					Publicg.gtDarstPar.tTextStyleEntwurf = tEntw;
+					tEntw = Publicg.gtDarstPar.tTextStyleSonstiges;
 					TextStyleDataFromIniFile(ref tEntw, "Other", sPathFromUserData);
-					global::Publicg.gtDarstPar.tTextStyleSonstiges = tEntw;
+					Publicg.gtDarstPar.tTextStyleSonstiges = tEntw;
 				}
 			}
 			catch (Exception) { }

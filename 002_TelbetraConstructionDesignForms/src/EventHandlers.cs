@@ -161,7 +161,7 @@ namespace Telbetra.Construction.Design.Forms
 						}
 					case MouseEventEnums.AT_Type.AT_DOWN:
 						{
-							if (Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert(600))
+							if (Callbacks.Modul_Initialisiert(600))
 							{
 								DesignPanel.conSprossen.Canvas.SetFocus();
 							}
@@ -2474,7 +2474,7 @@ namespace Telbetra.Construction.Design.Forms
                         // swallowed so that the close logic still runs. bKommeAusQueryUnload tells
                         // the validation code that it is being called from closing.
                         Publicg.gtSchalter.bKommeAusQueryUnload = true;
-                        Telbetra.Construction.Design.Shared.VB6.ValidateControls(DesignPanel.Instance);
+                        VB6.ValidateControls(DesignPanel.Instance);
                         ContainerControl rahMain = DesignPanel.Instance.rahMain(GlobalShared.giIndexMain);
                         if (rahMain != null)
                         {

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Telbetra.Construction.Design.Shared;
-using Telbetra.Construction.Design.Shared.Einstellungen;
 using Telbetra.UI.Interop;
 using Telbetra.UI.Interop.Mfc;
 

@@ -373,7 +373,7 @@ namespace Telbetra.Construction.Design.Forms
 		[DebuggerStepThrough]
 		private void InitializeComponent()
 		{
-			if (global::Publicg.gtSchalter.bK3Tec_Konstruktionsbezugzeichnungsfenster)
+			if (Publicg.gtSchalter.bK3Tec_Konstruktionsbezugzeichnungsfenster)
 			{
 				Canvas = new Telbetra.Construction.Design.Controls.Canvas(Construction.Design.Controls.Canvas.EnuDrawingAreaType.CanvasK3Tec, true, true);
 				Canvas.SetK3TecMouseEventInterface(new K3TecMouseEvents());

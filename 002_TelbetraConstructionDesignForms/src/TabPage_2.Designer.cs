@@ -13,7 +13,7 @@ namespace Telbetra.Construction.Design.Forms
         [System.Diagnostics.DebuggerStepThrough()]
 		private void InitializeComponent()
 		{
-			if ((global::Publicg.gtSchalter.bK3Tec_Bemassungszeichnungsfenster))
+			if ((Publicg.gtSchalter.bK3Tec_Bemassungszeichnungsfenster))
 			{
 				Canvas = new Canvas(Canvas.EnuDrawingAreaType.Viewer3d, withScroller: true, sketchAreaComponents: false);
 				Canvas.SetK3TecMouseEventInterface(new K3TecMouseEvents());

@@ -313,7 +313,7 @@ namespace Telbetra.Construction.Design.Forms
 
 			try
 			{
-				if (!global::Publicg.gtSchalter.bBemCheckAus)
+				if (!Publicg.gtSchalter.bBemCheckAus)
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CHK_Click.Invoke(Index);
 				}
@@ -332,7 +332,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				// The callback runs only when module 200 reports as initialized; a click before
 				// that point is ignored without effect.
-				if ((Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert.Invoke(200)))
+				if ((Callbacks.Modul_Initialisiert.Invoke(200)))
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CMD_Ok_Click.Invoke();
 				}
@@ -347,7 +347,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				if ((Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert.Invoke(200)))
+				if ((Callbacks.Modul_Initialisiert.Invoke(200)))
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CMD_Esc_Click.Invoke();
 				}
@@ -370,7 +370,7 @@ namespace Telbetra.Construction.Design.Forms
 
 			try
 			{
-				if (Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert.Invoke(200))
+				if (Callbacks.Modul_Initialisiert.Invoke(200))
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CMD_Ok_KeyDown.Invoke(ref Shift, ref KeyCode);
 				}
@@ -395,7 +395,7 @@ namespace Telbetra.Construction.Design.Forms
 
 			try
 			{
-				if ((Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert.Invoke(200)))
+				if ((Callbacks.Modul_Initialisiert.Invoke(200)))
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CMD_Click.Invoke(Index, string.Empty, Doppelklick, X, Y);
 				}
@@ -415,7 +415,7 @@ namespace Telbetra.Construction.Design.Forms
 
 			try
 			{
-				if ((Telbetra.Construction.Design.Forms.Callbacks.Modul_Initialisiert.Invoke(200)))
+				if ((Callbacks.Modul_Initialisiert.Invoke(200)))
 				{
 					Telbetra.Construction.Design.Forms.GuiCallbacks.BEM_CMD_KeyDown.Invoke(Index, ref Shift, ref KeyCode);
 				}

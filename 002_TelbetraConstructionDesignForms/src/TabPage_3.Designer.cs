@@ -45,27 +45,27 @@ namespace Telbetra.Construction.Design.Forms
 				lkBeschlag.Imageliste = DesignPanel.imlProg;
 				lkBeschlag.ImageSetzen(1, 108);
 				lkBeschlag.ImageSetzen(3, 39);
-				lkBeschlag.ToolTipDelegate = Telbetra.Construction.Design.BindungPublic_60.Public60.gdelTextHolen;
+				lkBeschlag.ToolTipDelegate = Public60.gdelTextHolen;
 				lkBeschlag.TagAuswerten();
 				
 				
-				Canvas.HelpBar.GotFocus += new EventHandler(this.EventHandlers.picHilfe_GotFocus);
-				Canvas.HelpBar.Paint += new PaintEventHandler(this.EventHandlers.picHilfe_Paint);
+				Canvas.HelpBar.GotFocus += new EventHandler(EventHandlers.picHilfe_GotFocus);
+				Canvas.HelpBar.Paint += new PaintEventHandler(EventHandlers.picHilfe_Paint);
 				if (Canvas.DrawingArea != null)
 				{
-					Canvas.DrawingArea.Click += new EventHandler(this.EventHandlers.picMassbild_Click);
-					Canvas.DrawingArea.DoubleClick += new EventHandler(this.EventHandlers.picMassbild_DoubleClick);
-					Canvas.DrawingArea.MouseDown += new MouseEventHandler(this.EventHandlers.picMassbild_MouseDown);
-					Canvas.DrawingArea.MouseMove += new MouseEventHandler(this.EventHandlers.picMassbild_MouseMove);
-					Canvas.DrawingArea.MouseUp += new MouseEventHandler(this.EventHandlers.picMassbild_MouseUp);
-					Canvas.DrawingArea.KeyDown += new KeyEventHandler(this.EventHandlers.picMassbild_KeyDown);
-					Canvas.DrawingArea.Paint += new PaintEventHandler(this.EventHandlers.picMassbild_Paint);
-					Canvas.DrawingArea.DragDrop += new DragEventHandler(this.EventHandlers.picMassbild_DragDrop);
-					Canvas.DrawingArea.DragOver += new DragEventHandler(this.EventHandlers.picMassbild_DragOver);
-					Canvas.DrawingArea.GotFocus += new EventHandler(this.EventHandlers.picMassbild_GotFocus);
+					Canvas.DrawingArea.Click += new EventHandler(EventHandlers.picMassbild_Click);
+					Canvas.DrawingArea.DoubleClick += new EventHandler(EventHandlers.picMassbild_DoubleClick);
+					Canvas.DrawingArea.MouseDown += new MouseEventHandler(EventHandlers.picMassbild_MouseDown);
+					Canvas.DrawingArea.MouseMove += new MouseEventHandler(EventHandlers.picMassbild_MouseMove);
+					Canvas.DrawingArea.MouseUp += new MouseEventHandler(EventHandlers.picMassbild_MouseUp);
+					Canvas.DrawingArea.KeyDown += new KeyEventHandler(EventHandlers.picMassbild_KeyDown);
+					Canvas.DrawingArea.Paint += new PaintEventHandler(EventHandlers.picMassbild_Paint);
+					Canvas.DrawingArea.DragDrop += new DragEventHandler(EventHandlers.picMassbild_DragDrop);
+					Canvas.DrawingArea.DragOver += new DragEventHandler(EventHandlers.picMassbild_DragOver);
+					Canvas.DrawingArea.GotFocus += new EventHandler(EventHandlers.picMassbild_GotFocus);
 				}
 				
-				this.MouseMove += new System.Windows.Forms.MouseEventHandler(this.EventHandlers.EventPropertiesMouseMove);
+				this.MouseMove += new System.Windows.Forms.MouseEventHandler(EventHandlers.EventPropertiesMouseMove);
 			}
 		}
 		
@@ -132,23 +132,23 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				try
 				{
-					Canvas.HelpBar.GotFocus -= new EventHandler(this.EventHandlers.picHilfe_GotFocus);
-					Canvas.HelpBar.Paint -= new PaintEventHandler(this.EventHandlers.picHilfe_Paint);
+					Canvas.HelpBar.GotFocus -= new EventHandler(EventHandlers.picHilfe_GotFocus);
+					Canvas.HelpBar.Paint -= new PaintEventHandler(EventHandlers.picHilfe_Paint);
 					if (Canvas.DrawingArea != null)
 					{
-						Canvas.DrawingArea.Click -= new EventHandler(this.EventHandlers.picMassbild_Click);
-						Canvas.DrawingArea.DoubleClick -= new EventHandler(this.EventHandlers.picMassbild_DoubleClick);
-						Canvas.DrawingArea.MouseDown -= new MouseEventHandler(this.EventHandlers.picMassbild_MouseDown);
-						Canvas.DrawingArea.MouseMove -= new MouseEventHandler(this.EventHandlers.picMassbild_MouseMove);
-						Canvas.DrawingArea.MouseUp -= new MouseEventHandler(this.EventHandlers.picMassbild_MouseUp);
-						Canvas.DrawingArea.KeyDown -= new KeyEventHandler(this.EventHandlers.picMassbild_KeyDown);
-						Canvas.DrawingArea.Paint -= new PaintEventHandler(this.EventHandlers.picMassbild_Paint);
-						Canvas.DrawingArea.DragDrop -= new DragEventHandler(this.EventHandlers.picMassbild_DragDrop);
-						Canvas.DrawingArea.DragOver -= new DragEventHandler(this.EventHandlers.picMassbild_DragOver);
-						Canvas.DrawingArea.GotFocus -= new EventHandler(this.EventHandlers.picMassbild_GotFocus);
+						Canvas.DrawingArea.Click -= new EventHandler(EventHandlers.picMassbild_Click);
+						Canvas.DrawingArea.DoubleClick -= new EventHandler(EventHandlers.picMassbild_DoubleClick);
+						Canvas.DrawingArea.MouseDown -= new MouseEventHandler(EventHandlers.picMassbild_MouseDown);
+						Canvas.DrawingArea.MouseMove -= new MouseEventHandler(EventHandlers.picMassbild_MouseMove);
+						Canvas.DrawingArea.MouseUp -= new MouseEventHandler(EventHandlers.picMassbild_MouseUp);
+						Canvas.DrawingArea.KeyDown -= new KeyEventHandler(EventHandlers.picMassbild_KeyDown);
+						Canvas.DrawingArea.Paint -= new PaintEventHandler(EventHandlers.picMassbild_Paint);
+						Canvas.DrawingArea.DragDrop -= new DragEventHandler(EventHandlers.picMassbild_DragDrop);
+						Canvas.DrawingArea.DragOver -= new DragEventHandler(EventHandlers.picMassbild_DragOver);
+						Canvas.DrawingArea.GotFocus -= new EventHandler(EventHandlers.picMassbild_GotFocus);
 					}
 					
-					this.MouseMove -= new System.Windows.Forms.MouseEventHandler(this.EventHandlers.EventPropertiesMouseMove);
+					this.MouseMove -= new System.Windows.Forms.MouseEventHandler(EventHandlers.EventPropertiesMouseMove);
 					
 					if (disposing)
 					{
@@ -233,7 +233,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_cmdF1(Index);
 				}
@@ -250,7 +250,7 @@ namespace Telbetra.Construction.Design.Forms
 			//Listenkopfklick
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					if (DateAndTime.Timer - meKlickZeit > 0.5)
 					{
@@ -285,7 +285,7 @@ namespace Telbetra.Construction.Design.Forms
 		
 		private void livBeschlag_ColumnClick(System.Object eventSender, System.Windows.Forms.ColumnClickEventArgs eventArgs)
 		{
-			if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+			if (Callbacks.Modul_Initialisiert(300))
 			{
 				
 				ColumnHeader liskKopf = ((System.Windows.Forms.ListView) livBeschlag).Columns[eventArgs.Column];
@@ -309,7 +309,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_GotFokus();
 				}
@@ -328,7 +328,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_KeyDown(ref Shift, ref KeyCode);
 				}
@@ -347,7 +347,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_KeyUp(ref Shift, ref KeyCode);
 				}
@@ -363,7 +363,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_LostFokus();
 				}
@@ -379,7 +379,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_MouseUp();
 				}
@@ -396,7 +396,7 @@ namespace Telbetra.Construction.Design.Forms
 			bool Cancel = eventArgs.Cancel;
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_ListView_Validate(ref Cancel);
 				}
@@ -414,7 +414,7 @@ namespace Telbetra.Construction.Design.Forms
 			short Index = ((System.Windows.Forms.Control) eventSender).GetIndex();
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_Edit_Change(ref Index);
 				}
@@ -431,7 +431,7 @@ namespace Telbetra.Construction.Design.Forms
 			short Index = ((System.Windows.Forms.Control) eventSender).GetIndex();
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_Edit_GotFokus(ref Index);
 				}
@@ -451,7 +451,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_Edit_KeyDown(ref Shift, ref KeyCode);
 				}
@@ -470,7 +470,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_Edit_KeyPress(ref KeyAscii);
 				}
@@ -498,7 +498,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Telbetra.Construction.Design.Controls.Callbacks.Modul_Initialisiert(300))
+				if (Callbacks.Modul_Initialisiert(300))
 				{
 					GuiCallbacks.BES_Edit_KeyDown(ref Shift, ref KeyCode);
 					DesignPanel.EingabeAnzahlPruefung(this.ediBeschlag(Index));

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Telbetra.Construction;
-using Telbetra.Construction.Interop.UserForms;
 using Telbetra.Construction.Design.Controls;
 using Telbetra.Telbetra3d.Base;
 using Telbetra.Framework;

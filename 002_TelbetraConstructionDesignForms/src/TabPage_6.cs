@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using static Publicg;
+using static Telbetra.Construction.Publicg;
 using Telbetra.Framework;
 using Telbetra.Construction.Design.Forms.DockablePanel;
 

@@ -881,7 +881,7 @@ namespace Telbetra.Construction.Design.Forms
                 {
                     // While gtSchalter.bBemCheckAus is set, option changes are not forwarded, so
                     // setting options from code does not trigger the callback.
-                    if (!global::Publicg.gtSchalter.bBemCheckAus && Callbacks.Modul_Initialisiert(700))
+                    if (!Publicg.gtSchalter.bBemCheckAus && Callbacks.Modul_Initialisiert(700))
                         GuiCallbacks.GLS_OptEinfg(ref Index);
                 }
                 catch
@@ -933,7 +933,7 @@ namespace Telbetra.Construction.Design.Forms
                 short Index = eventSenderRB.GetIndex();
                 try
                 {
-                    if (!global::Publicg.gtSchalter.bBemCheckAus && Callbacks.Modul_Initialisiert(700))
+                    if (!Publicg.gtSchalter.bBemCheckAus && Callbacks.Modul_Initialisiert(700))
                         GuiCallbacks.GLS_Toolbar_ModusArtikel(ref Index);
                 }
                 catch
@@ -1184,7 +1184,7 @@ namespace Telbetra.Construction.Design.Forms
         [System.Diagnostics.DebuggerStepThrough]
         private void InitializeComponent()
         {
-            if (global::Publicg.gtSchalter.bK3Tec_Fuellungszeichnungsfenster)
+            if (Publicg.gtSchalter.bK3Tec_Fuellungszeichnungsfenster)
             {
                 Canvas = new Canvas(Canvas.EnuDrawingAreaType.canvasK3Tec, true, true);
                 Canvas.SetK3TecMouseEventInterface(new K3TecMouseEvents());

@@ -8,10 +8,8 @@ using Telbetra.Construction.Design.Controls;
 using Telbetra.Framework;
 using Telbetra.Construction.Design.Forms.DockablePanel;
 
-using gtSchalter = Publicg.gtSchalter;
-using gtTexte = Publicg.gtTexte;
 using static Telbetra.Construction.Design.Forms.Public60;
-using static Telbetra.Construction.Design.Forms.Callbacks;
+using static Telbetra.Construction.Callbacks;
 using static Telbetra.Construction.Design.Forms.GuiCallbacks;
 namespace Telbetra.Construction.Design.Forms
 {
@@ -621,7 +619,7 @@ namespace Telbetra.Construction.Design.Forms
 		private void InitializeComponent()
 		{
 
-			if (gtSchalter.bK3Tec_Uebersichtszeichnungsfenster)
+			if (Publicg.gtSchalter.bK3Tec_Uebersichtszeichnungsfenster)
 			{
 				this.Canvas = new Canvas(Canvas.EnuDrawingAreaType.K3TecGeneric, hScrollBarEnabled: true, vScrollBarEnabled: true);
 				this.Canvas.SetK3TecMouseEventInterface(new K3TecMouseEvents());

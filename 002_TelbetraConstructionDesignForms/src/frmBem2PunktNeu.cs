@@ -18,14 +18,11 @@ using ApplicationServices = Microsoft.VisualBasic.Devices.ServerComputer;
 using Microsoft.VisualBasic;
 using Telbetra.Construction.Design;
 using System.Windows.Input;
-using Telbetra.Construction.Design.Interface;
 using Telbetra.Construction.Design.Shared;
 using Telbetra.Construction.Design.Forms;
-using Telbetra.Construction.Controls;
 using Telbetra.Telbetra3d.Interface;
 using Telbetra.Telbetra3d.Base;
 using Telbetra.Telbetra3d.Extern;
-using Telbetra.Construction.ImportExport;
 using Telbetra.Construction.K3TecInterface;
 using Telbetra.Construction;
 

@@ -4,10 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Construction.Design;
-using Telbetra.Construction.ESPSketches;
-using Telbetra.Construction.Modules;
-using Telbetra.Construction.Properties;
-using Telbetra.Construction.Serializer;
 using Telbetra.Construction.Types;
 using Telbetra.Framework.Debugging;
 using Telbetra.Framework.Debugging.Trace;
@@ -245,20 +241,20 @@ namespace Telbetra.Construction.Design.Forms
         {
             // Snapshot of the shared display parameters; every global changed below is put back at
             // the end, so other views keep their zoom, origin and text size.
-            mtDarstPar = global::Publicg.gtDarstPar.Clone();
-            global::Publicg.gtDarstPar.iZoom = 3;
-            global::Publicg.gtDarstPar.iNr[global::Publicg.gtDarstPar.iZoom] = miSprFeld;
+            mtDarstPar = Publicg.gtDarstPar.Clone();
+            Publicg.gtDarstPar.iZoom = 3;
+            Publicg.gtDarstPar.iNr[Publicg.gtDarstPar.iZoom] = miSprFeld;
             DesignPanel.Instance.pushMassbild(picEspForm);
-            global::Publicg.gtDarstPar.iXnull = 40;
-            global::Publicg.gtDarstPar.iYnull = 40;
-            global::Publicg.gtDarstPar.iTextBreite = 10;
-            global::Publicg.gtDarstPar.iTextHoehe = 10;
-            global::Publicg.gtSchalter.bBildBohneAufd = true;
+            Publicg.gtDarstPar.iXnull = 40;
+            Publicg.gtDarstPar.iYnull = 40;
+            Publicg.gtDarstPar.iTextBreite = 10;
+            Publicg.gtDarstPar.iTextHoehe = 10;
+            Publicg.gtSchalter.bBildBohneAufd = true;
             // Remember the user's filled-profile setting so the preview can draw unfilled outlines
             // and then restore it.
-            mbGefuellteProfile = global::Publicg.gtBenutzer.bGefuellteProfile;
-            global::Publicg.gtBenutzer.bGefuellteProfile = false;
-            global::Publicg.gtSchalter.bClsMitHinterGrund2 = true;
+            mbGefuellteProfile = Publicg.gtBenutzer.bGefuellteProfile;
+            Publicg.gtBenutzer.bGefuellteProfile = false;
+            Publicg.gtSchalter.bClsMitHinterGrund2 = true;
             // Index 0 selects the "Y\\" key; any other value builds "YY" plus the index, e.g. 5
             // gives "YY5".
             if (miIdxBen == 0)
@@ -275,13 +271,13 @@ namespace Telbetra.Construction.Design.Forms
             }
             // Restore in reverse order of setup; popMassbild must pair with the pushMassbild above
             // or the drawing target stays redirected to the preview.
-            global::Publicg.gtSchalter.bClsMitHinterGrund2 = false;
-            global::Publicg.gtBenutzer.bGefuellteProfile = mbGefuellteProfile;
-            global::Publicg.gtSchalter.bBildBohneAufd = false;
+            Publicg.gtSchalter.bClsMitHinterGrund2 = false;
+            Publicg.gtBenutzer.bGefuellteProfile = mbGefuellteProfile;
+            Publicg.gtSchalter.bBildBohneAufd = false;
             DesignPanel.Instance.popMassbild();
             // Reassigned as a clone, so later changes to the global cannot alter the saved
             // snapshot.
-            global::Publicg.gtDarstPar = mtDarstPar.Clone();
+            Publicg.gtDarstPar = mtDarstPar.Clone();
             return;
         }
 

@@ -11,7 +11,6 @@ namespace Telbetra.Construction.Design.Forms
     using Telbetra.Telbetra3d;
     using Microsoft.VisualBasic;
     using Microsoft.VisualBasic.CompilerServices;
-    using Microsoft.VisualBasic.Compatibility.VB6;
 
     public partial class frmFarbLoad : DialogBase
     {
@@ -137,7 +136,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 FileManager.FileGet(2, ref puffer, (long) satz, false, false);
                 tSchema.Deserialize(puffer);
-                global::erfz25.ALLG_ByteInString(true, false, ref name, 0, 0, tSchema.sName.y, 2, false);
+                erfz25.ALLG_ByteInString(true, false, ref name, 0, 0, tSchema.sName.y, 2, false);
                 name = Strings.Trim(name);
                 this.comFarbLoad.Items.Add(name);
             }

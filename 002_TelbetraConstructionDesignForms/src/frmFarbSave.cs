@@ -34,10 +34,10 @@ namespace Telbetra.Construction.Design.Forms
             this.miSchemaGel = piSchemaGel;
             this.msSchemaGel = psSchemaGel;
             this.miAnzSchema = piAnzSchema;
-            this.msSchema = (string[]) global::erfz27.AllgClassCopy(psSchema);
+            this.msSchema = (string[]) erfz27.AllgClassCopy(psSchema);
             this.ShowDialog();
             piAnzSchema = this.miAnzSchema;
-            psSchema = (string[]) global::erfz27.AllgClassCopy(this.msSchema);
+            psSchema = (string[]) erfz27.AllgClassCopy(this.msSchema);
             return this.miIdx;
         }
 
@@ -86,14 +86,14 @@ namespace Telbetra.Construction.Design.Forms
             short msgno = 0;
             if (name == string.Empty)
             {
-                global::Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x241, false);
-                global::erfz04.ALLG_FEHL_auswerten(ref msgno);
+                Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x241, false);
+                erfz04.ALLG_FEHL_auswerten(ref msgno);
                 flag = false;
             }
             else if ((name == Public60.gsStandardFarbSchema) | (name == (Public60.gsStandardFarbSchema + " 256")) | (name == Public60.gsStandardFarbSchemaRG))
             {
-                global::Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x23f, false);
-                global::erfz04.ALLG_FEHL_auswerten(ref msgno);
+                Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x23f, false);
+                erfz04.ALLG_FEHL_auswerten(ref msgno);
                 flag = false;
             }
             else

@@ -1,4 +1,3 @@
-using Microsoft.VisualBasic.Compatibility;
 using System;
 using System.ComponentModel;
 using System.Diagnostics;
@@ -103,14 +102,14 @@ namespace Telbetra.Construction.Design.Forms
 
             chkFlgOptFeld[0].Enabled = true;
             // When the system is required, the box is checked and locked, so OK always stores 512.
-            if (mbSystemMuss || (global::Publicg.gtBenutzer.iOptionenFeld & 512) > 0)
+            if (mbSystemMuss || (Publicg.gtBenutzer.iOptionenFeld & 512) > 0)
             {
                 chkFlgOptFeld[0].CheckState = CheckState.Checked;
                 if (mbSystemMuss)
                     chkFlgOptFeld[0].Enabled = false;
             }
 
-            if ((global::Publicg.gtBenutzer.iOptionenFeld & 1024) > 0)
+            if ((Publicg.gtBenutzer.iOptionenFeld & 1024) > 0)
                 chkFlgOptFeld[1].CheckState = CheckState.Checked;
 
             if (mbNichtZulaessig)
@@ -122,17 +121,17 @@ namespace Telbetra.Construction.Design.Forms
 
                 rahOptSeite.Enabled = false;
             }
-            else if ((global::Publicg.gtBenutzer.iOptionenFeld & 383) > 0)
+            else if ((Publicg.gtBenutzer.iOptionenFeld & 383) > 0)
             {
                 chkFlgOptFeld[2].CheckState = CheckState.Checked;
 
-                if ((global::Publicg.gtBenutzer.iOptionenFeld & 1) > 0)
+                if ((Publicg.gtBenutzer.iOptionenFeld & 1) > 0)
                     chkFlgOptSeite[0].CheckState = CheckState.Checked;
                 if (Public60.gtDatenFlgOption.bHolz == true)
                 {
-                    if ((global::Publicg.gtBenutzer.iOptionenFeld & 2) > 0)
+                    if ((Publicg.gtBenutzer.iOptionenFeld & 2) > 0)
                         chkFlgOptSeite[1].CheckState = CheckState.Checked;
-                    if ((global::Publicg.gtBenutzer.iOptionenFeld & 4096) > 0)
+                    if ((Publicg.gtBenutzer.iOptionenFeld & 4096) > 0)
                         chkFlgOptSeite[7].CheckState = CheckState.Checked;
                 }
                 else
@@ -142,21 +141,21 @@ namespace Telbetra.Construction.Design.Forms
                     chkFlgOptSeite[7].Visible = false;
                 }
 
-                if ((global::Publicg.gtBenutzer.iOptionenFeld & 4) > 0)
+                if ((Publicg.gtBenutzer.iOptionenFeld & 4) > 0)
                     chkFlgOptSeite[2].CheckState = CheckState.Checked;
                 if (Public60.gtDatenFlgOption.bHolz == true)
                 {
-                    if ((global::Publicg.gtBenutzer.iOptionenFeld & 16) > 0)
+                    if ((Publicg.gtBenutzer.iOptionenFeld & 16) > 0)
                         chkFlgOptSeite[5].CheckState = CheckState.Checked;
                 }
                 else
                     chkFlgOptSeite[5].Visible = false;
 
-                if ((global::Publicg.gtBenutzer.iOptionenFeld & 32) > 0)
+                if ((Publicg.gtBenutzer.iOptionenFeld & 32) > 0)
                     chkFlgOptSeite[3].CheckState = CheckState.Checked;
-                if ((global::Publicg.gtBenutzer.iOptionenFeld & 64) > 0)
+                if ((Publicg.gtBenutzer.iOptionenFeld & 64) > 0)
                     chkFlgOptSeite[4].CheckState = CheckState.Checked;
-                if ((global::Publicg.gtBenutzer.iOptionenFeld & 256) > 0)
+                if ((Publicg.gtBenutzer.iOptionenFeld & 256) > 0)
                     chkFlgOptSeite[6].CheckState = CheckState.Checked;
             }
             else
@@ -207,7 +206,7 @@ namespace Telbetra.Construction.Design.Forms
                 if (chkFlgOptSeite[((6))].CheckState == CheckState.Checked)
                     iOptionen = (short)(iOptionen + 256);
             }
-            global::Publicg.gtBenutzer.iOptionenFeld = iOptionen;
+            Publicg.gtBenutzer.iOptionenFeld = iOptionen;
 
             mbAuswahlOk = true;
             this.Close();

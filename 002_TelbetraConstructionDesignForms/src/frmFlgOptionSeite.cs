@@ -62,7 +62,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			//Setzen der Einstellungen
 			// Profilnummernummer
-			if((global::Publicg.gtBenutzer.iOptionenSeite & 1) > 0)
+			if((Publicg.gtBenutzer.iOptionenSeite & 1) > 0)
 			{
 				chkFlgOptSeite[0].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
@@ -71,12 +71,12 @@ namespace Telbetra.Construction.Design.Forms
 			if(Public60.gtDatenFlgOption.bHolz & msWas != "S")
 			{
 				// Sprosse Profilbreite
-				if((global::Publicg.gtBenutzer.iOptionenSeite & 2) > 0)
+				if((Publicg.gtBenutzer.iOptionenSeite & 2) > 0)
 				{
 					chkFlgOptSeite[1].CheckState = System.Windows.Forms.CheckState.Checked;
 				}
 				// Profilstärke
-				if((global::Publicg.gtBenutzer.iOptionenSeite & 4096) > 0)
+				if((Publicg.gtBenutzer.iOptionenSeite & 4096) > 0)
 				{
 					chkFlgOptSeite[8].CheckState = System.Windows.Forms.CheckState.Checked;
 				}
@@ -87,7 +87,7 @@ namespace Telbetra.Construction.Design.Forms
 			}
 			
 			// Bemerkung
-			if((global::Publicg.gtBenutzer.iOptionenSeite & 4) > 0)
+			if((Publicg.gtBenutzer.iOptionenSeite & 4) > 0)
 			{
 				chkFlgOptSeite[2].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
@@ -95,7 +95,7 @@ namespace Telbetra.Construction.Design.Forms
 			if(Public60.gtDatenFlgOption.bHolz & msWas != "S")
 			{
 				// Segmente
-				if((global::Publicg.gtBenutzer.iOptionenSeite & 16) > 0)
+				if((Publicg.gtBenutzer.iOptionenSeite & 16) > 0)
 				{
 					chkFlgOptSeite[5].CheckState = System.Windows.Forms.CheckState.Checked;
 				}
@@ -109,7 +109,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				chkFlgOptSeite[3].Visible = false;
 			}
-			else if((global::Publicg.gtBenutzer.iOptionenSeite & 32) > 0)
+			else if((Publicg.gtBenutzer.iOptionenSeite & 32) > 0)
 			{
 				chkFlgOptSeite[3].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
@@ -118,17 +118,17 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				chkFlgOptSeite[4].Visible = false;
 			}
-			else if((global::Publicg.gtBenutzer.iOptionenSeite & 64) > 0)
+			else if((Publicg.gtBenutzer.iOptionenSeite & 64) > 0)
 			{
 				chkFlgOptSeite[4].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
 			// Einstand
-			if((global::Publicg.gtBenutzer.iOptionenSeite & 256) > 0)
+			if((Publicg.gtBenutzer.iOptionenSeite & 256) > 0)
 			{
 				chkFlgOptSeite[6].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
 			// Zusatzprofil
-			if((global::Publicg.gtBenutzer.iOptionenSeite & 2048) > 0)
+			if((Publicg.gtBenutzer.iOptionenSeite & 2048) > 0)
 			{
 				chkFlgOptSeite[7].CheckState = System.Windows.Forms.CheckState.Checked;
 			}
@@ -190,7 +190,7 @@ namespace Telbetra.Construction.Design.Forms
 			}
 			
 			// Tabelleneintrag für Optionen zum Kopieren von Flügelseite 1 auf Seite 2
-			global::Publicg.gtBenutzer.iOptionenSeite = iNumcheckbox;
+			Publicg.gtBenutzer.iOptionenSeite = iNumcheckbox;
 			
 			mbAuswahlOk = true;
 			

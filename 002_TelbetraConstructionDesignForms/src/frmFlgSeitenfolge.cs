@@ -5,7 +5,6 @@ using Telbetra.Construction.Text;
 using Environment = System.Environment;
 using Microsoft.VisualBasic;
 using Telbetra.Construction.Design;
-using Telbetra.Construction.ErrorHandling;
 using Telbetra.Construction.Design.Constants;
 
 namespace Telbetra.Construction.Design.Forms

@@ -41,7 +41,7 @@ namespace Telbetra.Construction.Design.Forms
             msAussenSkizze = psAussenSkizze;
             msInnenSkizze = psInnenSkizze;
             // The variant texts are copied so the dialog works on its own array.
-            msFuellVariante = global::erfz27.AllgClassCopy(psFuellVariante);
+            msFuellVariante = erfz27.AllgClassCopy(psFuellVariante);
 
             GuiCallbacks.FuellenText(_txCollMD, "ERFASSNG.T0070", false);
 
@@ -268,8 +268,8 @@ namespace Telbetra.Construction.Design.Forms
                 sRet = GuiCallbacks.GLS_Plausi_Standard_FuellungsSkizze(sSkizze, ref iStatus);
                 if (iStatus > 0)
                 {
-                    global::Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, iStatus, false);
-                    global::erfz04.ALLG_FEHL_auswerten(ref iDummy);
+                    Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, iStatus, false);
+                    erfz04.ALLG_FEHL_auswerten(ref iDummy);
                 }
                 else
                 {

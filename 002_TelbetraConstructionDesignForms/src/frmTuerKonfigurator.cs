@@ -8,6 +8,7 @@ using Microsoft.VisualBasic;
 using Telbetra.Construction.Text;
 using Telbetra.Construction.Types;
 using Telbetra.Framework.ApplicationServices;
+using Resources = Telbetra.Framework.ApplicationServices.Resources;
 using Telbetra.Framework.Interop.Win32;
 
 namespace Telbetra.Construction.Design.Forms
@@ -115,7 +116,7 @@ namespace Telbetra.Construction.Design.Forms
                 // InStr is 1-based and returns 0 when no "#" is found, so J is the 0-based index
                 // of "#"; with J <= 0 the slot keeps its previous value. Example: "Glas #x" gives
                 // J = 5 and stores "Glas".
-                J = Strings.InStr(lpText[1].text[I].Value, "#", Constants.vbBinaryCompare) - 1;
+                J = Strings.InStr(lpText[1].text[I].Value, "#", CompareMethod.Binary) - 1;
                 if (J > 0)
                 {
                     msText[I - 1] = lpText[1].text[I].Value.Substring(0, J).TrimEnd();

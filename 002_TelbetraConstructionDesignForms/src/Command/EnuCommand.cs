@@ -485,6 +485,7 @@ namespace Telbetra.Construction.Design.Forms.Command
     /// </summary>
     public enum EnuCommandTelbetra3dInterface
     {
+        Bemassung = DimensionInput,
         DimensionInput = 8880 // Dimension Context Menu Eingabedialog für entsprechenden Punkt oder EIngabemaske
     }
 
@@ -568,6 +569,7 @@ namespace Telbetra.Construction.Design.Forms.Command
         PrinterSettings = 8611, //Cmd_CAD_PrinterSettings__Id
         DeleteCAD = 8612, //Cmd_CAD_DeleteCAD__Id
         DeleteUserElems = 8613, //Cmd_CAD_DeleteUserElems__Id
+        DeleteUserElements = DeleteUserElems,
         SaveInDb = 8617, //Cmd_CAD_SaveInDb__Id
         SaveInFile = 8618, //Cmd_CAD_SaveInFile__Id
         Undo = 8630, //Cmd_CAD_Undo__Id

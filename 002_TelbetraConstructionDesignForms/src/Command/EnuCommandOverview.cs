@@ -18,6 +18,7 @@ namespace Telbetra.Construction.Design.Forms.Command
         CheckEControl                        = 8008,
         Settings                             = 8009,
         ViewAsFromOutside                    = 8241,
+        RecordedFromTheOutsideView           = ViewAsFromOutside,
         PositionSketchSettings               = 8391, 
         Import                               = 8392,
         Export                               = 8393, 

@@ -7,6 +7,7 @@ namespace Telbetra.Construction.Design.Forms.Command
     {
         None    = 0,
         Toolbar = 1,
-        Program = 2
+        Program = 2,
+        New     = 3
     }
 }

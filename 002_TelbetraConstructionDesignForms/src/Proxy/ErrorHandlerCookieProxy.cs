@@ -1,6 +1,5 @@
 using System;
 
-using Telbetra.Construction.Design.Shared.Proxy;
 
 namespace Telbetra.Construction.Design.Forms.Proxy
 {
