@@ -95,8 +95,8 @@ Public Module WebNorvivex
                     If ausgabePfad = "" Then
                         bestellInfoSpeichern = True
                     Else
-                        Dim infoDir As IO.DirectoryInfo
-                        infoDir = New IO.DirectoryInfo(ausgabePfad)
+                        Dim infoDir As System.IO.DirectoryInfo
+                        infoDir = New System.IO.DirectoryInfo(ausgabePfad)
                         If infoDir.Exists = False Then
                             bestellInfoSpeichern = True
                         End If

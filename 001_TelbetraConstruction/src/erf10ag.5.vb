@@ -37,7 +37,7 @@ Partial Public Module erf10ag
 			
 			' The file name is passed to BTRCALL as a zero-terminated byte string, hence the
 			' appended Chr(0).
-			fullFileName = IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
+			fullFileName = System.IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
 			buffer = GetBytes(fullFileName)
 			
 			' Only a zero status reads the stamp. Otherwise the entry stays empty, so a missing
@@ -89,7 +89,7 @@ Partial Public Module erf10ag
 			
 			sDatei = Trim(CSaftmerk.glas.ToString) & iDatei & ".gl" & iDatei & "_U"
 			
-			fullFileName = IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
+			fullFileName = System.IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
 			buffer = GetBytes(fullFileName)
 			
 			If BTRCALL(3010, bIndex, bDat, iSatz, buffer, 0, 0) = 0 Then
@@ -133,7 +133,7 @@ Partial Public Module erf10ag
 		
 		sDatei = "STD.XH0_U"
 		
-		fullFileName = IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
+		fullFileName = System.IO.Path.Combine(SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.StdPath, sDatei) & Chr(0)
 		buffer = GetBytes(fullFileName)
 		
 		If BTRCALL(3010, bIndex, bDat, iSatz, buffer, 0, 0) = 0 Then

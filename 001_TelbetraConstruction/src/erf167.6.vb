@@ -14,7 +14,6 @@ Partial Public Module erf167
         '***********************************************************************
         Dim i, j, s2 As Short
         Dim bflgaussensichtbar As Boolean
-        Dim sVorgaben As Types.Tverbindung
 
         '---------------------------------------------------Beginn der Prozedur
         Dim iFehlerzeile As Integer = csFehlerzeile

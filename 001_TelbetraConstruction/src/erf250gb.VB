@@ -40,7 +40,7 @@ Partial Public Module erf250
             ALLG_FEHL_HinweisLoeschen(5076)
             ALLG_FEHL_HinweisLoeschen(5075)
             If gtSchalter.bFormErfassungGeladen Then
-                Callbacks.Anzeige_ErfHinw()
+                Callbacks.Anzeige_ErfHinw.Invoke()
             End If
 
             If InStr(psEinstieg(1), "F", vbBinaryCompare) > 0 Then VTMB_Ablauf_AlleKorrekturenEinstFlgEntfernen()

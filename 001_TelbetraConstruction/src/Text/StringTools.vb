@@ -54,7 +54,7 @@ Namespace Text
                 ' picked up. The field has no initializer, so nothing is resolved until this
                 ' getter runs.
                 If s_CollationConverter Is Nothing Then
-                    s_CollationConverter = New CollationConverter(Telbetra.Framework.ApplicationServices.Globalization.SpecialCulture.GetSpecialCulture(StartInfo.Instance.Language), IO.Path.Combine(Telbetra.Framework.ApplicationServices.Paths.GetDirectory(ApplicationDirectory.Data), ResourceFile.Find(StartInfo.Instance.Language, "*", True)))
+                    s_CollationConverter = New CollationConverter(Telbetra.Framework.ApplicationServices.Globalization.SpecialCulture.GetSpecialCulture(StartInfo.Instance.Language), System.IO.Path.Combine(Telbetra.Framework.ApplicationServices.Paths.GetDirectory(ApplicationDirectory.Data), ResourceFile.Find(StartInfo.Instance.Language, "*", True)))
                 End If
                 Return s_CollationConverter
             End Get
