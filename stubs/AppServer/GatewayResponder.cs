@@ -11,8 +11,8 @@ namespace Telbetra.Stubs.AppServer
     /// Looks up gateway answers. gateways.xml holds, per gateway and operation, the records of the master data:
     /// each record's attributes are its key (compared with the request's elements of the same name, or with the
     /// items of a request list), its child elements the result. An operation with <c>list</c> returns all
-    /// matching records as that list; with <c>each</c> it looks one record up for each item of that request list;
-    /// otherwise it returns the first matching record. Where nothing matches, the operation's
+    /// matching records as that list; with <c>each</c> it looks one record up for each item of that request list
+    /// (a field "{Item}" in the answer takes the item's value); otherwise it returns the first matching record. Where nothing matches, the operation's
     /// <c>NotFound</c> element is the answer, or a fault naming the key.
     /// </summary>
     public sealed class GatewayResponder
@@ -45,7 +45,12 @@ namespace Telbetra.Stubs.AppServer
                 foreach (XElement item in request.Descendants(each).Elements("Item"))
                 {
                     XElement record = records.FirstOrDefault(r => Matches(r, item, request));
-                    items.Add(new XElement("Item", record == null ? null : record.Elements()));
+                    XElement answer = new XElement("Item", record == null ? null : record.Elements());
+                    foreach (XElement field in answer.Descendants().Where(e => !e.HasElements && e.Value == "{Item}"))
+                    {
+                        field.Value = item.Value;
+                    }
+                    items.Add(answer);
                 }
                 return new XElement("Result", items);
             }

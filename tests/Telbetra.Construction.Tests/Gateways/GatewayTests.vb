@@ -43,10 +43,10 @@ Namespace Gateways
 
         <Fact>
         Public Sub Technic3D_Skizze()
-            Dim voSkizzen = GetSketchService.Execute("P", "D", "P1").GetSketches()
-            Assert.Equal("P1", Assert.Single(voSkizzen).Key)
-            Assert.Equal(&H89, voSkizzen(0).GetData()(0))
-            Assert.Empty(GetSketchService.Execute("P", "D", "P9").GetSketches())
+            ' Die Skizzen des CAD-Moduls sind Platzhalter: jeder verlangte Schlüssel kommt mit einem Bild zurück.
+            Dim voSkizzen = GetSketchService.Execute("P", "D", New List(Of String) From {"P1", "FG-SP"}).GetSketches()
+            Assert.Equal({"P1", "FG-SP"}, voSkizzen.Select(Function(s) s.Key).ToArray())
+            Assert.Equal(&H89, voSkizzen(1).GetData()(0))
         End Sub
 
         <Fact>
