@@ -142,6 +142,13 @@ namespace Telbetra.STS.Client.UI.Contents
         /// </summary>
         private void OnContentDownloadCompleted( object sender, ContentDownloadCompletedEventArgs e )
         {
+            // The endpoint raises the event on its download thread; the view is changed on its own thread.
+            if( this.InvokeRequired )
+            {
+                this.BeginInvoke( new EventHandler<ContentDownloadCompletedEventArgs>( this.OnContentDownloadCompleted ), sender, e );
+                return;
+            }
+
             if( this.ContentDownloadCompleted != null )
             {
                 this.ContentDownloadCompleted( this, e );
