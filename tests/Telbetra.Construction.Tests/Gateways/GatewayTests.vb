@@ -46,7 +46,7 @@ Namespace Gateways
             ' Die Skizzen des CAD-Moduls sind Platzhalter: jeder verlangte Schlüssel kommt mit einem Bild zurück.
             Dim voSkizzen = GetSketchService.Execute("P", "D", New List(Of String) From {"P1", "FG-SP"}).GetSketches()
             Assert.Equal({"P1", "FG-SP"}, voSkizzen.Select(Function(s) s.Key).ToArray())
-            Assert.Equal(&H89, voSkizzen(1).GetData()(0))
+            Assert.Equal(CByte(&H89), voSkizzen(1).GetData()(0))
         End Sub
 
         <Fact>
