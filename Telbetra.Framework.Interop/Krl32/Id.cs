@@ -24,6 +24,35 @@ namespace Telbetra.Framework.Interop.Krl32.DataTypes
             get { return m_Value; }
         }
 
+        /// <summary>
+        /// True when both are no id, or ids of the same number.
+        /// </summary>
+        public static bool operator ==(Id left, Id right)
+        {
+            return ReferenceEquals(left, null) ? ReferenceEquals(right, null) : left.Equals(right);
+        }
+
+        /// <summary>
+        /// True unless both are no id or ids of the same number.
+        /// </summary>
+        public static bool operator !=(Id left, Id right)
+        {
+            return !(left == right);
+        }
+
+        /// <inheritdoc/>
+        public override bool Equals(object obj)
+        {
+            var other = obj as Id;
+            return !ReferenceEquals(other, null) && other.m_Value == m_Value;
+        }
+
+        /// <inheritdoc/>
+        public override int GetHashCode()
+        {
+            return m_Value;
+        }
+
         /// <inheritdoc/>
         public override string ToString()
         {
