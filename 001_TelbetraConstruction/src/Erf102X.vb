@@ -140,7 +140,7 @@ Partial Public Module Erf102X
                         Call KDIPX_fuelleBogentab(CSanzb, bogentab, pyPuffer, qdatk, qdvar, qdpuf)
                         Call KDIP_pruefeBogentab(0)
                     Case 17
-                        Call KDIPX_fuelleVugr(CSvugr, pyPuffer, qdvar, qdpuf)
+                        Call KDIP_fuelleVugr(CSvugr, pyPuffer, qdvar, qdpuf)
 
                     'Fensterseite 1
                     Case 18
