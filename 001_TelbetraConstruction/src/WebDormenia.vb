@@ -8,7 +8,7 @@ Public Module WebDormenia
 
     'Neue Declarationen
     '******************
-    Private WithEvents WS As Dormenia.PsklaesSoapClient = New Dormenia.PsklaesSoapClient
+    Private WithEvents WS As Dormenia.PsklaesSoapClient = New Dormenia.PsklaesSoapClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.DormeniaConfiguratorAddress))
 
     '### Funktionen ###
     '###################

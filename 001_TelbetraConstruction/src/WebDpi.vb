@@ -8,7 +8,7 @@ Public Module WebDpi
     Const klModul As Short = 6363
     Const klModulID = klModul * 1000
 
-    Dim WithEvents WS As New SolrelioConfiguratorServiceEndpointClient
+    Dim WithEvents WS As New SolrelioConfiguratorServiceEndpointClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.DpiConfigurationAddress))
 
 #Region "Internal DPI-Funktionen"
 

@@ -11,7 +11,7 @@ Public Module WebNorvivex
 
     Private Const klModulID As Integer = 6360000
 
-    Private WithEvents WS As New Norvivex.ServiceClient()
+    Private WithEvents WS As New Norvivex.ServiceClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.NorvivexConfiguratorAddress))
 
     ''' <summary>
     ''' Imports the remote configurations of the session into the panel tables. Returns True only
@@ -31,7 +31,7 @@ Public Module WebNorvivex
         Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6360002
 
-        If WS Is Nothing Then WS = New Norvivex.ServiceClient()
+        If WS Is Nothing Then WS = New Norvivex.ServiceClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.NorvivexConfiguratorAddress))
 
         Dim sDateiname As String = String.Empty
         Dim ausgabePfad As String = String.Empty
@@ -342,7 +342,7 @@ Public Module WebNorvivex
         csFehlerzeile = 6360006
 
         ' The client is recreated here, because ROD_Dispose sets it to Nothing.
-        If WS Is Nothing Then WS = New Norvivex.ServiceClient()
+        If WS Is Nothing Then WS = New Norvivex.ServiceClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.NorvivexConfiguratorAddress))
 
         Loggen("web: ROD_DeleteFF...")
         ' pbBool receives the service result for the transaction key and token stored with the
@@ -365,7 +365,7 @@ Public Module WebNorvivex
         Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6360008
 
-        If WS Is Nothing Then WS = New Norvivex.ServiceClient()
+        If WS Is Nothing Then WS = New Norvivex.ServiceClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.NorvivexConfiguratorAddress))
 
         Loggen("web: ROD_CopyFF...")
         Dim bCopied As Boolean = WS.CopyKonfigurationPosition(

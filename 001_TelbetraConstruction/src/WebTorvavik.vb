@@ -8,7 +8,7 @@ Public Module WebTorvavik
     Const klModul As Int16 = 6362 ' Modulnummer
     Const klModulID As Int32 = 6362000 ' Modulnummer
 
-    Dim WithEvents WS As New Torvavik.AOPServiceClient
+    Dim WithEvents WS As New Torvavik.AOPServiceClient(New System.ServiceModel.BasicHttpBinding(), New System.ServiceModel.EndpointAddress(My.Settings.TorvavikConfigurationAddress))
 
     Public Function TORVAVIK_HoleDaten(piIdxObj As Int16, ByRef ptObj As Telbetra.Construction.Types.FuellungsGeneratorObjekt, ByRef piAnz As Int16,
                                     ptBearb() As Types.FuellungsGeneratorBearbeitung) As Boolean
