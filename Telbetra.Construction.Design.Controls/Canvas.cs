@@ -304,7 +304,10 @@ namespace Telbetra.Construction.Design.Controls
             return new List<ZElement>();
         }
 
-        public static List<ZElement> GetAdditionalElementsForSketch(string blockName, byte[] positionSketchCfg)
+        /// <summary>
+        /// The user's own drawing elements in stored drawing data of the overview, for the position sketch.
+        /// </summary>
+        public static List<ZElement> GetAdditionalElementsForSketch(byte[] drawingData, byte[] positionSketchCfg)
         {
             return new List<ZElement>();
         }

@@ -327,7 +327,7 @@ namespace Telbetra.Construction.Design.Forms
 							// be built. The static flag records that this has happened.
 							K3TecInitializer.InitTelbetra3dInterface();
 							m_bTelbetra3dInterfaceInitialized = true;
-							string sKonstokooBlockName = zeichnungsdaten.Data;
+							byte[] sKonstokooBlockName = zeichnungsdaten.Data;
 							List<ZElement> zElemente = Canvas.GetAdditionalElementsForSketch(sKonstokooBlockName, bytes);
 							return zElemente;
 						}

@@ -1,0 +1,50 @@
+using System;
+using System.Windows.Forms;
+using Telbetra.Construction;
+using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Design.Forms.DockablePanel;
+
+namespace Telbetra.Examples.ConstructionDesign
+{
+    /// <summary>
+    /// Starts the construction program as its front end did: callbacks, side panels, main panel, screen after loading.
+    /// </summary>
+    public static class Program
+    {
+        [STAThread]
+        public static void Main(string[] args)
+        {
+            Application.EnableVisualStyles();
+            Application.Run(Start());
+        }
+
+        /// <summary>
+        /// Builds the front end with the real DesignPanel and shows the overview; returns the window.
+        /// </summary>
+        public static HostForm Start()
+        {
+            CallbackSlots.Register();
+
+            // The tabs draw on WinForms canvases; the 3D/CAD engine is not part of the program.
+            Publicg.gtSchalter.bK3Tec_Uebersichtszeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Entwurfszeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Bemassungszeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Beschlagszeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Fluegelzeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Rahmenzeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Sprossenzeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Fuellungszeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Rolladenzeichnungsfenster = false;
+            Publicg.gtSchalter.bK3Tec_Konstruktionsbezugzeichnungsfenster = false;
+
+            HostForm host = new HostForm();
+            // The side panels exist before the main panel: its tab pages take their controls.
+            DockablePanelProxy.CreateInstance(new SidePanels(host.DockPane));
+            DesignPanel.SetMainPanelStarter(host);
+            DesignPanel.EnsureMainPanel();
+            EventHandlers.InitAfterLoad(false, true);
+            host.SelectTab(0);
+            return host;
+        }
+    }
+}
