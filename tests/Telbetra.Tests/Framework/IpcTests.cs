@@ -1,0 +1,59 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using Telbetra.Framework.Exchange;
+using Telbetra.Framework.Ipc.Services;
+using Xunit;
+
+namespace Telbetra.Tests.Framework
+{
+    /// <summary>
+    /// A service host in another process answers requests on its UI thread and ends on a terminate request.
+    /// </summary>
+    public class IpcTests
+    {
+        [Fact]
+        public void AHostInAnotherProcessAnswersOnItsUiThreadAndTerminates()
+        {
+            string name = "TbTest" + Process.GetCurrentProcess().Id;
+            string host = Path.Combine(Path.GetDirectoryName(new Uri(typeof(IpcTests).Assembly.CodeBase).LocalPath), "Telbetra.Tests.FrameworkHost.exe");
+            var startInfo = new ProcessStartInfo("mono", "\"" + host + "\" " + name) { UseShellExecute = false, RedirectStandardOutput = true };
+            using (Process process = Process.Start(startInfo))
+            {
+                try
+                {
+                    Assert.Equal("ready", process.StandardOutput.ReadLine());
+
+                    var data = new ExchangeItemDictionary("service_data");
+                    data.Add(new ExchangeItemValue("text", "Hallo"));
+                    ServiceResult result = ServiceClientRegistry.Instance[name].RequestService(new ServiceRequest("echo", data));
+
+                    Assert.True(result.ServiceReturn, Convert.ToString(result.Error));
+                    ExchangeItemValue text, thread;
+                    result.Data.TryGetValue("text", out text);
+                    result.Data.TryGetValue("thread", out thread);
+                    Assert.Equal("Hallo", text.GetString());
+                    Assert.Equal("ui", thread.GetString());
+
+                    Assert.True(ServiceClientRegistry.Instance[name].RequestTerminate(true));
+                    Assert.True(process.WaitForExit(10000));
+                }
+                finally
+                {
+                    if (!process.HasExited)
+                    {
+                        process.Kill();
+                    }
+                }
+            }
+        }
+
+        [Fact]
+        public void ARequestToAMissingHostAnswersWithAnError()
+        {
+            var result = ServiceClientRegistry.Instance["TbTestNoHost"].RequestService(new ServiceRequest("echo", new ExchangeItemDictionary("service_data")));
+
+            Assert.False(result.ServiceReturn);
+        }
+    }
+}
