@@ -15,6 +15,14 @@ namespace Telbetra.Framework.IO
         private readonly BinaryWriter m_Writer;
 
         /// <summary>
+        /// An empty, growing stream.
+        /// </summary>
+        public ArchiveStream()
+            : this(0)
+        {
+        }
+
+        /// <summary>
         /// An empty, growing stream of the given capacity.
         /// </summary>
         public ArchiveStream(int capacity)
