@@ -69,6 +69,7 @@ namespace Telbetra.Construction.Design.Controls
         private readonly HelpBox m_HelpBar = new HelpBox();
         private readonly Dictionary<string, Tuple<string, double, bool>> m_TextStyles = new Dictionary<string, Tuple<string, double, bool>>();
         private bool m_ShowHelp = true;
+        private int m_HelpGap;
         private bool m_DoInvalidate = true;
         private int m_DrawWidth = 1;
         private uint m_ChangeFlags;
@@ -134,8 +135,15 @@ namespace Telbetra.Construction.Design.Controls
             {
                 if (m_ShowHelp != value && m_DrawingArea != null)
                 {
-                    int gap = m_HelpBar.Top - m_DrawingArea.Bottom;
-                    m_DrawingArea.Height += value ? -(m_HelpBar.Height + gap) : m_HelpBar.Height + gap;
+                    if (value)
+                    {
+                        m_DrawingArea.Height = m_HelpBar.Top - m_HelpGap - m_DrawingArea.Top;
+                    }
+                    else
+                    {
+                        m_HelpGap = m_HelpBar.Top - m_DrawingArea.Bottom;
+                        m_DrawingArea.Height = m_HelpBar.Bottom - m_DrawingArea.Top;
+                    }
                 }
                 m_ShowHelp = value;
                 m_HelpBar.Visible = value;

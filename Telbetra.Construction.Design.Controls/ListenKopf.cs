@@ -21,6 +21,7 @@ namespace Telbetra.Construction.Design.Controls
         public ListenKopf()
         {
             m_ToolStrip.Dock = DockStyle.Right;
+            m_ToolStrip.LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow;
             m_ToolStrip.GripStyle = ToolStripGripStyle.Hidden;
             m_ToolStrip.AutoSize = true;
             m_ToolStrip.ShowItemToolTips = true;

@@ -45,7 +45,12 @@ namespace Telbetra.Construction.Design.Shared
                 s_ImageCounts.TryGetValue(name, out count);
                 for (int i = 0; i < count; i++)
                 {
-                    list.Images.Add(new Bitmap(16, 16));
+                    Bitmap image = new Bitmap(16, 16);
+                    using (Graphics g = Graphics.FromImage(image))
+                    {
+                        g.DrawRectangle(Pens.Gray, 2, 2, 11, 11);
+                    }
+                    list.Images.Add(image);
                 }
                 m_ImageLists[name] = list;
             }

@@ -59,6 +59,8 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             m_StatusText.Spring = true;
             m_StatusText.TextAlign = ContentAlignment.MiddleLeft;
+            m_Categories.Items.Add(new ToolStripSeparator());
+            m_Categories.Items.Add(DialogMenu.Create(text => m_StatusText.Text = text));
             m_StatusStrip.Items.Add(m_StatusText);
             m_StatusStrip.Items.Add(m_StatusCallback);
             m_DockPane.Dock = DockStyle.Left;

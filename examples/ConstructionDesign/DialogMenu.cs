@@ -1,0 +1,91 @@
+using System;
+using System.Windows.Forms;
+using Telbetra.Construction.Design.Forms;
+
+namespace Telbetra.Examples.ConstructionDesign
+{
+    /// <summary>
+    /// The dialogs of the construction program, each opened through its public entry as the front end's capture
+    /// logic opens it; what the user chose goes to the status bar.
+    /// </summary>
+    public static class DialogMenu
+    {
+        public static ToolStripDropDownButton Create(Action<string> show)
+        {
+            ToolStripDropDownButton menu = new ToolStripDropDownButton("Dialoge");
+            Add(menu, "Zweipunktmaß setzen", () => { short wahl = 0; bool ok = new frmBem2Punkt().BEM_Setzen2Punkt(ref wahl); return ok + ", Auswahl " + wahl; });
+            Add(menu, "Zweipunktmaße löschen", () => { short wahl = 0; bool ok = new frmBem2PunktNeu().BEM_Loeschen2Punkt(ref wahl); return ok + ", Auswahl " + wahl; });
+            Add(menu, "Gleichteilung aufheben", () => { string was = string.Empty; bool ok = new frmBemGleich().BEM_AuswahlLageAufhebung(ref was); return ok + ", Seiten " + was; });
+            Add(menu, "Flügeloptionen Feld", () => { bool muss = false, nicht = false; bool ok = new frmFlgOptionFeld().FLG_AuswahlOptionFeld(ref muss, ref nicht); return ok + ", System muss " + muss + ", nicht zulässig " + nicht; });
+            Add(menu, "Flügeloptionen", () => new frmFlgOptionFib().FLG_AuswahlOptionFib(false, false).ToString());
+            Add(menu, "Flügeloptionen Seite", () => new frmFlgOptionSeite().FLG_AuswahlOptionSeite("F").ToString());
+            Add(menu, "Flügel-Seitenfolge", () =>
+            {
+                bool rechteck = true;
+                short element = 0, feld = 1, anzahl = 4;
+                short[] snr = new short[5], lfdNr = new short[5], folge = new short[5];
+                bool ok = new frmFlgSeitenfolge().FLG_Seitenfolge(ref rechteck, ref element, ref feld, ref anzahl, ref snr, ref lfdNr, ref folge);
+                return ok + ", Folge " + string.Join(",", lfdNr);
+            });
+            Add(menu, "Glastyp", () => { short wahl = 0; bool ok = new frmGlasTyp().AuswahlGlasTyp(ref wahl); return ok + ", Glastyp " + wahl; });
+            Add(menu, "Füllung bearbeiten", () =>
+            {
+                short variante = 1;
+                string aussen = string.Empty, innen = string.Empty;
+                string[] varianten = new string[3];
+                bool ok = new frmGlsBearbeiten().GLS_FuellungBearbeiten(ref variante, ref aussen, ref innen, ref varianten);
+                return ok + ", Variante " + variante + ", außen " + aussen + ", innen " + innen;
+            });
+            Add(menu, "Glas-Selektionskriterien", () =>
+            {
+                short wahl = 0;
+                string text = string.Empty;
+                bool ok = new frmGlsGleich().Gls_Selektionskriterien(ref wahl, ref text, 2, new[] { string.Empty, "Isolierglas", "Sicherheitsglas" }, new short[] { 0, 1, 2 }, 2);
+                return ok + ", Auswahl " + wahl + " " + text;
+            });
+            Add(menu, "Sonderglas löschen (1)", () => { bool loeschen = false, abfragen = true; bool ok = new frmSonder1Abfrage().Loeschen("Isolierglas", ref loeschen, ref abfragen); return ok + ", löschen " + loeschen + ", fragen " + abfragen; });
+            Add(menu, "Sonderglas löschen (2)", () => { bool loeschen = false, abfragen = true; bool ok = new frmSonder2Abfrage().Loeschen("Isolierglas", ref loeschen, ref abfragen); return ok + ", löschen " + loeschen + ", fragen " + abfragen; });
+            Add(menu, "Sprossenrichtung", () => { short wahl = 0; bool ok = new frmEspAuswahlKombiSW().ESP_AuswahlRichtungKombiSW(ref wahl); return ok + ", Richtung " + wahl; });
+            Add(menu, "Sprossenform speichern", () =>
+            {
+                short feld = 1, idx = 0;
+                string name = string.Empty, bez = string.Empty;
+                bool ok = new frmEspFormSave().SpeichernEspFormOk(ref feld, ref idx, ref name, ref bez);
+                return ok + ", " + name + " / " + bez;
+            });
+            Add(menu, "Sprossenoptionen", () => new frmEspOption().ShowDialog().ToString());
+            Add(menu, "Farbschema speichern", () =>
+            {
+                short geladen = 0, anzahl = 0;
+                string name = string.Empty;
+                string[] schemata = new string[1];
+                short idx = new frmFarbSave().FarbschemaSpeichern(ref geladen, ref name, ref anzahl, ref schemata);
+                return "Schema " + idx + " von " + anzahl;
+            });
+            Add(menu, "Farbschema laden", () =>
+            {
+                using (frmFarbwahl farbwahl = new frmFarbwahl())
+                {
+                    return "Schema " + new frmFarbLoad().FarbschemaLaden(1, Environment.UserName, farbwahl);
+                }
+            });
+            Add(menu, "Entwurf Startform", () => new frmEntwOption().ShowDialog().ToString());
+            Add(menu, "Einzeltyp", () => new frmEinzelTyp().ShowDialog().ToString());
+            Add(menu, "Eckig/rund einfügen", () => new frmEckigRund().EingabeEckigRundOk("E").ToString());
+            Add(menu, "Beenden?", () => new frmEndeAbfrage().EndeAbfrage("Position speichern?").ToString());
+            Add(menu, "Analyse", () =>
+            {
+                frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
+                frmAnalysis.ShowS(false);
+                frmAnalysis.CloseS();
+                return "geschlossen";
+            });
+            return menu;
+
+            void Add(ToolStripDropDownButton parent, string text, Func<string> open)
+            {
+                parent.DropDownItems.Add(text, null, (sender, e) => show(text + ": " + open()));
+            }
+        }
+    }
+}
