@@ -47,6 +47,22 @@ namespace Telbetra.Construction.Design.Shared.Types
             }
         }
 
+        /// <summary>
+        /// The record: the name, then the colours.
+        /// </summary>
+        public byte[] Serialize()
+        {
+            System.IO.MemoryStream record = new System.IO.MemoryStream(SizeOf());
+            byte[] name = sName.Serialize();
+            record.Write(name, 0, name.Length);
+            foreach (Grundfarbe farbe in tFarbe)
+            {
+                byte[] bytes = farbe.Serialize();
+                record.Write(bytes, 0, bytes.Length);
+            }
+            return record.ToArray();
+        }
+
         private static byte[] Teil(byte[] transformation, ref int offset, int length)
         {
             byte[] teil = new byte[length];

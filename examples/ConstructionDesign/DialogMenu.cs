@@ -54,19 +54,12 @@ namespace Telbetra.Examples.ConstructionDesign
                 return ok + ", " + name + " / " + bez;
             });
             Add(menu, "Sprossenoptionen", () => new frmEspOption().ShowDialog().ToString());
-            Add(menu, "Farbschema speichern", () =>
-            {
-                short geladen = 0, anzahl = 0;
-                string name = string.Empty;
-                string[] schemata = new string[1];
-                short idx = new frmFarbSave().FarbschemaSpeichern(ref geladen, ref name, ref anzahl, ref schemata);
-                return "Schema " + idx + " von " + anzahl;
-            });
+            Add(menu, "Farbschema speichern", () => "Schema " + ColourSchemes.Speichern());
             Add(menu, "Farbschema laden", () =>
             {
                 using (frmFarbwahl farbwahl = new frmFarbwahl())
                 {
-                    return "Schema " + new frmFarbLoad().FarbschemaLaden(1, Environment.UserName, farbwahl);
+                    return "Schema " + new frmFarbLoad().FarbschemaLaden(1, ColourSchemes.Benutzer, farbwahl);
                 }
             });
             Add(menu, "Entwurf Startform", () => new frmEntwOption().ShowDialog().ToString());

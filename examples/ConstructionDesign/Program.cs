@@ -24,6 +24,7 @@ namespace Telbetra.Examples.ConstructionDesign
         public static HostForm Start()
         {
             CallbackSlots.Register();
+            ColourSchemes.Initialisieren();
 
             // The tabs draw on WinForms canvases; the 3D/CAD engine is not part of the program.
             Publicg.gtSchalter.bK3Tec_Uebersichtszeichnungsfenster = false;
