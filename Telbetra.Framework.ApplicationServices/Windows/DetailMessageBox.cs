@@ -52,6 +52,7 @@ namespace Telbetra.Framework.ApplicationServices.Windows
                     WordWrap = false,
                     Location = new Point(12, 148),
                     Size = new Size(436, 180),
+                    Visible = false,
                     Text = details == null ? string.Empty : string.Join(System.Environment.NewLine, details)
                 };
                 detailButton.Enabled = detailBox.Text.Length > 0;
@@ -59,6 +60,7 @@ namespace Telbetra.Framework.ApplicationServices.Windows
                 {
                     bool show = form.ClientSize.Height < 200;
                     form.ClientSize = new Size(460, show ? 340 : 150);
+                    detailBox.Visible = show;
                     detailButton.Text = show ? "Details <<" : "Details >>";
                 };
                 form.Controls.AddRange(new Control[] { picture, text, ok, detailButton, detailBox });
