@@ -47,6 +47,8 @@ namespace Telbetra.Examples.ConstructionDesign
             Callbacks.ErsetzeAltF4 = () => Reported("ErsetzeAltF4");
             Callbacks.ESP_BemassungAktiv = () => false;
             Callbacks.ProgressSetzen = wert => Reported("ProgressSetzen");
+            Callbacks.AddErrorHandlerCookie = (sammeln, still) => IntPtr.Zero;
+            Callbacks.RemoveErrorHandlerCookie = cookie => { };
         }
 
         private static void Reported(string name)

@@ -39,6 +39,7 @@ namespace Telbetra.Examples.ConstructionDesign
             Publicg.gtSchalter.bK3Tec_Konstruktionsbezugzeichnungsfenster = false;
 
             HostForm host = new HostForm();
+            Session.Start(host);
             // The side panels exist before the main panel: its tab pages take their controls.
             DockablePanelProxy.CreateInstance(new SidePanels(host.DockPane));
             DesignPanel.SetMainPanelStarter(host);
