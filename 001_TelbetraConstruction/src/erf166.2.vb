@@ -52,7 +52,7 @@ Partial Public Module erf166
                     End If
 
                     'Umriss mit LG-Zugabe
-                    If ALLG_RolladenVelreviasFaehig() Then
+                    If ALLG_RolladenMuellersFaehig() Then
                         ' When jz bit 1 marks a changeover profile, each changeover part is drawn
                         ' as plain "l" lines from its own outline, instead of one line for the
                         ' whole side.
@@ -119,7 +119,7 @@ Partial Public Module erf166
 
         ' Cut lines for the part table are drawn only in pass 1 and only when the check above is
         ' false. Only the entries that belong to this overview number are drawn.
-        If Not ALLG_RolladenVelreviasFaehig() Then
+        If Not ALLG_RolladenMuellersFaehig() Then
             If piDurchlauf = 1 Then
                 For i = 1 To BSstpz(1).iAnzTbl
                     If piBldUebNr = Bldueberblicknr(BSteiltbl(i).iUrSeite, BS0zzwnb, BS0zwnb) Then
