@@ -29,7 +29,7 @@ namespace Telbetra.STS.Client.Notification
         {
             // With the AttachDebugger setting on, the process asks for a JIT debugger and then
             // breaks. It does so only when no debugger is attached yet.
-            if (!System.Diagnostics.Debugger.IsAttached && Settings.Default.AttachDebugger)
+            if (!System.Diagnostics.Debugger.IsAttached && Properties.Settings.Default.AttachDebugger)
             {
                 // wait for and break into attaching debugger (VS Just-In-Time Debugging)
                 System.Diagnostics.Debugger.Launch();

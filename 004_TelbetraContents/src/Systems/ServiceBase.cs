@@ -45,7 +45,8 @@ namespace Telbetra.Contents.Systems
 			string title = titleSB.ToString();
 			string status = contentReleaseInfo.Status.Value.ToString();
 			string size = contentReleaseInfo.TotalSize.ToString(true);
-			DialogResult res = MessageBox.Show(dialogOwner, textCallback(status, size), title, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
+			// Only a window of this process can own the box (Mono fails on a foreign or zero handle).
+			DialogResult res = MessageBox.Show(Control.FromHandle(dialogOwner.Handle), textCallback(status, size), title, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
 			return res == DialogResult.Yes;
 		}
 
@@ -56,7 +57,7 @@ namespace Telbetra.Contents.Systems
 				throw new ArgumentNullException("owner");
 			}
 			string caption = GetWindowCaption(owner.Handle);
-			return MessageBox.Show(owner, text, caption, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+			return MessageBox.Show(Control.FromHandle(owner.Handle), text, caption, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 		}
 
 		protected static DialogResult ShowMessageBox(string caption, string message, string details = null, MessageBoxIcon icon = MessageBoxIcon.Asterisk, bool showHelpButton = false)

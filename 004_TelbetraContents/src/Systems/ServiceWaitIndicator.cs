@@ -1,3 +1,4 @@
+using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using Telbetra.Framework;
@@ -10,6 +11,8 @@ namespace Telbetra.Contents.Systems
 
 		private ServiceWaitDialog m_Dialog;
 
+		private ManualResetEventSlim m_Shown = new ManualResetEventSlim();
+
         public ServiceWaitIndicator(string text, IWin32Window owner)
 		{
 			// The dialog is created and run with its own message loop on a pool thread, so it
@@ -17,6 +20,7 @@ namespace Telbetra.Contents.Systems
 			m_Task = Task.Run(() =>
 			{
                 m_Dialog = new ServiceWaitDialog(text, owner);
+                m_Dialog.Shown += (sender, e) => m_Shown.Set();
                 Application.Run(m_Dialog);
             });
 		}
@@ -24,7 +28,8 @@ namespace Telbetra.Contents.Systems
 		protected override void OnDispose(bool disposing)
 		{
 			// Close must run on the dialog's own thread; it ends Application.Run and with it the
-			// task.
+			// task. Invoke needs the dialog's handle, so wait until it is shown.
+			m_Shown.Wait();
 			m_Dialog.Invoke(new MethodInvoker(() =>
 				{
 					m_Dialog.Close();

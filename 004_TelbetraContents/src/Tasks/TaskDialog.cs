@@ -61,11 +61,10 @@ namespace Telbetra.Contents.Tasks
         public CancellationTokenSource[] GetCancellationTokenSources()
         {
             List<CancellationTokenSource> sources = new List<CancellationTokenSource>();
-            // The foreach casts every control to TaskPanelDownload, so an import panel in the
-            // table throws InvalidCastException here.
-            foreach (TaskPanelDownload panel in m_TableLayoutPanel.Controls)
+            // Rows are download or import panels; each has its own token source.
+            foreach (Control panel in m_TableLayoutPanel.Controls)
             {
-                sources.Add(panel.CancellationTokenSource);
+                sources.Add(panel is TaskPanelDownload ? ((TaskPanelDownload)panel).CancellationTokenSource : ((TaskPanelImport)panel).CancellationTokenSource);
             }
             return sources.ToArray();
         }

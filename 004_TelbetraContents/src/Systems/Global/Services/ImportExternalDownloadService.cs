@@ -138,8 +138,7 @@ namespace Telbetra.Contents.Systems.Global.Services
 
                     foreach (var update in updates)
                     {
-                        // Assumes every update has a non-null EControl; a null there throws.
-                        if (update.EControl.ContentId == econtrol.ContentId)
+                        if (update.EControl?.ContentId == econtrol.ContentId)
                         {
                             equalResult = true;
                         }
@@ -160,7 +159,7 @@ namespace Telbetra.Contents.Systems.Global.Services
 
                     foreach (var update in updates)
                     {
-                        if (update.Prerequisites.ContentId == prerequisite.ContentId)
+                        if (update.Prerequisites?.ContentId == prerequisite.ContentId)
                         {
                             equalResult = true;
                         }
