@@ -197,7 +197,7 @@ Public Module erf050
 			End If
 			
 			'Beide Glieder prüfen, welcher Gehrungspartner vorhanden
-			Dim iANzBldEinl As Short = BS0z.iBldEinlGehr
+			Dim iANzBldEinl As Short = BSz.iBldEinlGehr
 			' The first matching entry wins, and this insert may sit at either end of a pair. If
 			' no entry matches, iebtr keeps the value read from BS0iverb.
 			For ip = 1 To iANzBldEinl

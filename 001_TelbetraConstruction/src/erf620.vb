@@ -15,6 +15,14 @@ Public Module erf620
     Private Fill_B_text As String = String.Empty
     Private Fill_B_feld As String = String.Empty
 
+    ''' <summary>
+    ''' Protokolliert den Laufzeitfehler einer Sprossenberechnung mit Prozedur (Fill_B_text) und
+    ''' Feld (Fill_B_feld).
+    ''' </summary>
+    Private Sub Fill_B_Automatischer_Fehlertext(ByVal psFehler As String)
+        Loggen("SPR-Fehler " & Fill_B_text & " Feld " & Fill_B_feld & ": " & psFehler)
+    End Sub
+
     Private Const klModul As Short = 6172
     ''' <summary>
     ''' Each routine sets csFehlerzeile to klModulID plus its own even offset (SPR_B_Einzel100 uses
