@@ -139,7 +139,7 @@ namespace Telbetra.STS.Client
         public LanguageId[] GetSupportedLanguages()
         {
             var clientInfo = GetClientHostInfo(SystemEndpoint.GetApplicableLanguages(), ContentTag.Empty);
-            return ServerSchemaEndpoint.GetSupportedLanguages(clientInfo);
+            return CallServer(server => server.GetSupportedLanguages(clientInfo));
         }
 
         public ContentAccessInfo GetContentAccess(ContentReleaseInfo contentReleaseInfo)
@@ -153,7 +153,7 @@ namespace Telbetra.STS.Client
             if (tag == null) throw new ArgumentNullException("tag");
 
             var clientInfo = GetClientHostInfo(SystemEndpoint.GetApplicableLanguages(), tag);
-            return ServerSchemaEndpoint.GetContentAccess(clientInfo, contentReleaseInfo.ContentId);
+            return CallServer(server => server.GetContentAccess(clientInfo, contentReleaseInfo.ContentId));
         }
 
         public Task DownloadContentAsync(ContentReleaseInfo contentReleaseInfo)
@@ -428,7 +428,7 @@ namespace Telbetra.STS.Client
         {
             var clientInfo = GetClientHostInfo(languageIds, tag);
 
-            var contents = new List<ContentReleaseInfo>(ServerSchemaEndpoint.GetReleasedContents(clientInfo));
+            var contents = new List<ContentReleaseInfo>(CallServer(server => server.GetReleasedContents(clientInfo)));
             if (excludeLocalContents)
             {
                 try
@@ -449,7 +449,7 @@ namespace Telbetra.STS.Client
         public ContentAvailabilityInfo CheckContentAvailability(LanguageId[] languageIds, ContentTag tag)
         {
             var clientInfo = GetClientHostInfo(languageIds, tag);
-            return ServerSchemaEndpoint.CheckContentAvailability(clientInfo);
+            return CallServer(server => server.CheckContentAvailability(clientInfo));
         }
 
         public void ExportContentToDirectory(string directory, ContentId contentId)
@@ -479,6 +479,25 @@ namespace Telbetra.STS.Client
 
         #endregion
         #region Methods
+
+        /// <summary>
+        /// Calls the schema server without the caller's synchronization context: under Mono a
+        /// synchronous web call made on the WinForms UI thread otherwise waits for itself.
+        /// </summary>
+        private T CallServer<T>(Func<IServerSchemaEndpointProxy, T> call)
+        {
+            var server = ServerSchemaEndpoint;
+            var context = SynchronizationContext.Current;
+            SynchronizationContext.SetSynchronizationContext(null);
+            try
+            {
+                return call(server);
+            }
+            finally
+            {
+                SynchronizationContext.SetSynchronizationContext(context);
+            }
+        }
 
         /// <summary>
         /// True when the status is newer than the system endpoint's status of its language.
