@@ -2,6 +2,7 @@ using System;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Threading.Tasks;
 using Telbetra.STS.Shared.Contents;
 using Xunit;
 
@@ -42,7 +43,7 @@ namespace Telbetra.Tests.StsClient
         }
 
         [Fact]
-        public void DownloadStoresAValidContentAndResumesFromPartFile()
+        public async Task DownloadStoresAValidContentAndResumesFromPartFile()
         {
             var endpoint = m_Fixture.Endpoint;
             var release = GetLatestRelease();
@@ -51,7 +52,7 @@ namespace Telbetra.Tests.StsClient
             endpoint.ContentDownloadProgressChanged += (sender, e) => progress = Math.Max(progress, e.ContentBytesReceived);
             endpoint.DeleteLocalContent(release.ContentId);
 
-            endpoint.DownloadContentAsync(release).Wait();
+            await endpoint.DownloadContentAsync(release);
 
             Assert.True(endpoint.HasLocalContent(release.ContentId));
             Assert.True(endpoint.IsValid(release.ContentId));
@@ -67,7 +68,7 @@ namespace Telbetra.Tests.StsClient
             Directory.CreateDirectory(Path.GetDirectoryName(part));
             File.WriteAllBytes(part, bytes.Take(bytes.Length / 2).ToArray());
 
-            endpoint.DownloadContentAsync(release).Wait();
+            await endpoint.DownloadContentAsync(release);
 
             Assert.False(File.Exists(part));
             Assert.Equal(bytes, File.ReadAllBytes(contentFile));
