@@ -42,24 +42,21 @@ Partial Public Module Erf122
 
     ' /* Datei muß geöffnet sein */
 
-    With Public50
       ' If the file still cannot be opened, the sub returns with no entries added and no counters
       ' changed.
-      If .TPoffen(3) = False Then
+      If Public50.TPoffen(3) = False Then
         jeSetfile = -1
         Call Erf124.STDH_OeffneSH3(jeSetfile)
-        If .TPoffen(3) = False Then
+        If Public50.TPoffen(3) = False Then
           ' The saved error line is restored on every exit path.
           Public50.csFehlerzeile = iFehlerzeile
           Exit Sub
         End If
       End If
-    End With
 
     ' /* Suchen des ersten Satzes ( Querschnitt ) */
     jFcb = 1
     sKey = Trim(psQuer)
-    With Public50
       If piKenn = 61 Then
         ' /* Suchen des ersten Satzes ( Querschnitt ) */
         Call erfz25.AufbauBtrKeyAllg(sKey, 0, False, 0, 0, False, 0, 0, True, "V", 14, bKey.y)
@@ -78,7 +75,7 @@ Partial Public Module Erf122
       Call erfz25.MkiInByte(jKlen, 12, bKey.y)
       ' Btrieve operation 8 (Get Greater) reads the next record after the key; status 9 is end of
       ' file, and any status other than 0 or 9 also ends the search.
-      jBlkL = BTRCALL(8, .gtTPblk(3).y, sData, jLen, bKey.y, jKeyL, jFcb)
+      jBlkL = BTRCALL(8, Public50.gtTPblk(3).y, sData, jLen, bKey.y, jKeyL, jFcb)
       Select Case jBlkL
         Case 0
           Call erfz25.ALLG_ByteInString(True, False, sTr, 3, 11, sData)
@@ -95,20 +92,18 @@ Partial Public Module Erf122
           ' profiles.
           If InStr(sAnr, "FAP1") <= 0 AndAlso InStr(sAnr, "FAP2") <= 0 Then
             ' /* kein FAP gefunden */
-            With Public50
 
-              .SSHz.iZusQS += 1
-              ReDim Preserve .SSHzusQS(.SSHz.iZusQS)
-              Initialize(.SSHzusQS)
+              Public50.SSHz.iZusQS += 1
+              ReDim Preserve Public50.SSHzusQS(Public50.SSHz.iZusQS)
+              Initialize(Public50.SSHzusQS)
               ' piZptr is set only while it is 0, so the caller must pass 0 to get the index of
               ' the first new entry. piZanz is only incremented, so the caller sets its starting
               ' value.
               If piZptr = 0 Then
-                piZptr = .SSHz.iZusQS
+                piZptr = Public50.SSHz.iZusQS
               End If
               piZanz += 1
-              .SSHzusQS(.SSHz.iZusQS).sFormel = sAnr
-            End With
+              Public50.SSHzusQS(Public50.SSHz.iZusQS).sFormel = sAnr
 
             Call erfz25.ALLG_ByteInString(True, False, sTyp, 17, 1, sData)
             Call erfz25.ALLG_ByteInString(True, False, sTr, 18, 11, sData)
@@ -131,7 +126,7 @@ Partial Public Module Erf122
             End Select
 
             sAnz = Trim(sTr)
-            .SSHzusQS(.SSHz.iZusQS).iStdPtr = STDH_zusatzprofil(sTyp, sAnz, 0)
+            Public50.SSHzusQS(Public50.SSHz.iZusQS).iStdPtr = STDH_zusatzprofil(sTyp, sAnz, 0)
           End If
 
           jKlen = erfz25.ALLG_ByteInInteger(14, sData)
@@ -141,7 +136,6 @@ Partial Public Module Erf122
       End Select
 
 10314:
-    End With
 
     Public50.csFehlerzeile = iFehlerzeile
   End Sub
@@ -175,25 +169,23 @@ Partial Public Module Erf122
     ' A glass thickness of 0 is never recorded, and the function returns False.
     If peGlasDicke = 0 Then GoTo 10537
 
-    With Public50
-      For i = 1 To .giMeldungVgTab
+      For i = 1 To Public50.giMeldungVgTab
         ' A message is a duplicate only when both table and thickness match exactly (Single
         ' equality). Index 0 of the array is never used.
-        If .gtMeldungVgTab(i).sVgTab = psVgTab Then
-          If .gtMeldungVgTab(i).eDicke = peGlasDicke Then
+        If Public50.gtMeldungVgTab(i).sVgTab = psVgTab Then
+          If Public50.gtMeldungVgTab(i).eDicke = peGlasDicke Then
             GoTo 10537 'Meldung bereits vorhanden!
           End If
         End If
       Next i
 
-      .giMeldungVgTab = .giMeldungVgTab + 1
+      Public50.giMeldungVgTab = Public50.giMeldungVgTab + 1
 
-      ReDim Preserve .gtMeldungVgTab(.giMeldungVgTab)
-      Initialize(.gtMeldungVgTab)
-      .gtMeldungVgTab(.giMeldungVgTab).sVgTab = psVgTab
-      .gtMeldungVgTab(.giMeldungVgTab).eDicke = peGlasDicke
+      ReDim Preserve Public50.gtMeldungVgTab(Public50.giMeldungVgTab)
+      Initialize(Public50.gtMeldungVgTab)
+      Public50.gtMeldungVgTab(Public50.giMeldungVgTab).sVgTab = psVgTab
+      Public50.gtMeldungVgTab(Public50.giMeldungVgTab).eDicke = peGlasDicke
       STDH_VglTab_MeldungAufnehmen = True
-    End With
 
 10537:
 
@@ -218,23 +210,21 @@ Partial Public Module Erf122
     Dim iFehlerzeile As Integer = Public50.csFehlerzeile
     Public50.csFehlerzeile = ciProcId
 
-    With Public50
       ' The numeric value is stored either way and is what callers get when the term is not a
       ' formula.
-      .SSHgdt(.SSHz.iGdT).eFalzTiefe = Text.StringTools.Val(psTerm)
-      .SSHgdt(.SSHz.iGdT).bFalzTiefeFormel = False
+      Public50.SSHgdt(Public50.SSHz.iGdT).eFalzTiefe = Text.StringTools.Val(psTerm)
+      Public50.SSHgdt(Public50.SSHz.iGdT).bFalzTiefeFormel = False
 
       Dim i As Short
       For i = 1 To psTerm.Length
         ' Any "G", "S", "+" or "-" marks a formula, so "-5" counts as a formula while "12" does
         ' not. sFalzTiefe is written only in the formula case.
         If InStr("GS+-", Mid(psTerm, i, 1)) > 0 Then
-          .SSHgdt(.SSHz.iGdT).bFalzTiefeFormel = True
-          .SSHgdt(.SSHz.iGdT).sFalzTiefe = psTerm
+          Public50.SSHgdt(Public50.SSHz.iGdT).bFalzTiefeFormel = True
+          Public50.SSHgdt(Public50.SSHz.iGdT).sFalzTiefe = psTerm
           Exit For
         End If
       Next i
-    End With
 
     Public50.csFehlerzeile = iFehlerzeile
   End Sub
@@ -263,25 +253,23 @@ Partial Public Module Erf122
     Dim sFt As String = String.Empty
     Dim sTmp As String = String.Empty
 
-    With Public50
-      If .SSHgdt(piIdx).bFalzTiefeFormel Then
+      If Public50.SSHgdt(piIdx).bFalzTiefeFormel Then
         ' /* Formel liegt vor */
-        sFt = .SSHgdt(piIdx).sFalzTiefe
+        sFt = Public50.SSHgdt(piIdx).sFalzTiefe
         ' Str$ puts a leading space before positive numbers and always uses "." as the decimal
         ' point. For example, 24 gives "24", so "GS+4" becomes "24+4".
         sTmp = LTrim$(Str$(peDicke))
         Call erfz27.Austausch(sFt, "GS", sTmp)
 
-        STDH_HoleFalzWert_Formel = .SSHgdt(piIdx).eFalzTiefe
+        STDH_HoleFalzWert_Formel = Public50.SSHgdt(piIdx).eFalzTiefe
 
         Call erfz18.RechneFormel(sFt)
 
         ' The result is read back from sFt after the formula has been evaluated.
         STDH_HoleFalzWert_Formel = Text.StringTools.Val(sFt)
       Else
-        STDH_HoleFalzWert_Formel = .SSHgdt(piIdx).eFalzTiefe
+        STDH_HoleFalzWert_Formel = Public50.SSHgdt(piIdx).eFalzTiefe
       End If
-    End With
 
     Public50.csFehlerzeile = iFehlerzeile
   End Function

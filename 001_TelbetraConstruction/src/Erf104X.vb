@@ -308,7 +308,7 @@ PROC_Err:
         ptUmStandard(1).sStrukSch(1) = StringTools.Chr(ptUmUmStandard(1).sStrukSch)
         ' The second position is always set to Chr(0), because the file supplies only one
         ' character.
-        ptUmStandard(1).sStrukSch(2) = Chr$(0)
+        ptUmStandard(1).sStrukSch(2) = Chr(0)
         csFehlerzeile = iSaveFehlerzeile
 
     End Sub

@@ -181,7 +181,7 @@ Partial Public Module Erf122
 
         'Satzkennung Querschnitt allgemein'
         lKeyPos = 255 : lFolgeZ = 1 : iOffsetLZ = UBound(asBtrSatz)
-        Call AufbauBtrKeyAllg(psProfNr, 0, bp1, bdg, 0, bp2, 0, 0, bp2, "", , bKey.y)
+        Call AufbauBtrKeyAllg(psProfNr, 0, bp1, bdg, 0, bp2, 0, 0, bp2, "", 0, bKey.y)
         'lesen von satz'
         iErr = BTRCALL(5, gtTPblk(3).y, asBtrSatz, iOffsetLZ, bKey.y, lKeyPos, lFolgeZ)
 

@@ -1760,7 +1760,7 @@ Public Module erf020
             If ptSandwich.iDeckBreite(xiZ) = 8224S Then ptSandwich.iDeckBreite(xiZ) = 0
         Next xiZ
         For xiZ = 1 To 5
-            ALLG_ByteInString(ptSandwich.sVerlauf(xiZ), 0, 0, ptUmSandwich.sVerlauf(xiZ - 1).y, 0, False)
+            ALLG_ByteInString(ptSandwich.sVerlauf(xiZ), 0, 0, ptUmSandwich.sVerlauf(xiZ - 1).y, 0S, False)
             If InStr("bBhH", ptSandwich.sVerlauf(xiZ).Value) = 0 Then ptSandwich.sVerlauf(xiZ) = " "
         Next xiZ
         For xiZ = 1 To 5

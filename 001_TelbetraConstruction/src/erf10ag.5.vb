@@ -378,7 +378,7 @@ Partial Public Module erf10ag
 		
 		' The texts load once; after gbVerstKatTexteDa is set, later calls change nothing.
 		If Not gbVerstKatTexteDa Then
-			iPos = FuellenText(ptText,"AUFTR000.T1001", False)
+			Call FuellenText(ptText,"AUFTR000.T1001", False)
 			' Only index 0 comes from the text file; indexes 1 to 5 come from FremdTexte.
 			For iZeile = 1 To 1
 				' Each text line is cut before its first "#". When "#" is missing or in the first
@@ -395,25 +395,25 @@ Partial Public Module erf10ag
 			
 			gbVerstKatTexteDa = True
 			
-			iPos = FuellenText(ptText,"ERFASSNG.T5001", False)
+			Call FuellenText(ptText,"ERFASSNG.T5001", False)
 			For iZeile = 1 To 8
 				iPos = InStr(ptText(1).text(iZeile).Value, "#") - 1
                 If iPos > 0 Then gsFehlerService(iZeile - 1) = RTrim(Left(ptText(1).text(iZeile).Value, iPos))
             Next
             
-			iPos = FuellenText(ptText,"ERFASSNG.T5008", False)
+			Call FuellenText(ptText,"ERFASSNG.T5008", False)
 			For iZeile = 1 To 7
 				iPos = InStr(ptText(1).text(iZeile).Value, "#") - 1
 				If iPos > 0 Then VSTStatusTexte(iZeile - 1) = RTrim(Left(ptText(1).text(iZeile).Value, iPos))
 			Next 
 			
-			iPos = FuellenText(ptText,"ERFASSNG.T0045", True)
+			Call FuellenText(ptText,"ERFASSNG.T0045", True)
 			For iZeile = 11 To 12
 				iPos = InStr(ptText(1).text(iZeile).Value, "#") - 1
 				If iPos > 0 Then gsFehlerSprossen(iZeile - 11) = RTrim(Left(ptText(1).text(iZeile).Value, iPos))
             Next
             
-			iPos = FuellenText(ptText,"AUFTR000.T0004", True)
+			Call FuellenText(ptText,"AUFTR000.T0004", True)
 			For iZeile = 1 To 14
 				iPos = InStr(ptText(1).text(iZeile).Value, "#") - 1
                 If iPos > 0 Then gsFertigbreitenProfilart(iZeile - 1) = RTrim(Left(ptText(1).text(iZeile).Value, iPos))
@@ -430,7 +430,7 @@ Partial Public Module erf10ag
             FremdTexte(CConst.TEXTMELDUNGUFWERTKOMBIIAPERFORIERSPROSSE, gsUfWertFehlerTexte(9))
             FremdTexte(CConst.TEXTMELDUNGUFWERTKOMBIIAPERFORIERTRENNCLIPS, gsUfWertFehlerTexte(10))
             FremdTexte(CConst.TEXTMELDUNGUFWERTKOMBIIAKASSETTENDOPPELRAHMEN, gsUfWertFehlerTexte(11))
-            iPos = FuellenText(ptText,"ERFASSNG.T5010", False)
+            Call FuellenText(ptText,"ERFASSNG.T5010", False)
             For iZeile = 1 To 5
                 iPos = InStr(ptText(1).text(iZeile).Value, "#") - 1
                 If iPos > 0 Then gsUfWertFehlerTexte(iZeile + 11) = RTrim(Left(ptText(1).text(iZeile).Value, iPos))

@@ -615,7 +615,7 @@ Public Module erf164
     ''' Outline of glass pane schbnr. pbLicht switches to the light coordinates and skips sides with
     ''' kz bit 1.
     ''' </summary>
-    Public Sub GRZ_glas(ByRef schbnr As Short, ByRef minmax As echtkoord, ByRef auswert As String, ByRef qm As Single, ByRef lfm As Single, ByRef stueckart As Short, Optional ByRef pbLicht As Boolean = False, Optional ByRef pbRechteck As Boolean = False)
+    Public Sub GRZ_glas(ByRef schbnr As Short, ByRef minmax As echtkoord, ByRef auswert As String, Optional ByRef qm As Single = 0, Optional ByRef lfm As Single = 0, Optional ByRef stueckart As Short = 0, Optional ByRef pbLicht As Boolean = False, Optional ByRef pbRechteck As Boolean = False)
 
         Dim alterFZ As Integer                                                          '4.95
         alterFZ = csFehlerzeile                                                         '4.95 13.02.96

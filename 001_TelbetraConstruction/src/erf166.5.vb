@@ -262,8 +262,8 @@ Partial Public Module erf166
             End If
         Else
             '++ siht auf die, gegenüberliegende Ecke
-            Select Case BSsondprs(iX).roderl & BSsondprs(iX).lage(1) & _
-                            BSsondprs(iX).lage(2)
+            Select Case CStr(BSsondprs(iX).roderl) & BSsondprs(iX).lage(1).ToString & _
+                            BSsondprs(iX).lage(2).ToString
             Case "LAA", "LEE", "RAE", "REA"
                 lx = BS0averb(vbptr).x(2)
                 ly = BS0averb(vbptr).y(2)

@@ -169,7 +169,7 @@ Public Module erf25a
                     ' First and last parts are skipped, so only an inner part can be the
                     ' variable-width part, and the first match wins. The stored value is the
                     ' absolute part index tptr + iElement - 1.
-                    For iElement = 2 To (SSKevsys(BS0koppueb(s).sptr).iAnz - 1)
+                    For iElement = 2 To CShort(SSKevsys(BS0koppueb(s).sptr).iAnz - 1)
                         If SSKevsys(BS0koppueb(s).sptr).tStk(iElement).bVarBreite Then
                             piIdxVarProfil = CShort(BS0koppueb(s).tptr + iElement - 1)
                             Exit For
@@ -290,7 +290,7 @@ Public Module erf25a
                                     peEinAlu(1) = SSKhpfakz(SSKhp(SSKhpv(BS0pfteil(BS0pfueb(s).tptr + BS0pfueb(s).anzt - 1).stdptr).iPtrHP).iPtrFalzKz(1)).eSoAlu
                                 End If
                             End If
-                            For iElement = 2 To (SSKevsys(BS0pfueb(s).sptr).iAnz - 1)
+                            For iElement = 2 To CShort(SSKevsys(BS0pfueb(s).sptr).iAnz - 1)
                                 If SSKevsys(BS0pfueb(s).sptr).tStk(iElement).bVarBreite Then
                                     ' The 1000 offset tells the caller this is a mullion part, not
                                     ' a coupling part. The caller tests for values above 1000 and
@@ -588,7 +588,7 @@ Public Module erf25a
                 leAllgerZuwaschbreite = laZuDiff(0) + laZuWerteAlu(0) + laZuWerteAlu(1) + laAnWerteAlu(0) + laAnWerteAlu(1) - laZuDiff(1) - laAnDiff(0) - laAnDiff(1)
 
                 'Richtung eines Profils ist immer noch von Holz Richtung Sicht (steht noch vor der Wende)
-                lsRichtung = DirectCast(Richtung(BS1prs(ln1).koord.ax, BS1prs(ln1).koord.ay, _
+                lsRichtung = CType(Richtung(BS1prs(ln1).koord.ax, BS1prs(ln1).koord.ay, _
                                                  BS1prs(ln1).koord.ex, BS1prs(ln1).koord.ey, 0.0), String)
                 ' The direction is taken from the wood coordinates before any shift. Bit 8 selects
                 ' the right case, bit 16 the upward case, and neither selects the centre case. A

@@ -3166,7 +3166,7 @@ Public Module erf26f
 			sprueng = False
 			j = BSurfelds(BS1felds(piIdx).snr).snr - 1000 ' Prüfung ob Rahmensprung, dann true
 
-			r = DirectCast(Richtung(BS1prs(j).koord.ax, BS1prs(j).koord.ay, BS1prs(j).koord.ex, BS1prs(j).koord.ey, 0), String)
+			r = CType(Richtung(BS1prs(j).koord.ax, BS1prs(j).koord.ay, BS1prs(j).koord.ex, BS1prs(j).koord.ey, 0), String)
 
 			If (Asc_C(BS1prs(j).kz) And 64) = 0 Then
 				If r = "4" Then sprueng = True

@@ -136,7 +136,7 @@ Partial Public Module erf335
                 Else
                     ptsc1 = BS0bld(iGetNr).aussen.Clone
                 End If
-                iFehler = Schnittlinielinie(ptsc.ax, ptsc.ay, ptsc.ex, ptsc.ey, ptsc1.ax, ptsc1.ay, ptsc1.ex, ptsc1.ey, r(1), rm(1), 0)
+                iFehler = Schnittlinielinie(ptsc.ax, ptsc.ay, ptsc.ex, ptsc.ey, ptsc1.ax, ptsc1.ay, ptsc1.ex, ptsc1.ey, r(1), rm(1), False)
                 If iFehler = 1 Then
                     X(i) = r(1)
                     y(i) = rm(1)
@@ -157,7 +157,7 @@ Partial Public Module erf335
 
                 If Schnittkreislinie(ptsc.ax, ptsc.ay, ptsc.ex, ptsc.ey, _
                             BSbogen(i3).mpx, BSbogen(i3).mpy, BSbogen(i3).radius + h, _
-                            r(1), rm(1), r(2), rm(2), 1, 0, 0, 0, 0, 0, 0.01) > 0 Then
+                            r(1), rm(1), r(2), rm(2), 1, 0, 0, 0, 0, False, 0.01) > 0 Then
                     ' Of the two circle intersections, the one nearer the joined profile end is
                     ' taken.
                     If AbstandAnachB(px, py, r(1), rm(1)) < AbstandAnachB(px, py, r(2), rm(2)) Then

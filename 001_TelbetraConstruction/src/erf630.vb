@@ -545,7 +545,7 @@ ho:
         glaskoord.ay = (BSspr(merkvb(3)).seiteLiRe(1).ay + BSspr(merkvb(3)).seiteLiRe(2).ay) / 2
         glaskoord.ex = (BSspr(merkvb(3)).seiteLiRe(1).ex + BSspr(merkvb(3)).seiteLiRe(2).ex) / 2
         glaskoord.ey = (BSspr(merkvb(3)).seiteLiRe(1).ey + BSspr(merkvb(3)).seiteLiRe(2).ey) / 2
-        nr = (Richtung(CDbl(glaskoord.ax), CDbl(glaskoord.ay), CDbl(glaskoord.ex), CDbl(glaskoord.ey), 0) Mod 4)
+        nr = (CShort(Richtung(CDbl(glaskoord.ax), CDbl(glaskoord.ay), CDbl(glaskoord.ex), CDbl(glaskoord.ey), 0)) Mod 4)
         Select Case fall
             Case 1, 2
                 px1 = glaskoord.ax

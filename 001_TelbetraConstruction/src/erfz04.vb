@@ -385,7 +385,7 @@ Public Sub ALLG_FEHL_auswerten(Optional ByRef piAktionWiederholen As Short = 0)
             If xiProgramm = 1 Then
                 ' Painting stays off while the modal box is open if module 600 is initialized and
                 ' dimensioning is active. Both switches are reset right after the box.
-                If Callbacks.Modul_Initialisiert(600) AndAlso Callbacks.ESP_BemassungAktiv() = True Then
+                If Callbacks.Modul_Initialisiert(600) AndAlso Callbacks.ESP_BemassungAktiv.Invoke() = True Then
                     gtSchalter.bKeinPaint = True
                 End If
             End If

@@ -19,7 +19,7 @@ Public Module erfz23
     ''' Registers side pfnr at corner (vx, vy). kz becomes "G" when an existing corner got a new
     ''' side entry and " " when a new corner was appended; ecknr is then that corner.
     ''' </summary>
-    Public Sub ALLG_EckeausInnenteil(ByVal m As String, ByVal pfnr As Short, ByRef fbanz As Short, ByRef fbecke() As tEcke, ByRef fbanzs As Short, ByRef fbeckseite() As Teckseite, ByVal vsnr As Short, ByVal vx As Single, ByVal vy As Single, ByRef kz As String, ByRef ecknr As Short, Optional ByVal pbAnkerpunkt As Boolean = False)
+    Public Sub ALLG_EckeausInnenteil(ByVal m As String, ByVal pfnr As Short, ByRef fbanz As Short, ByRef fbecke() As tEcke, ByRef fbanzs As Short, ByRef fbeckseite() As Teckseite, ByVal vsnr As Short, ByVal vx As Single, ByVal vy As Single, Optional ByRef kz As String = "", Optional ByRef ecknr As Short = 0, Optional ByVal pbAnkerpunkt As Boolean = False)
         Dim success As Integer
         success = csFehlerzeile
         ' Each routine sets csFehlerzeile to klModulID plus its own offset (here 6213002) and

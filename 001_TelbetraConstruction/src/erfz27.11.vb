@@ -415,8 +415,9 @@ Partial Public Module erfz27
         ' Data must not be Nothing, because Length is read without a check. An empty array gives
         ' an empty copy, since ReDim to -1 yields no elements and the loop does not run.
         ReDim AllgClassCopy(Data.Length - 1)
+        Dim aKopie = AllgClassCopy
         For i As Integer = 0 To Data.Length - 1
-            AllgClassCopy(i) = Data(i)
+            aKopie(i) = Data(i)
         Next
     End Function
 
@@ -428,8 +429,9 @@ Partial Public Module erfz27
     Public Function AllgClassCopy(ByVal Data As Short()) As Short()
         ' Same rules as the Boolean copy: Nothing throws, and empty gives empty.
         ReDim AllgClassCopy(Data.Length - 1)
+        Dim aKopie = AllgClassCopy
         For i As Integer = 0 To Data.Length - 1
-            AllgClassCopy(i) = Data(i)
+            aKopie(i) = Data(i)
         Next
     End Function
 
@@ -441,8 +443,9 @@ Partial Public Module erfz27
     Public Function AllgClassCopy(ByVal Data As Integer()) As Integer()
         ' Same rules as the Boolean copy: Nothing throws, and empty gives empty.
         ReDim AllgClassCopy(Data.Length - 1)
+        Dim aKopie = AllgClassCopy
         For i As Integer = 0 To Data.Length - 1
-            AllgClassCopy(i) = Data(i)
+            aKopie(i) = Data(i)
         Next
     End Function
 
@@ -454,8 +457,9 @@ Partial Public Module erfz27
     Public Function AllgClassCopy(ByVal Data As Single()) As Single()
         ' Same rules as the Boolean copy: Nothing throws, and empty gives empty.
         ReDim AllgClassCopy(Data.Length - 1)
+        Dim aKopie = AllgClassCopy
         For i As Integer = 0 To Data.Length - 1
-            AllgClassCopy(i) = Data(i)
+            aKopie(i) = Data(i)
         Next
     End Function
 
@@ -473,8 +477,9 @@ Partial Public Module erfz27
                 AllgClassCopy = Nothing
             Else
                 ReDim AllgClassCopy(Data.Length - 1)
+                Dim aKopie = AllgClassCopy
                 For i As Integer = 0 To Data.Length - 1
-                    AllgClassCopy(i) = Data(i)
+                    aKopie(i) = Data(i)
                 Next
             End If
         Catch ex As Exception
@@ -493,11 +498,12 @@ Partial Public Module erfz27
                 AllgClassCopy = Nothing
             Else
                 ReDim AllgClassCopy(Data.Length - 1)
+                Dim aKopie = AllgClassCopy
                 For i As Integer = 0 To Data.Length - 1
                     ' Clone is called on each element, so a Nothing element raises an exception
                     ' that is caught. The whole result then becomes Nothing rather than a partial
                     ' copy.
-                    AllgClassCopy(i) = Data(i).Clone
+                    aKopie(i) = Data(i).Clone
                 Next
             End If
         Catch ex As Exception
@@ -518,9 +524,10 @@ Partial Public Module erfz27
                 ' The copy is indexed from 0 in both dimensions up to the upper bounds of Data. If
                 ' Data does not start at 0, reading Data(0, 0) throws and Nothing is returned.
                 ReDim AllgClassCopy(Data.GetUpperBound(0), Data.GetUpperBound(1))
+                Dim aKopie = AllgClassCopy
                 For i As Integer = 0 To Data.GetUpperBound(0)
                     For j As Integer = 0 To Data.GetUpperBound(1)
-                        AllgClassCopy(i, j) = Data(i, j).Clone
+                        aKopie(i, j) = Data(i, j).Clone
                     Next
                 Next
             End If

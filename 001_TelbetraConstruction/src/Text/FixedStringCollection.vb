@@ -102,7 +102,7 @@ Namespace Text
       Throw New NotSupportedException
     End Sub
     Public Function Contains(item As FixedString) As Boolean Implements ICollection(Of FixedString).Contains
-      For Each str In Me.Strings
+      For Each str As FixedString In Me.Strings
         ' Uses the = operator, so matching is by value with the current culture's rules.
         If str = item Then
           Return True

@@ -67,7 +67,7 @@ Public NotInheritable Class BgrpEckVb
 
         Array.Copy(Me.iFormel, oRetVal.iFormel, Me.iFormel.Length)
         Array.Copy(Me.eStdWert, oRetVal.eStdWert, Me.eStdWert.Length)
-        Utility.Clone(Of String)(Me.sEckVb, oRetVal.sEckVb)
+        Utility.Clone(Me.sEckVb, oRetVal.sEckVb)
 
         Return oRetVal
     End Function
