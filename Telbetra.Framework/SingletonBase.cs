@@ -13,7 +13,8 @@ namespace Telbetra.Framework
     public class SingletonBase<T, TLazy> where T : class
     {
         private static readonly object s_Lock = new object();
-        private static T s_Instance;
+        private static volatile T s_Instance;
+        private static T s_Creating;
         private static EventHandler s_Create;
 
         static SingletonBase()
@@ -63,7 +64,7 @@ namespace Telbetra.Framework
         /// </summary>
         public static bool HasInstance
         {
-            get { return s_Instance != null; }
+            get { return s_Instance != null || s_Creating != null; }
         }
 
         /// <summary>
@@ -98,8 +99,6 @@ namespace Telbetra.Framework
 
         private static T CreateCore(object[] args)
         {
-            EventHandler create;
-            T instance;
             lock (s_Lock)
             {
                 if (s_Instance != null)
@@ -107,6 +106,13 @@ namespace Telbetra.Framework
                     return s_Instance;
                 }
 
+                // The Create handlers of the new instance may read Instance on this thread.
+                if (s_Creating != null)
+                {
+                    return s_Creating;
+                }
+
+                T instance;
                 if (Factory != null)
                 {
                     instance = Factory(args);
@@ -125,16 +131,23 @@ namespace Telbetra.Framework
                     return null;
                 }
 
+                // Other threads wait until the Create handlers have filled the instance.
+                s_Creating = instance;
+                try
+                {
+                    if (s_Create != null)
+                    {
+                        s_Create(instance, EventArgs.Empty);
+                    }
+                }
+                finally
+                {
+                    s_Creating = null;
+                }
+
                 s_Instance = instance;
-                create = s_Create;
+                return instance;
             }
-
-            if (create != null)
-            {
-                create(instance, EventArgs.Empty);
-            }
-
-            return instance;
         }
     }
 
