@@ -65,7 +65,7 @@ Public NotInheritable Class SketchCollectionDirect
       Dim result As New List(Of Cad.SketchOut)
       ' Makes one service call per key, so reading Values costs as many round trips as Count.
       For Each key In Me.Keys
-        result.Add(Me(key))
+        result.Add(Me.Item(key))
       Next
 
       Return result
