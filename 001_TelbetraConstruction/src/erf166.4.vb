@@ -501,4 +501,100 @@ Partial Public Module erf166
         csFehlerzeile = csFehlr
     End Sub
 
+    '******************************************************************************
+    ' * SKO_IAANS_Bldverbindung_SchnittFluegel
+    ' * Cuts a frame connection line (ptKoord, type psTyp with arc piBogPtr) back to the part
+    ' * that no visible sash covers. The sashes are searched as for the frame inner line
+    ' * (IAANS_FluegelSuchen) on each frame piZwNr(1..piAnzNr). The longest visible stretch is
+    ' * left in ptKoord; if the sashes cover the whole line, ptKoord shrinks to its start point
+    ' * so nothing visible is drawn. piAp (connection point) is not needed for the cut.
+    '******************************************************************************
+    Public Sub SKO_IAANS_Bldverbindung_SchnittFluegel(ByRef piAp As Short, ByRef piDurchlauf As Short, _
+                                                      ByRef psBldUeb As String, ByRef piBogPtr As Short, _
+                                                      ByRef psTyp As String, ByRef ptKoord As echtkoord, _
+                                                      ByRef piAnzNr As Short, ByRef piZwNr() As Short, _
+                                                      ByRef BS0bld() As Tblendrahmen, ByRef BS0felds() As Tfeldseite)
+        Const NSUB As Integer = 6049024
+        Dim csFehlr As Integer = csFehlerzeile
+        csFehlerzeile = NSUB
+
+        Dim j As Short, k As Short
+        Dim anz As Short
+        Dim kurs As String
+        Dim kz As String
+        Dim laenge As Single, besteLaenge As Single
+        Dim aktuell As echtkoord = ptKoord.Clone()
+
+        For j = 1 To piAnzNr
+            If piZwNr Is Nothing OrElse j > UBound(piZwNr) Then Exit For
+            If piZwNr(j) <= 0 Then Continue For
+            Dim sicht(1) As echtkoord
+            Utility.Initialize(sicht)
+            anz = 0
+            If piZwNr(j) > 1000 Then
+                kz = "P"
+                kurs = "1357"
+            Else
+                kz = "B"
+                kurs = BS0bld(piZwNr(j)).kurs.ToString()
+            End If
+            IAANS_FluegelSuchen(piDurchlauf, psBldUeb, kz, piZwNr(j), aktuell, psTyp, piBogPtr, _
+                                kurs, kurs, anz, sicht, BS0bld, BS0felds, True)
+            If anz = -1 Then Continue For ' no sash in front of this frame
+            If anz = 0 Then
+                ' completely covered
+                aktuell.ex = aktuell.ax : aktuell.ey = aktuell.ay
+                Exit For
+            End If
+            besteLaenge = -1.0F
+            For k = 1 To anz
+                laenge = AbstandAnachB(sicht(k).ax, sicht(k).ay, sicht(k).ex, sicht(k).ey)
+                If laenge > besteLaenge Then
+                    besteLaenge = laenge
+                    aktuell = sicht(k).Clone()
+                End If
+            Next k
+        Next j
+
+        ptKoord = aktuell
+        csFehlerzeile = csFehlr
+    End Sub
+
+    '******************************************************************************
+    ' * SKO_IAANS_Pfosten
+    ' * Inner view of a mullion/meeting stile: the two sight lines ptPrsSx(1) (left) and
+    ' * ptPrsSx(2) (right) of profile piPrsNr are drawn where no visible sash covers them,
+    ' * on the inner-view layer of the pass (as SKO_IAANS_Bldinnen).
+    '******************************************************************************
+    Public Sub SKO_IAANS_Pfosten(ByRef piDurchlauf As Short, ByRef piPrsNr As Short, _
+                                 ByRef ptPrsSx() As echtkoord, ByRef ptGesamt As echtkoord, _
+                                 ByRef peUmdreh As Single, ByRef ptPkopf As pufferheader, _
+                                 ByRef BS0bld() As Tblendrahmen, ByRef BS0prs() As Tprs, _
+                                 ByRef BS0felds() As Tfeldseite)
+        Const NSUB As Integer = 6049026
+        Dim csFehlr As Integer = csFehlerzeile
+        csFehlerzeile = NSUB
+
+        Dim k As Short, m As Short
+        Dim anz As Short
+        Dim zwNr As Short = CShort(1000 + piPrsNr)
+        Dim laa As Short = CShort(((piDurchlauf - 1) * 10000) + 1002)
+        Dim bldueb As String = CStr(BS0prs(piPrsNr).bldueb)
+
+        For k = 1 To 2
+            If k > UBound(ptPrsSx) Then Exit For
+            Dim sicht(1) As echtkoord
+            Utility.Initialize(sicht)
+            anz = 0
+            IAANS_FluegelSuchen(piDurchlauf, bldueb, "P" & CStr(k), zwNr, ptPrsSx(k), "l", 0S, _
+                                "1357", "", anz, sicht, BS0bld, BS0felds, True)
+            If anz = -1 Then anz = 1 ' no sash: slot 1 holds the whole line
+            For m = 1 To anz
+                SKO_LinieBogenKreis(ptGesamt, peUmdreh, 1, laa, 0, "l", 0, sicht(m), 0.0, ptPkopf, 0.0)
+            Next m
+        Next k
+
+        csFehlerzeile = csFehlr
+    End Sub
+
 End Module

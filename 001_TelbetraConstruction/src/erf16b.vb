@@ -529,4 +529,46 @@ L_999999:
 
     End Sub
 
+    ' *** FUNKTION PLF_SkizzeErstellen
+    ' Draws all point records of a sketch. Each record holds 7 values: value 0 is the action code
+    ' of PLF_Skizzezeichnen, values 1 to 6 are its fields 1 to 6. The arc through a centre
+    ' (actions 9 and 10) needs fields 7 to 9 (centre x, centre y, radius); they stand in values
+    ' 0 to 2 of the record that follows, which is consumed with it. Action 0 is an empty record.
+    Public Sub PLF_SkizzeErstellen(ByVal peZx As Single, ByVal peZy As Single, _
+                                   ByRef peMstX As Single, ByRef peMstY As Single, _
+                                   ByRef peMstR As Single, ByRef peAspect As Single, _
+                                   ByVal piAnzRec As Short, ByRef piDaten(,) As Short, _
+                                   ByRef piElement As Short, ByRef peFeld() As Single, _
+                                   ByRef ptKoordBg As punktbogen, ByRef ptGesamt As echtkoord, _
+                                   ByRef peUmdreh As Single, ByRef ptPkopf As pufferheader)
+
+        Dim alterErrHandler As Integer = csFehlerzeile
+        csFehlerzeile = 6272010
+
+        Dim l As Short = 1S
+        Dim j As Short
+        Dim aktion As Short
+        If peFeld Is Nothing OrElse peFeld.Length < 12 Then ReDim peFeld(11)
+
+        Do While l <= piAnzRec
+            aktion = piDaten(l, 0)
+            Array.Clear(peFeld, 0, peFeld.Length)
+            For j = 1S To 6S
+                peFeld(j) = piDaten(l, j)
+            Next j
+            If (aktion = 9S Or aktion = 10S) And l < piAnzRec Then
+                l += 1S
+                For j = 0S To 2S
+                    peFeld(7 + j) = piDaten(l, j)
+                Next j
+            End If
+            If aktion > 0S Then
+                PLF_Skizzezeichnen(peZx, peZy, peMstX, peMstY, peMstR, peAspect, aktion, piElement, peFeld, ptGesamt, peUmdreh, ptPkopf)
+            End If
+            l += 1S
+        Loop
+
+        csFehlerzeile = alterErrHandler
+    End Sub
+
 End Module
