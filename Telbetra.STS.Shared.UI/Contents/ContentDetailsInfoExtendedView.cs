@@ -20,7 +20,8 @@ namespace Telbetra.STS.Shared.UI.Contents
         public ContentDetailsInfoExtendedView()
         {
             TableLayoutPanel table = new TableLayoutPanel();
-            table.Dock = DockStyle.Fill;
+            table.Dock = DockStyle.Top;
+            table.AutoSize = true;
             table.ColumnCount = 4;
             table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 114F));
             table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 50F));

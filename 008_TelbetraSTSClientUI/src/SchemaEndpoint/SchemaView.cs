@@ -145,6 +145,8 @@ namespace Telbetra.STS.Client.UI.SchemaEndpoint
                     // filter rather than the previous one.
                     m_ContentPublicationView.SelectedSchemaEndpoint = value;
                     m_ContentLocalStorageView.SelectedSchemaEndpoint = value;
+                    m_ContentPublicationView.ReloadData();
+                    m_ContentLocalStorageView.ReloadData();
                 }
                 finally
                 {
