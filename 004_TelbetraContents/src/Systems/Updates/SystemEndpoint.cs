@@ -300,9 +300,9 @@ namespace Telbetra.Contents.Systems.Updates
                     var appendix = this.SchemaEndpoint.GetAppendix(localContentInfo.ContentId);
                     var appendixPath = appendix.FilePath;
 
-                    // Only the first file of the content is treated as the package. The path is
-                    // lower-cased so the extension checks below are case-insensitive.
-                    var tempPackagePath = System.IO.Path.Combine(appendixPath, localContentInfo.GetFiles()[0].Name).ToLowerInvariant();
+                    // Only the first file of the content is treated as the package. The path keeps
+                    // its case (case-sensitive file systems); the extension checks ignore case.
+                    var tempPackagePath = System.IO.Path.Combine(appendixPath, localContentInfo.GetFiles()[0].Name);
 
                     var cabinetFileExtension = Path.GetExtension(tempPackagePath);
                     var isCabinetFile = false;
