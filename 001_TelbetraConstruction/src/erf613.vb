@@ -1124,4 +1124,46 @@ Module erf613
 
         csFehlerzeile = lAlt
     End Function
+    ''' <summary>
+    ''' Arc counterpart of SPR_B_schnittesortieren: on each side c (1, 2) the cuts of the new arc
+    ''' bar are sorted by their angle around the arc centre (ptKoord.mpx/mpy) and the cyclic list
+    ''' is turned so that the cut that stood first (the start of bar piSprNr) leads again, as
+    ''' SPR_B_schnittesortbogenglas does for glass.
+    ''' </summary>
+    Public Sub SPR_B_schnittsortBogen(ByVal piSprNr As Short, ByRef anzschn As Short, ByRef ptSchnitte() As schnitte, ByVal ptKoord As neukoord)
+        Dim lAlt As Integer = csFehlerzeile
+        csFehlerzeile = 6167018
+
+        Dim c, x, y As Short
+        Dim winkel(anzschn) As Single
+        Dim start As Single
+        For c = 1 To 2
+            For x = 1 To anzschn
+                winkel(x) = ALLG_Winkel("O", ptKoord.mpx, ptKoord.mpy, ptKoord.mpx + 100.0F, ptKoord.mpy, ptSchnitte(x).seite(c).xs, ptSchnitte(x).seite(c).ys, 3.141593)
+            Next x
+            start = winkel(1)
+            For x = 1 To anzschn - 1
+                For y = x + 1 To anzschn
+                    If winkel(x) > winkel(y) Then
+                        Swap(ptSchnitte(x).seite(c), ptSchnitte(y).seite(c))
+                        Swap(winkel(x), winkel(y))
+                    End If
+                Next y
+            Next x
+            ' turn the list until the start cut is in front again
+            For y = 1 To anzschn
+                If winkel(1) = start Then Exit For
+                Dim erst = ptSchnitte(1).seite(c)
+                Dim w1 As Single = winkel(1)
+                For x = 2 To anzschn
+                    ptSchnitte(x - 1).seite(c) = ptSchnitte(x).seite(c)
+                    winkel(x - 1) = winkel(x)
+                Next x
+                ptSchnitte(anzschn).seite(c) = erst
+                winkel(anzschn) = w1
+            Next y
+        Next c
+
+        csFehlerzeile = lAlt
+    End Sub
 End Module

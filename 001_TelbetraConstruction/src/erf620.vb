@@ -2620,4 +2620,112 @@ fehler:
        csFehlerzeile = lOs
     End Function
 
+
+    ''' <summary>
+    ''' Circle of an arc bar from its chord (x1,y1)-(x2,y2) and its rise peStich. The rise lies to
+    ''' the left of the chord direction when ezlage.stich is "L", else to the right; a negative
+    ''' rise swaps the side. The centre lies on the chord's perpendicular bisector at r - h from
+    ''' the chord midpoint, on the side opposite the rise, with r = (c*c/4 + h*h) / (2h).
+    ''' When mass(3) starts with "-" (concentric with a given arc) the caller has set centre,
+    ''' radius and direction already; they are kept. piViertel 1 or 2 (SPR_B_Gebilde_PruefeViertelkreis)
+    ''' gives the quarter circle from a corner to a vertical (1) or horizontal (2) bar: the
+    ''' centre is at the corner's x (1) or y (2) on the level of the point on the bar. piRichtung
+    ''' returns the chord direction (Direction.GetDiagonal); it stays unchanged on errors.
+    ''' </summary>
+    Public Sub SPR_B_KreisausStich(ByRef piFeldNr As Short, ByRef ptEingabe As Types.SprossenEingabe, _
+                                   ByVal peX1 As Single, ByVal peY1 As Single, _
+                                   ByVal peX2 As Single, ByVal peY2 As Single, _
+                                   ByVal peStich As Single, _
+                                   ByRef peMx As Single, ByRef peMy As Single, ByRef peRadius As Single, _
+                                   ByRef piRichtung As Short, ByVal piViertel As Short)
+        Dim lOs As Integer = csFehlerzeile
+        csFehlerzeile = 6172090
+
+        If Left(ptEingabe.mass(3).ToString(), 1) = "-" AndAlso peRadius > 0 Then
+            csFehlerzeile = lOs
+            Exit Sub
+        End If
+
+        Dim dx As Double = peX2 - peX1
+        Dim dy As Double = peY2 - peY1
+        Dim c As Double = Math.Sqrt(dx * dx + dy * dy)
+        If c < 0.001 Then
+            csFehlerzeile = lOs
+            Exit Sub
+        End If
+
+        If piViertel = 1 Or piViertel = 2 Then
+            Dim bx, by, ax, ay As Single
+            If ptEingabe.ezlage.seite1 > 0 And ptEingabe.ezlage.seite1 < 1000 Then
+                bx = peX1 : by = peY1 : ax = peX2 : ay = peY2
+            Else
+                bx = peX2 : by = peY2 : ax = peX1 : ay = peY1
+            End If
+            If piViertel = 1 Then
+                peMx = ax : peMy = by
+            Else
+                peMx = bx : peMy = ay
+            End If
+            peRadius = CSng((Math.Abs(ax - bx) + Math.Abs(ay - by)) / 2.0R)
+            piRichtung = Richtung(peX1, peY1, peX2, peY2, 0).GetDiagonal()
+            csFehlerzeile = lOs
+            Exit Sub
+        End If
+
+        Dim h As Double = Math.Abs(peStich)
+        If h < 0.001 Then
+            csFehlerzeile = lOs
+            Exit Sub
+        End If
+        Dim r As Double = (c * c / 4.0R + h * h) / (2.0R * h)
+        ' unit normal to the left of the chord direction
+        Dim nx As Double = -dy / c
+        Dim ny As Double = dx / c
+        Dim seite As Double = If(CStr(ptEingabe.ezlage.stich) = "L", 1.0R, -1.0R)
+        If peStich < 0 Then seite = -seite
+        ' centre = midpoint - seite * n * (r - h)
+        peMx = CSng((peX1 + peX2) / 2.0R - seite * nx * (r - h))
+        peMy = CSng((peY1 + peY2) / 2.0R - seite * ny * (r - h))
+        peRadius = CSng(r)
+        piRichtung = Richtung(peX1, peY1, peX2, peY2, 0).GetDiagonal()
+
+        csFehlerzeile = lOs
+    End Sub
+
+    ''' <summary>
+    ''' x values where the horizontal line y = peY meets the circle (peMx, peMy, peRadius).
+    ''' Returns the number of meeting points (0, 1 or 2); with 2, peX1 is the smaller x.
+    ''' </summary>
+    Public Function SPR_B_KreisXausY(ByVal peMx As Single, ByVal peMy As Single, ByVal peRadius As Single, _
+                                     ByVal peY As Single, ByRef peX1 As Single, ByRef peX2 As Single) As Short
+        Dim d As Double = CDbl(peRadius) * peRadius - CDbl(peY - peMy) * (peY - peMy)
+        If d < -0.01 Then Return 0
+        If d < 0.01 Then
+            peX1 = peMx : peX2 = peMx
+            Return 1
+        End If
+        Dim w As Double = Math.Sqrt(d)
+        peX1 = CSng(peMx - w)
+        peX2 = CSng(peMx + w)
+        Return 2
+    End Function
+
+    ''' <summary>
+    ''' y values where the vertical line x = peX meets the circle (peMx, peMy, peRadius).
+    ''' Returns the number of meeting points (0, 1 or 2); with 2, peY1 is the smaller y.
+    ''' </summary>
+    Public Function SPR_B_KreisYausX(ByVal peMx As Single, ByVal peMy As Single, ByVal peRadius As Single, _
+                                     ByVal peX As Single, ByRef peY1 As Single, ByRef peY2 As Single) As Short
+        Dim d As Double = CDbl(peRadius) * peRadius - CDbl(peX - peMx) * (peX - peMx)
+        If d < -0.01 Then Return 0
+        If d < 0.01 Then
+            peY1 = peMy : peY2 = peMy
+            Return 1
+        End If
+        Dim w As Double = Math.Sqrt(d)
+        peY1 = CSng(peMy - w)
+        peY2 = CSng(peMy + w)
+        Return 2
+    End Function
+
 End Module

@@ -1154,4 +1154,44 @@ Public Module erf625
         Next
         csFehlerzeile = csFehlerMerk
     End Function
+    ''' <summary>
+    ''' Glass counterpart of SPR_B_SucheSchnittbeiBogen: an arc bar that divides the glass needs
+    ''' two cuts; with fewer the glass cannot be split (error 7). With more, the cut nearest the
+    ''' start of vorgabe goes to entry 1 and the other cut nearest its end to entry 2; anz
+    ''' becomes 2.
+    ''' </summary>
+    Public Function SPR_B_SuSchnbeiBogenGlas(ByRef anz As Short, ByRef ptSchnitteGlas() As schnitteglas, ByRef vorgabe As echtkoord) As Short
+        Dim csFehlerMerk As Integer = csFehlerzeile : csFehlerzeile = 6174030
+        Dim i, a, b As Short
+        Dim dMin, d As Single
+
+        SPR_B_SuSchnbeiBogenGlas = 0
+        If anz < 2 Then
+            SPR_B_SuSchnbeiBogenGlas = 7
+            csFehlerzeile = csFehlerMerk
+            Exit Function
+        End If
+        If anz = 2 Then
+            csFehlerzeile = csFehlerMerk
+            Exit Function
+        End If
+        dMin = Single.MaxValue
+        For i = 1 To anz
+            d = AbstandAnachB(ptSchnitteGlas(i).seite.xs, ptSchnitteGlas(i).seite.ys, vorgabe.ax, vorgabe.ay)
+            If d < dMin Then dMin = d : a = i
+        Next i
+        dMin = Single.MaxValue
+        For i = 1 To anz
+            If i <> a Then
+                d = AbstandAnachB(ptSchnitteGlas(i).seite.xs, ptSchnitteGlas(i).seite.ys, vorgabe.ex, vorgabe.ey)
+                If d < dMin Then dMin = d : b = i
+            End If
+        Next i
+        Dim zweite = ptSchnitteGlas(b).seite.Clone
+        ptSchnitteGlas(1).seite = ptSchnitteGlas(a).seite.Clone
+        ptSchnitteGlas(2).seite = zweite
+        anz = 2
+
+        csFehlerzeile = csFehlerMerk
+    End Function
 End Module
