@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Text
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
+Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -12,6 +13,13 @@ Namespace Kernel
     ''' KDIP_fuelleMal zurück.
     ''' </summary>
     Public Class OrderFileTests
+
+        Public Sub New()
+            ' Wie der Start: die Anwendung anlegen, sie liefert die Datenpfade (SystemSettings).
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+        End Sub
 
         <Fact>
         Public Sub PositionWirdGeschriebenUndGelesen()
