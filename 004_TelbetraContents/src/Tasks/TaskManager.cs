@@ -60,6 +60,8 @@ namespace Telbetra.Contents.Tasks
                 // termination is held back.
                 if (cancellationTokenSources.Length > 0)
                 {
+                    // A window shown modeless must be hidden before it can be shown modally.
+                    taskManager.Dialog.Hide();
                     taskManager.Dialog.ShowDialog();
 
                     return false;
@@ -92,6 +94,7 @@ namespace Telbetra.Contents.Tasks
 
             if (cancellationTokenSources.Length > 0)
             {
+                Dialog.Hide();
                 Dialog.ShowDialog();
             }
             else
@@ -118,6 +121,7 @@ namespace Telbetra.Contents.Tasks
             {
                 Dialog.TopMost = true;
 
+                Dialog.Hide();
                 Dialog.ShowDialog();
             }
             else
