@@ -18,6 +18,18 @@ Namespace Partners
         Private Shared ReadOnly s_Jpg As Byte() = {&HFF, &HD8, &HFF, &HE0, 1, 2, 3, 4}
 
         ''' <summary>
+        ''' In the test runner's domain there is no entry assembly, and Mono's settings provider then reads
+        ''' the settings of System.dll's config instead of this test's; so the partner addresses of this
+        ''' test's config are handed to part 001's settings before a Web* module makes its client.
+        ''' </summary>
+        Shared Sub New()
+            Dim settings = CType(GetType(WebNorvivex).Assembly.GetType("Telbetra.Construction.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+            For Each sName In {"NorvivexConfiguratorAddress", "DormeniaConfiguratorAddress", "TorvavikConfigurationAddress", "DpiConfigurationAddress"}
+                settings(sName) = New Uri(Adresse(sName))
+            Next
+        End Sub
+
+        ''' <summary>
         ''' The address the client of a partner uses, as the test's configuration sets it.
         ''' </summary>
         Private Shared Function Adresse(psName As String) As String
