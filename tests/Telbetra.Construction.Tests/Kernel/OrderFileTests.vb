@@ -12,6 +12,8 @@ Namespace Kernel
     ''' PGM_BinaerBelegGet mit seinem Schlüssel wieder gelesen; die Maldaten darin liest
     ''' KDIP_fuelleMal zurück.
     ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection(\"Kernel globals\")>
     Public Class OrderFileTests
 
         Public Sub New()

@@ -10,6 +10,8 @@ Namespace Kernel
     ''' Die Satzdateien über Dec60g (BtrCreate, BtrOpen, BTRCALL): Suchen, Weiterlesen und Ändern
     ''' über den Schlüssel.
     ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection(\"Kernel globals\")>
     Public Class RecordEngineTests
 
         Private Shared Function Satz(ByVal psSchluessel As String, ByVal psDaten As String) As Byte()
