@@ -12,7 +12,7 @@ Namespace Kernel
     ''' Flügel, Sprossen, Zusatzprofile) läuft auf den leeren Tabellen mit.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
-    <Collection(\"Kernel globals\")>
+    <Collection("Kernel globals")>
     Public Class CalculationTests
 
         Public Sub New()

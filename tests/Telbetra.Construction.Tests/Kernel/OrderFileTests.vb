@@ -13,7 +13,7 @@ Namespace Kernel
     ''' KDIP_fuelleMal zurück.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
-    <Collection(\"Kernel globals\")>
+    <Collection("Kernel globals")>
     Public Class OrderFileTests
 
         Public Sub New()

@@ -11,7 +11,7 @@ Namespace Kernel
     ''' über den Schlüssel.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
-    <Collection(\"Kernel globals\")>
+    <Collection("Kernel globals")>
     Public Class RecordEngineTests
 
         Private Shared Function Satz(ByVal psSchluessel As String, ByVal psDaten As String) As Byte()
