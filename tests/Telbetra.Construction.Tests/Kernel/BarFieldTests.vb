@@ -1,0 +1,110 @@
+Imports Telbetra.Construction
+Imports Telbetra.Construction.Types
+Imports Telbetra.Framework.ApplicationServices
+Imports Xunit
+
+Namespace Kernel
+
+    ''' <summary>
+    ''' SPR_B_Felder: eine senkrechte Sprosse (Breite 30, Achse x = 500) teilt ein Sprossenfeld
+    ''' 1000 x 1200 in die Felder Chr(1) links bis x = 485 und Chr(2) rechts ab x = 515; die
+    ''' Seiten an der Sprosse verweisen mit ±(5000 + Sprosse) auf sie.
+    ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection("Kernel globals")>
+    Public Class BarFieldTests
+
+        Public Sub New()
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+        End Sub
+
+        Private Shared Function Ecken(ByVal piFeld As Short) As List(Of String)
+            Dim l As New List(Of String)
+            Dim s As Short = BSsprfeld(piFeld).fptr
+            Do
+                l.Add(CInt(BSsprfeldseite(s).ax).ToString() & "/" & CInt(BSsprfeldseite(s).ay).ToString() & "/" & BSsprfeldseite(s).urseite.ToString())
+                s = BSsprfeldseite(s).wptr
+            Loop Until s = BSsprfeld(piFeld).fptr Or l.Count > 20
+            Return l
+        End Function
+
+        Private Shared Function FeldIndex(ByVal psUf As String) As Short
+            For i As Short = 1 To BSz.sprueb
+                If Left(BSsprfeld(i).uf.ToString(), 5) = Left(psUf & New String(ControlChars.NullChar, 5), 5) AndAlso CStr(BSsprfeld(i).kz) <> "F" Then Return i
+            Next
+            Return 0
+        End Function
+
+        <Fact>
+        Public Sub SenkrechteSprosseTeiltFeld()
+            Variableninit("123456789")
+            CSaftmerk.material = New Material(MaterialType.Plastics)
+            Dim sUf As String = ChrW(1) & New String(ControlChars.NullChar, 4)
+
+            ' Feld 1: Rechteck, Seiten links hoch, oben, rechts runter, unten
+            Dim x() As Single = {0, 0, 1000, 1000}
+            Dim y() As Single = {0, 1200, 1200, 0}
+            Dim k() As Char = {"1"c, "3"c, "5"c, "7"c}
+            BSz.sprfeld = 4
+            ReDim BSsprfeldseite(4) : Utility.Initialize(BSsprfeldseite)
+            BSz.hsprfeld = 4
+            ReDim HSsprfeldseite(4) : Utility.Initialize(HSsprfeldseite)
+            For i As Short = 1 To 4
+                For Each t() As Tsprossenfeldseite In {BSsprfeldseite, HSsprfeldseite}
+                    t(i).kz = ChrW(0) : t(i).typ = "l"c : t(i).kurs = k(i - 1)
+                    t(i).urseite = i : t(i).ax = x(i - 1) : t(i).ay = y(i - 1)
+                    t(i).wptr = CShort(If(i = 4, 1, i + 1))
+                Next
+            Next
+            BSz.sprueb = 1
+            ReDim BSsprfeld(1) : Utility.Initialize(BSsprfeld)
+            BSsprfeld(1).kz = ChrW(0) : BSsprfeld(1).uf = sUf
+            BSsprfeld(1).fptr = 1 : BSsprfeld(1).wptr = 1 : BSsprfeld(1).rptr = 1
+            BSz.hsprueb = 1
+            ReDim HSsprfeld(1) : Utility.Initialize(HSsprfeld)
+            HSsprfeld(1).kz = ChrW(0) : HSsprfeld(1).uf = sUf : HSsprfeld(1).fptr = 1
+
+            ' Sprosse 1: Achse x = 500, Breite 30
+            BSz.sprosse = 1
+            ReDim BSspr(1) : Utility.Initialize(BSspr)
+            BSspr(1).kz = ChrW(2) : BSspr(1).feldnr = sUf : BSspr(1).breite = 30
+            BSspr(1).typ(1) = "l" : BSspr(1).typ(2) = "l"
+            BSspr(1).seiteLiRe(1).ax = 485 : BSspr(1).seiteLiRe(1).ay = 0
+            BSspr(1).seiteLiRe(1).ex = 485 : BSspr(1).seiteLiRe(1).ey = 1200
+            BSspr(1).seiteLiRe(2).ax = 515 : BSspr(1).seiteLiRe(2).ay = 0
+            BSspr(1).seiteLiRe(2).ex = 515 : BSspr(1).seiteLiRe(2).ey = 1200
+
+            Dim iFehler As Short = -1
+            SPR_B_Felder(1, iFehler, True)
+            Assert.Equal(0S, iFehler)
+
+            Dim i1 As Short = FeldIndex(ChrW(1) & ChrW(1))
+            Dim i2 As Short = FeldIndex(ChrW(1) & ChrW(2))
+            Assert.True(i1 > 1 And i2 > 1)
+            Dim e1 As List(Of String) = Ecken(i1)
+            Dim e2 As List(Of String) = Ecken(i2)
+            Assert.Equal(4, e1.Count)
+            Assert.Equal(4, e2.Count)
+            Assert.Contains("0/0/1", e1)
+            Assert.Contains("485/1200/5001", e1)
+            Assert.Contains("1000/1200/3", e2)
+            Assert.Contains("515/0/-5001", e2)
+            For Each s As String In e1
+                Assert.True(CInt(s.Split("/"c)(0)) <= 485)
+            Next
+            For Each s As String In e2
+                Assert.True(CInt(s.Split("/"c)(0)) >= 515)
+            Next
+
+            ' Wiederholt: dieselben Felder, keine neuen
+            Dim iAnz As Short = BSz.sprueb
+            SPR_B_Felder(1, iFehler, True)
+            Assert.Equal(iAnz, BSz.sprueb)
+            Assert.Equal(i1, FeldIndex(ChrW(1) & ChrW(1)))
+        End Sub
+
+    End Class
+
+End Namespace
