@@ -39,6 +39,8 @@ Namespace Kernel
 
         <Fact>
         Public Sub SenkrechteSprosseTeiltFeld()
+            ' Variableninit clears the tables for the material as it stands; start from the unset one.
+            CSaftmerk.material = New Material(MaterialType.Unknown)
             Variableninit("123456789")
             CSaftmerk.material = New Material(MaterialType.Plastics)
             Dim sUf As String = ChrW(1) & New String(ControlChars.NullChar, 4)

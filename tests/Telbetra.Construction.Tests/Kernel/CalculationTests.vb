@@ -31,6 +31,8 @@ Namespace Kernel
 
         <Fact>
         Public Sub RechteckFuelltBlendrahmen()
+            ' Variableninit clears the tables for the material as it stands; start from the unset one.
+            CSaftmerk.material = New Material(MaterialType.Unknown)
             Variableninit("123456789")
             CSaftmerk.material = New Material(MaterialType.Plastics)
             ' Rahmensystem 1 (ohne Zusatzprofile je Element)
