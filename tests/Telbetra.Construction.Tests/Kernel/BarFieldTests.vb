@@ -107,6 +107,28 @@ Namespace Kernel
             Assert.Equal(i1, FeldIndex(ChrW(1) & ChrW(1)))
         End Sub
 
+        <Fact>
+        Public Sub BogenAusSehneUndStich()
+            ' Sehne 1000, Stich 100 nach links (oben): Radius 1300, Mittelpunkt 1200 unter der Sehne.
+            Dim t As New SprossenEingabe()
+            t.ezlage.stich = "L"c
+            Dim mx, my, r As Single
+            Dim iRichtung As Short
+            SPR_B_KreisausStich(1S, t, 0.0F, 0.0F, 1000.0F, 0.0F, 100.0F, mx, my, r, iRichtung, 0S)
+            Assert.Equal(500.0F, mx, 3)
+            Assert.Equal(-1200.0F, my, 3)
+            Assert.Equal(1300.0F, r, 3)
+            ' nach rechts: Mittelpunkt darüber
+            t.ezlage.stich = "R"c
+            SPR_B_KreisausStich(1S, t, 0.0F, 0.0F, 1000.0F, 0.0F, 100.0F, mx, my, r, iRichtung, 0S)
+            Assert.Equal(1200.0F, my, 3)
+            Dim x1, x2 As Single
+            Assert.Equal(2S, SPR_B_KreisXausY(0.0F, 0.0F, 5.0F, 3.0F, x1, x2))
+            Assert.Equal(-4.0F, x1, 3)
+            Assert.Equal(4.0F, x2, 3)
+            Assert.Equal(0S, SPR_B_KreisYausX(0.0F, 0.0F, 5.0F, 6.0F, x1, x2))
+        End Sub
+
     End Class
 
 End Namespace
