@@ -74,15 +74,20 @@ Public Module erf650
     End Sub
 
     ''' <summary>
-    ''' Einstände des Abstandhalters der Glasnummer piGlasNr (peAbstHalter(1)): die Glasprodukte
-    ''' führen kein Maß für den Abstandhalter-Einstand, daher bleibt er 0 und die Glaskante wird
-    ''' nicht verschoben.
+    ''' Einstände des Abstandhalters der Glasnummer piGlasNr: peAbstHalter(1) ist der
+    ''' Randeinstand des Randverbunds (Abstandhalter) des Glasprodukts gtGlasProdukt(piGlasNr),
+    ''' um den die Glaskante für Sprossen im Scheibenzwischenraum nach innen rückt; ohne
+    ''' Glasprodukt bleibt er 0. Die übrigen Einträge werden 0.
     ''' </summary>
     Public Sub SCHB_EinstaendeAbstHalter(ByVal piGlasNr As Short, ByRef peAbstHalter() As Single)
         Dim i As Short
         For i = 0 To CShort(UBound(peAbstHalter))
             peAbstHalter(i) = 0
         Next i
+        If UBound(peAbstHalter) < 1 OrElse gtGlasProdukt Is Nothing Then Exit Sub
+        If piGlasNr < 0 OrElse piGlasNr > UBound(gtGlasProdukt) OrElse gtGlasProdukt(piGlasNr) Is Nothing Then Exit Sub
+        If gtGlasProdukt(piGlasNr).tRV Is Nothing Then Exit Sub
+        If gtGlasProdukt(piGlasNr).tRV.eRandEinstand > 0 Then peAbstHalter(1) = gtGlasProdukt(piGlasNr).tRV.eRandEinstand
     End Sub
 
     ''' <summary>
