@@ -189,7 +189,15 @@ namespace Telbetra.STS.Client.UI.Contents
         /// </summary>
         private void m_ButtonOpen_Click( object sender, EventArgs e )
         {
-            System.Diagnostics.Process.Start( this.SelectedSchemaEndpoint.StorageLocation );
+            // Mono's shell execute opens no folders; there the desktop's opener (xdg-open) is asked.
+            if( Environment.OSVersion.Platform == PlatformID.Unix )
+            {
+                System.Diagnostics.Process.Start( "xdg-open", "\"" + this.SelectedSchemaEndpoint.StorageLocation + "\"" );
+            }
+            else
+            {
+                System.Diagnostics.Process.Start( this.SelectedSchemaEndpoint.StorageLocation );
+            }
         }
 
         private void m_ButtonValidate_Click( object sender, EventArgs e )
