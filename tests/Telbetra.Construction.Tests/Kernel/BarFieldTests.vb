@@ -100,6 +100,28 @@ Namespace Kernel
                 Assert.True(CInt(s.Split("/"c)(0)) >= 515)
             Next
 
+            ' Glas: die glasteilende Sprosse (Achse x = 500, Breite 30) teilt das Glasfeld ebenso.
+            BSz.Hsprosse = 1
+            ReDim HSspr(1) : Utility.Initialize(HSspr)
+            HSspr(1).kz = ChrW(2) : HSspr(1).feldnr = sUf : HSspr(1).typ = "l"c : HSspr(1).breite = 30
+            HSspr(1).seite.ax = 500 : HSspr(1).seite.ay = 0 : HSspr(1).seite.ex = 500 : HSspr(1).seite.ey = 1200
+            SPR_B_Glasfelder(1, iFehler, True, 1)
+            Assert.Equal(0S, iFehler)
+            Dim iGlas As Integer = 0
+            For i As Short = 1 To BSz.hsprueb
+                Dim sK As String = Left(HSsprfeld(i).uf.ToString(), 2)
+                If CStr(HSsprfeld(i).kz) <> "F" AndAlso (sK = ChrW(1) & ChrW(1) OrElse sK = ChrW(1) & ChrW(2)) Then
+                    iGlas += 1
+                    Dim s As Short = HSsprfeld(i).fptr, n As Integer = 0
+                    Do
+                        Assert.True(HSsprfeldseite(s).ax <= 485.001F OrElse HSsprfeldseite(s).ax >= 514.999F)
+                        s = HSsprfeldseite(s).wptr : n += 1
+                    Loop Until s = HSsprfeld(i).fptr Or n > 20
+                    Assert.Equal(4, n)
+                End If
+            Next
+            Assert.Equal(2, iGlas)
+
             ' Wiederholt: dieselben Felder, keine neuen
             Dim iAnz As Short = BSz.sprueb
             SPR_B_Felder(1, iFehler, True)
