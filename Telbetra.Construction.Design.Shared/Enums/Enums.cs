@@ -5,8 +5,8 @@ namespace Telbetra.Construction.Design.Shared.Enums
     /// </summary>
     public enum Enu_Statuszeile
     {
-        TEXT = 1,
-        DATEINAME = 2
+        TEXT = 0,
+        DATEINAME = 1
     }
 
     /// <summary>

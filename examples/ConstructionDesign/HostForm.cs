@@ -99,7 +99,7 @@ namespace Telbetra.Examples.ConstructionDesign
                 panel.Dock = DockStyle.Fill;
                 m_DockPane.Controls.Add(panel);
             }
-            for (int i = 0; i < m_Categories.Items.Count; i++)
+            for (int i = 0; i < Categories.Length; i++)
             {
                 ((ToolStripButton)m_Categories.Items[i]).Checked = i == index;
             }
