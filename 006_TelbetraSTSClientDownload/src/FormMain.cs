@@ -138,6 +138,9 @@ namespace Telbetra.STS.Client.Download
                 }));
 
             });
+            // A fault of the worker task reaches no unhandled-exception handler, so it is shown here the same way.
+            m_Task.ContinueWith(task => CurrentDomain_UnhandledException(this, new UnhandledExceptionEventArgs(task.Exception.InnerException, false)),
+                System.Threading.CancellationToken.None, TaskContinuationOptions.OnlyOnFaulted, TaskScheduler.FromCurrentSynchronizationContext());
         }
 
         private void m_ButtonClose_Click(object sender, System.EventArgs e)
