@@ -1,5 +1,4 @@
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Runtime.Remoting;
 using System.Runtime.Remoting.Channels;
@@ -43,12 +42,9 @@ namespace Telbetra.Framework.Ipc.Services
                 return;
             }
 
-            IDictionary properties = new Hashtable();
-            properties["name"] = "ipc server " + m_Name;
-            properties["portName"] = m_Name;
-            properties["authorizedGroup"] = "Everyone";
+            // One channel per host, each under its own name (so several hosts can run in one process).
             var provider = new BinaryServerFormatterSinkProvider { TypeFilterLevel = TypeFilterLevel.Full };
-            m_Channel = new IpcServerChannel(properties, provider);
+            m_Channel = new IpcServerChannel("ipc server " + m_Name, m_Name, provider);
             ChannelServices.RegisterChannel(m_Channel, false);
 
             SynchronizationContext context = SynchronizationContext.Current;
