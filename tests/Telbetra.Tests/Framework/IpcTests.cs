@@ -48,6 +48,41 @@ namespace Telbetra.Tests.Framework
             }
         }
 
+        private sealed class NameHost : ServiceHost
+        {
+            public NameHost(string name)
+                : base(name, new[] { name })
+            {
+            }
+
+            public override ServiceResult ExecuteService(ServiceRequest request, bool workAsync)
+            {
+                var data = new ExchangeItemDictionary("service_data");
+                data.Add(new ExchangeItemValue("host", request.ServiceName));
+                return new ServiceResult(request.ServiceName, data);
+            }
+        }
+
+        [Fact]
+        public void SeveralHostsInOneProcessEachAnswer()
+        {
+            string prefix = "TbTestHost" + Process.GetCurrentProcess().Id;
+            using (var first = new NameHost(prefix + "A"))
+            using (var second = new NameHost(prefix + "B"))
+            {
+                first.Start();
+                second.Start();
+                foreach (string name in new[] { prefix + "A", prefix + "B" })
+                {
+                    ServiceResult result = ServiceClientRegistry.Instance[name].RequestService(new ServiceRequest(name, new ExchangeItemDictionary("service_data")));
+                    ExchangeItemValue host;
+                    Assert.True(result.ServiceReturn, Convert.ToString(result.Error));
+                    result.Data.TryGetValue("host", out host);
+                    Assert.Equal(name, host.GetString());
+                }
+            }
+        }
+
         [Fact]
         public void ARequestToAMissingHostAnswersWithAnError()
         {
