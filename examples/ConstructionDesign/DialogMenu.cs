@@ -32,7 +32,7 @@ namespace Telbetra.Examples.ConstructionDesign
             {
                 short variante = 1;
                 string aussen = string.Empty, innen = string.Empty;
-                string[] varianten = new string[3];
+                string[] varianten = { string.Empty, string.Empty, string.Empty };
                 bool ok = new frmGlsBearbeiten().GLS_FuellungBearbeiten(ref variante, ref aussen, ref innen, ref varianten);
                 return ok + ", Variante " + variante + ", außen " + aussen + ", innen " + innen;
             });
