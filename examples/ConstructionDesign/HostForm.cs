@@ -14,8 +14,8 @@ using Telbetra.UI.Interop;
 namespace Telbetra.Examples.ConstructionDesign
 {
     /// <summary>
-    /// The front end's main window: a category strip (one button per tab), the dock pane with the side panel of
-    /// the shown tab, the DesignPanel and a status bar fed by the panel's events.
+    /// The front end's main window: a category strip (one button per tab), a toolbar (commands, dialogs, jobs), the
+    /// dock pane with the side panel of the shown tab, the DesignPanel and a status bar fed by the panel's events.
     /// </summary>
     public class HostForm : Form, IMainPanelStarter, IMainPanelActions, IErrorHandlerProxy
     {
@@ -37,6 +37,7 @@ namespace Telbetra.Examples.ConstructionDesign
         };
 
         private readonly ToolStrip m_Categories = new ToolStrip();
+        private readonly ToolStrip m_Toolbar = new ToolStrip();
         private readonly StatusStrip m_StatusStrip = new StatusStrip();
         private readonly ToolStripStatusLabel m_StatusText = new ToolStripStatusLabel();
         private readonly ToolStripStatusLabel m_StatusCallback = new ToolStripStatusLabel();
@@ -59,8 +60,10 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             m_StatusText.Spring = true;
             m_StatusText.TextAlign = ContentAlignment.MiddleLeft;
-            m_Categories.Items.Add(new ToolStripSeparator());
-            m_Categories.Items.Add(DialogMenu.Create(text => m_StatusText.Text = text));
+            AddCommand("Speichern", (int)EnuCommandProgram.Save);
+            AddCommand("Maße in Zoll", (int)EnuCommandOptions.DimensionViewInInch);
+            m_Toolbar.Items.Add(DialogMenu.Create(text => m_StatusText.Text = text));
+            m_Toolbar.Items.Add(Jobs.Create(text => m_StatusText.Text = text));
             m_StatusStrip.Items.Add(m_StatusText);
             m_StatusStrip.Items.Add(m_StatusCallback);
             m_DockPane.Dock = DockStyle.Left;
@@ -68,6 +71,7 @@ namespace Telbetra.Examples.ConstructionDesign
             m_PanelArea.Dock = DockStyle.Fill;
             this.Controls.Add(m_PanelArea);
             this.Controls.Add(m_DockPane);
+            this.Controls.Add(m_Toolbar);
             this.Controls.Add(m_Categories);
             this.Controls.Add(m_StatusStrip);
             CallbackSlots.Report = name => m_StatusCallback.Text = "Callback: " + name;
@@ -88,6 +92,14 @@ namespace Telbetra.Examples.ConstructionDesign
         {
             m_DesignPanel.DoCommand((int)Categories[index], Categories[index].ToString(), false, false);
             ShowSidePanel(MainWindowProxy.Instance.TabControl.SelectedIndex);
+        }
+
+        private void AddCommand(string text, int id)
+        {
+            ToolStripButton button = new ToolStripButton(text);
+            button.Tag = id;
+            button.Click += (sender, e) => m_DesignPanel.DoCommand(id, text, false, false);
+            m_Toolbar.Items.Add(button);
         }
 
         private void ShowSidePanel(int index)
@@ -143,6 +155,17 @@ namespace Telbetra.Examples.ConstructionDesign
                 }
             };
             m_DesignPanel.UpdateStatusBarText += (sender, e) => m_StatusText.Text = e.Text;
+            m_DesignPanel.UpdateCommand += (sender, e) =>
+            {
+                foreach (ToolStripItem item in m_Toolbar.Items)
+                {
+                    if (item is ToolStripButton button && button.Tag is int id && id == e.UiElementData.ID)
+                    {
+                        button.Enabled = e.UiElementData.Enabled;
+                        button.Checked = e.UiElementData.Checked;
+                    }
+                }
+            };
             ErrorHandlerCookieProxy.SetErrorHandlerInterface(this);
         }
 

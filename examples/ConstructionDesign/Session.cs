@@ -1,14 +1,19 @@
+using System;
+using System.IO;
+using System.Text;
 using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Framework;
 using Telbetra.Framework.ApplicationServices;
+using Telbetra.Framework.Interop.Win32;
 
 namespace Telbetra.Examples.ConstructionDesign
 {
     /// <summary>
     /// Starts the construction session through part 001, as the front end did before it showed the panel:
-    /// the application (its data settings give the data paths), design mode, the owner window of the server calls, System.ini switches, the tenant and the project folder.
-    /// The user rights and the licence (which refuses) are read by part 001 on first use.
+    /// the application (its data settings give the data paths), design mode, the owner window of the server calls, System.ini switches, the kernel's tables, the tenant and the project folder.
+    /// Then the user rights and the licence (the licence service refuses: every licensed feature stays off), and the
+    /// order and position the front end had opened (Auftrag.ini beside the program).
     /// </summary>
     public static class Session
     {
@@ -21,8 +26,37 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.xiProgramm = 1;
             SingletonBase<SystemSettings>.Instance.ParentWindowHandle = owner;
             erfz99.ALLG_SystemIni_Auslesen();
+            // The kernel's tables, empty, as before the first position.
+            string tabellen = "123456789";
+            Erfz09.Variableninit(ref tabellen);
             erf000.LeseMandant();
             erf000.LeseProjektverzeichnis();
+            try
+            {
+                Rechte = SingletonBase<UserRights, Lazy<UserRights>>.Instance.WindowShapes ? "Fensterformen" : "keine Fensterformen";
+            }
+            catch (Exception ex)
+            {
+                Rechte = "Rechte nicht gelesen: " + ex.Message;
+            }
+            Lizenz = SingletonBase<LicenseData, Lazy<LicenseData>>.Instance.WindowShapeRound ? "Rundformen lizenziert" : "Lizenz verweigert";
+
+            string auftrag = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini");
+            Public50.CSaftmerk.auftrnr = Lesen(auftrag, "Auftrag", "Nummer");
+            Public50.CSaftmerk.posnr = Lesen(auftrag, "Auftrag", "Position");
+            Public50.CSaftmerk.bearbeiter = Lesen(auftrag, "Auftrag", "Bearbeiter");
+            Public50.CSaftmerk.gstatus = (char)Kernel32.GetPrivateProfileInt("Auftrag", "Status", 0, auftrag);
+        }
+
+        /// <summary>What the rights gateway granted, and what the licence said.</summary>
+        public static string Rechte { get; private set; }
+        public static string Lizenz { get; private set; }
+
+        private static string Lesen(string datei, string abschnitt, string schluessel)
+        {
+            StringBuilder wert = new StringBuilder(256);
+            Kernel32.GetPrivateProfileString(abschnitt, schluessel, string.Empty, wert, wert.Capacity, datei);
+            return wert.ToString();
         }
     }
 }
