@@ -302,37 +302,53 @@ namespace Telbetra.STS.Client
         /// otherwise remove those that are.</param>
         public void DeleteLocalContents(ContentId[] contentIds, bool preserve)
         {
+            DeleteLocalContents(m_Storage, this.Id, contentIds, preserve);
+        }
+
+        /// <summary>
+        /// Deletes local contents of a storage of the schema <paramref name="id" /> (the live and the import endpoint).
+        /// </summary>
+        internal static void DeleteLocalContents(IContentLocalStorage storage, SchemaId id, ContentId[] contentIds, bool preserve)
+        {
             if (contentIds == null) throw new ArgumentNullException("contentIds");
 
             try
             {
                 if (preserve)
                 {
-                    var localContents = m_Storage.GetValues().Where(source => !contentIds.Contains(source.Info.ContentId)).ToArray();
-                    m_Storage.Remove(localContents.GetIds());
+                    var localContents = storage.GetValues().Where(source => !contentIds.Contains(source.Info.ContentId)).ToArray();
+                    storage.Remove(localContents.GetIds());
                 }
                 else
                 {
-                    m_Storage.Remove(contentIds);
+                    storage.Remove(contentIds);
                 }
             }
             catch (Exception ex)
             {
-                throw new SchemaException("Cannot delete local contents.", ex, this.Id);
+                throw new SchemaException("Cannot delete local contents.", ex, id);
             }
         }
 
         public void DeleteLocalContent(ContentId contentId)
         {
+            DeleteLocalContent(m_Storage, this.Id, contentId);
+        }
+
+        /// <summary>
+        /// Deletes one local content of a storage of the schema <paramref name="id" /> (the live and the import endpoint).
+        /// </summary>
+        internal static void DeleteLocalContent(IContentLocalStorage storage, SchemaId id, ContentId contentId)
+        {
             if (contentId == null) throw new ArgumentNullException("contentId");
 
             try
             {
-                m_Storage.Remove(contentId);
+                storage.Remove(contentId);
             }
             catch (Exception ex)
             {
-                throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot delete local content: {0}.", contentId.ToString()), ex, this.Id);
+                throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot delete local content: {0}.", contentId.ToString()), ex, id);
             }
         }
 

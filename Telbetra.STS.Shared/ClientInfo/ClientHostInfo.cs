@@ -106,7 +106,7 @@ namespace Telbetra.STS.Shared.ClientInfo
         {
         }
 
-        public ClientLicenseInfo(bool hasEControl, DateTime creationDate)
+        internal ClientLicenseInfo(bool hasEControl, DateTime creationDate)
         {
             m_HasEControl = hasEControl;
             m_CreationDate = creationDate;

@@ -1,6 +1,4 @@
 using System;
-using System.Globalization;
-using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using Telbetra.STS.Client.Contents;
@@ -72,44 +70,12 @@ namespace Telbetra.STS.Client.ExternalDownload
 		/// </summary>
 		public void DeleteLocalContents(ContentId[] contentIds, bool preserve)
 		{
-			if(contentIds == null)
-			{
-				throw new ArgumentNullException("contentIds");
-			}
-
-			try
-			{
-				if(preserve)
-				{
-					var localContents = Storage.GetValues().Where(source => !contentIds.Contains(source.Info.ContentId)).ToArray();
-					Storage.Remove(localContents.GetIds());
-				}
-				else
-				{
-					Storage.Remove(contentIds);
-				}
-			}
-			catch(Exception e)
-			{
-				throw new SchemaException("Cannot delete local contents.", e, Id);
-			}
+			ClientSchemaEndpoint.DeleteLocalContents(Storage, Id, contentIds, preserve);
 		}
 
 		public void DeleteLocalContent(ContentId contentId)
 		{
-			if(contentId == null)
-			{
-				throw new ArgumentNullException("contentId");
-			}
-
-			try
-			{
-				Storage.Remove(contentId);
-			}
-			catch(Exception e)
-			{
-				throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot delete local content: {0}.", contentId.ToString()), e, Id);
-			}
+			ClientSchemaEndpoint.DeleteLocalContent(Storage, Id, contentId);
 		}
 
 		public bool HasLocalContent(ContentId contentId)

@@ -12,8 +12,7 @@ namespace Telbetra.STS.Client.Settings
 	public class SchemaSettings
 	{
 		/// <summary>
-		/// Holds the schema server and content server settings, but no property reads or writes
-		/// these two fields.
+		/// Holds the schema server and content server settings.
 		/// </summary>
 		private SchemaServerSettings m_SchemaServer = null;
 		private SelectedContentServerSettings m_ContentServer = null;
@@ -82,10 +81,6 @@ namespace Telbetra.STS.Client.Settings
 			}
 		}
 
-		/// <summary>
-		/// Starts null until a value is assigned; the setter refuses null, so it can be set but
-		/// never cleared.
-		/// </summary>
 		[XmlElement("SchemaServer")]
 		public SchemaServerSettings SchemaServer
 		{
@@ -116,6 +111,10 @@ namespace Telbetra.STS.Client.Settings
 			}
 		}
 
+		/// <summary>
+		/// Starts null until a value is assigned; the setter refuses null, so it can be set but
+		/// never cleared.
+		/// </summary>
 		[XmlElement("SystemEndpoint")]
 		public SystemEndpointSettings SystemEndpoint
 		{
