@@ -1,5 +1,6 @@
 using System;
 using System.Windows.Forms;
+using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 
 namespace Telbetra.Examples.ConstructionDesign
@@ -65,7 +66,12 @@ namespace Telbetra.Examples.ConstructionDesign
             Add(menu, "Entwurf Startform", () => new frmEntwOption().ShowDialog().ToString());
             Add(menu, "Einzeltyp", () => new frmEinzelTyp().ShowDialog().ToString());
             Add(menu, "Eckig/rund einfügen", () => new frmEckigRund().EingabeEckigRundOk("E").ToString());
-            Add(menu, "Beenden?", () => new frmEndeAbfrage().EndeAbfrage("Position speichern?").ToString());
+            Add(menu, "Beenden?", () =>
+            {
+                // The capture logic marks the position changed after an edit; without a change nothing is asked.
+                Publicg.gtSchalter.bProgrammAenderung = true;
+                return new frmEndeAbfrage().EndeAbfrage("Position speichern?").ToString();
+            });
             Add(menu, "Analyse", () =>
             {
                 frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
