@@ -3,7 +3,7 @@ Imports Telbetra.Construction.Callbacks
 Imports Telbetra.Construction.Utility
 Imports Telbetra.Framework.Exchange
 
-Module Erfz28
+Public Module Erfz28
     Private Const klModul As Int16 = 6218 ' Nr. für Fehlerbehandlung
     Private Const klModulID As Int32 = 6218000 ' inkl. der ersten drei Stellen der Versionsnr.
 
