@@ -7,15 +7,12 @@ namespace Telbetra.Construction.Design.Controls
     /// F1 pick list: a list head with icon buttons over a list of entries. Key and mouse events of the list are
     /// raised as events of this control.
     /// </summary>
-    public class F1ListeLst : UserControl
+    public class F1ListeLst : F1Liste
     {
-        private readonly ListenKopf m_Kopf = new ListenKopf();
         private readonly System.Windows.Forms.ListView m_Liste = new System.Windows.Forms.ListView();
 
         public F1ListeLst()
         {
-            m_Kopf.Dock = DockStyle.Top;
-            m_Kopf.Height = 24;
             m_Liste.Dock = DockStyle.Fill;
             m_Liste.View = View.Details;
             m_Liste.FullRowSelect = true;
@@ -28,7 +25,7 @@ namespace Telbetra.Construction.Design.Controls
             m_Liste.MouseMove += (sender, e) => this.OnMouseMove(e);
             m_Liste.MouseUp += (sender, e) => this.OnMouseUp(e);
             this.Controls.Add(m_Liste);
-            this.Controls.Add(m_Kopf);
+            this.Controls.Add(this.Kopf);
         }
 
         /// <summary>
@@ -45,28 +42,9 @@ namespace Telbetra.Construction.Design.Controls
         /// </summary>
         public ImageList ImagelisteSpalten
         {
-            get { return m_Kopf.Imageliste; }
-            set { m_Kopf.Imageliste = value; }
+            get { return this.Kopf.Imageliste; }
+            set { this.Kopf.Imageliste = value; }
         }
 
-        public Func<string, string> ToolTipDelegate
-        {
-            get { return m_Kopf.ToolTipDelegate; }
-            set { m_Kopf.ToolTipDelegate = value; }
-        }
-
-        public void ImageSetzen(int position, int image)
-        {
-            m_Kopf.ImageSetzen(position, image);
-        }
-
-        /// <summary>
-        /// Takes the text keys from Tag into the head's tooltips.
-        /// </summary>
-        public void TagAuswerten()
-        {
-            m_Kopf.Tag = this.Tag;
-            m_Kopf.TagAuswerten();
-        }
     }
 }

@@ -7,46 +7,26 @@ namespace Telbetra.Construction.Design.Controls
     /// F1 sketch list: a list head with icon buttons, an edit line and a scrolling area that holds the sketch
     /// picture. Scrolling the area raises Scroll of this control.
     /// </summary>
-    public class F1ListeSkz : UserControl
+    public class F1ListeSkz : F1Liste
     {
-        private readonly ListenKopf m_Kopf = new ListenKopf();
         private readonly TextBox m_Edit = new TextBox();
         private readonly Panel m_Bereich = new Panel();
 
         public F1ListeSkz()
         {
-            m_Kopf.Dock = DockStyle.Top;
-            m_Kopf.Height = 24;
             m_Edit.Dock = DockStyle.Top;
             m_Bereich.Dock = DockStyle.Fill;
             m_Bereich.AutoScroll = true;
             m_Bereich.Scroll += (sender, e) => this.OnScroll(e);
             this.Controls.Add(m_Bereich);
             this.Controls.Add(m_Edit);
-            this.Controls.Add(m_Kopf);
+            this.Controls.Add(this.Kopf);
         }
 
         public ImageList Imageliste
         {
-            get { return m_Kopf.Imageliste; }
-            set { m_Kopf.Imageliste = value; }
-        }
-
-        public Func<string, string> ToolTipDelegate
-        {
-            get { return m_Kopf.ToolTipDelegate; }
-            set { m_Kopf.ToolTipDelegate = value; }
-        }
-
-        public void ImageSetzen(int position, int image)
-        {
-            m_Kopf.ImageSetzen(position, image);
-        }
-
-        public void TagAuswerten()
-        {
-            m_Kopf.Tag = this.Tag;
-            m_Kopf.TagAuswerten();
+            get { return this.Kopf.Imageliste; }
+            set { this.Kopf.Imageliste = value; }
         }
 
         /// <summary>
