@@ -169,7 +169,6 @@ namespace Telbetra.Construction.Design.Forms
             // The cancel flag is written back unchanged, so closing is never vetoed.
             bool cancel = eventArgs.Cancel;
             this.msBenutzer = null;
-            Array.Clear(this.mtMerkSchema, 0, this.mtMerkSchema.Length);
             // Runs on every close path (OK, Cancel or the close box), so file 2 is always
             // released.
             FileManager.FileClose(new int[] { 2 });
