@@ -1,0 +1,129 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Telbetra.Construction;
+using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Design.Forms.Command;
+using Telbetra.Examples.ConstructionDesign;
+using Xunit;
+
+namespace Telbetra.Tests.ConstructionStart
+{
+    /// <summary>
+    /// The construction program started as its front end starts it (examples/ConstructionDesign): the Save command's
+    /// order-status check and the dialogs' answers.
+    /// </summary>
+    [Collection("ConstructionStart")]
+    public class ConstructionStartTests
+    {
+        private readonly HostForm m_Host;
+
+        public ConstructionStartTests(ConstructionStartFixture fixture)
+        {
+            m_Host = fixture.Host;
+        }
+
+        [Fact]
+        public void SaveIsRefusedWithError500UnlessTheOrderStatusAllowsIt()
+        {
+            Assert.Same(m_Host, DesignPanel.Instance.FindForm());
+            DesignPanel panel = DesignPanel.Instance;
+            var saved = new List<bool>();
+            var slot = GuiCallbacks.PositionSpeichern;
+            GuiCallbacks.PositionSpeichern = speichern => saved.Add(speichern);
+            try
+            {
+                Public50.CSaftmerk.gstatus = (char)0;
+                List<string> messages = Answer(() => panel.DoCommand((int)EnuCommandProgram.Save, "Save", false, false));
+                Assert.Empty(saved);
+                // Error 500 (text 576) is shown; its text comes from the text database.
+                Assert.Single(messages);
+
+                Public50.CSaftmerk.gstatus = (char)32;
+                messages = Answer(() => panel.DoCommand((int)EnuCommandProgram.Save, "Save", false, false));
+                Assert.Equal(new[] { true }, saved);
+                Assert.Empty(messages);
+            }
+            finally
+            {
+                GuiCallbacks.PositionSpeichern = slot;
+            }
+        }
+
+        [Fact]
+        public void ColourSchemeNameIsRefusedWhenEmptyAndAppendedOtherwise()
+        {
+            short geladen = 0, anzahl = 1;
+            string geladenName = string.Empty;
+            string[] namen = { string.Empty, "Hell" };
+
+            short idx = 0;
+            List<string> messages = Answer(() => idx = new frmFarbSave().FarbschemaSpeichern(ref geladen, ref geladenName, ref anzahl, ref namen),
+                form => Ok(form, "comFarbSave", "  "));
+            Assert.Equal(0, idx);
+            Assert.Single(messages);
+
+            messages = Answer(() => idx = new frmFarbSave().FarbschemaSpeichern(ref geladen, ref geladenName, ref anzahl, ref namen),
+                form => Ok(form, "comFarbSave", "Dunkel"));
+            Assert.Empty(messages);
+            Assert.Equal(2, idx);
+            Assert.Equal(2, anzahl);
+            Assert.Equal("Dunkel", namen[2]);
+        }
+
+        [Fact]
+        public void GlassTypeReturnsTheChosenOption()
+        {
+            short wahl = 0;
+            bool ok = false;
+            Answer(() => ok = new frmGlasTyp().AuswahlGlasTyp(ref wahl), form =>
+            {
+                ((RadioButton)form.Controls.Find("m_SandwichFuellung", true)[0]).Checked = true;
+                ((Button)form.Controls.Find("m_Ok", true)[0]).PerformClick();
+            });
+            Assert.True(ok);
+            Assert.Equal(2, wahl);
+        }
+
+        private static void Ok(Form form, string field, string text)
+        {
+            form.Controls.Find(field, true)[0].Text = text;
+            ((Button)form.Controls.Find("m_Ok", true)[0]).PerformClick();
+        }
+
+        /// <summary>
+        /// Runs <paramref name="open"/> while a timer answers what it shows: each message box is read and closed, each
+        /// other window gets the next step. Returns the texts of the message boxes.
+        /// </summary>
+        private static List<string> Answer(Action open, params Action<Form>[] steps)
+        {
+            var messages = new List<string>();
+            var todo = new Queue<Action<Form>>(steps);
+            using (var timer = new Timer { Interval = 200 })
+            {
+                timer.Tick += (sender, e) =>
+                {
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && !(f is HostForm)).ToArray())
+                    {
+                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic);
+                        if (text != null)
+                        {
+                            messages.Add((string)text.GetValue(form));
+                            form.Close();
+                        }
+                        else if (form.Modal && todo.Count > 0)
+                        {
+                            // After this tick: a message box the step raises needs the timer again.
+                            form.BeginInvoke(todo.Dequeue(), form);
+                        }
+                    }
+                };
+                timer.Start();
+                open();
+            }
+            return messages;
+        }
+    }
+}
