@@ -33,6 +33,8 @@ namespace Telbetra.Contents.Tasks
 
         TaskManager() 
         {
+            // Rows start their work at once and marshal progress to the window, so its handle must exist.
+            IntPtr handle = m_Dialog.Handle;
             Destroy += TaskManager_Destroy;
         }
 
