@@ -52,6 +52,7 @@ namespace Telbetra.Tests.StsClientUI
                     var list = Field<ListView>(form, "m_ListViewFiles");
                     var download = Field<Button>(form, "m_ButtonDownload");
                     var close = Field<Button>(form, "m_ButtonClose");
+                    System.Threading.SynchronizationContext.SetSynchronizationContext(new FormContext(form));
                     form.Show();
                     Pump(() => close.Enabled);
 
@@ -73,8 +74,8 @@ namespace Telbetra.Tests.StsClientUI
                     {
                         Assert.True(File.Exists(Path.Combine(root, info.SchemaId.ToString(), info.ContentId + ".local", "info.xml")));
                     }
-                    // What the folder holds now is listed as such.
-                    ContentId[] held = new ExternalDownloadManager().GetLocalContents(root).Select(local => local.Info.ContentId).ToArray();
+                    // What the folder holds now is listed as such (asked off the UI thread, as the form asks).
+                    ContentId[] held = System.Threading.Tasks.Task.Run(() => new ExternalDownloadManager().GetLocalContents(root)).Result.Select(local => local.Info.ContentId).ToArray();
                     Assert.All(infos, info => Assert.Contains(info.ContentId, held));
                 }
             }
@@ -87,6 +88,25 @@ namespace Telbetra.Tests.StsClientUI
                         Directory.Delete(Path.Combine(root, folder), true);
                     }
                 }
+            }
+        }
+
+        /// <summary>
+        /// Returns the form's awaits to the form's thread. Under Mono every WindowsFormsSynchronizationContext posts to
+        /// the thread that made the process's first control, which may be another test's thread that pumps no more.
+        /// </summary>
+        private sealed class FormContext : System.Threading.SynchronizationContext
+        {
+            private readonly Control m_Form;
+
+            public FormContext(Control form)
+            {
+                m_Form = form;
+            }
+
+            public override void Post(System.Threading.SendOrPostCallback d, object state)
+            {
+                m_Form.BeginInvoke(d, state);
             }
         }
 
