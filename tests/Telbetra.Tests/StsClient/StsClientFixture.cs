@@ -13,6 +13,9 @@ using Telbetra.STS.Shared.Sequences;
 using Telbetra.STS.Shared.Xml;
 using Xunit;
 
+// The collections replace the process's singletons (ClientSchemaHost, ApplicationProxy) and share Mono's WinForms: one after another.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Telbetra.Tests.StsClient
 {
     /// <summary>
