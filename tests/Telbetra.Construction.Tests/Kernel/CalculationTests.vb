@@ -3,6 +3,9 @@ Imports Telbetra.Construction.Types
 Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
+' The gateway and partner tests fill the same module globals as the kernel tests: no two test classes run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Namespace Kernel
 
     ''' <summary>
