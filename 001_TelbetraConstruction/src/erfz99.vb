@@ -20,8 +20,8 @@ Public Module erfz99
             TPoffen(15) = False
         End If
 
-        ' FileClose without arguments closes every file opened with FileOpen.
-        FileClose()
+        ' FileClose without arguments closes every file opened with FileManager.FileOpen.
+        FileManager.FileClose()
         csFehlerzeile = slModulId ' zurücksetzen
 
         Return

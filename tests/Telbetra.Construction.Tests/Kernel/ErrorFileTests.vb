@@ -1,0 +1,80 @@
+Imports System.IO
+Imports Telbetra.Construction
+Imports Telbetra.Construction.Types
+Imports Telbetra.Framework
+Imports Telbetra.Framework.ApplicationServices
+Imports Xunit
+
+Namespace Kernel
+
+    ''' <summary>
+    ''' Fehler im Auswerten (J26): ein aufgenommener Fehler wird von ALLG_FEHL_auswerten in die
+    ''' Fehlerdatei des Fertigungsauftrags geschrieben und als Fehler 210 an den Aufrufer gegeben;
+    ''' AUFT_close (J5) schließt die Dateien des Auftrags.
+    ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection("Kernel globals")>
+    Public Class ErrorFileTests
+
+        Public Sub New()
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+            ' Wie das Auswerten: ein Fertigungsauftrag mit eigener Fehlerdatei im Belegordner.
+            xiProgramm = 2
+            gtDaten67.sBelegEndung = "AUF"
+            gtDaten67.bUnicodeBeleg = False
+            gtDaten67.bFehlerInDatei = False
+            gtSchalter.iAnzeigeFehler = 0
+            gbKeinSatzInErrorDatei = False
+            CSaftmerk.fertauftrnr = "F" & Guid.NewGuid().ToString("N").Substring(0, 7)
+            CSaftmerk.posnr = "1"
+            xiFehlanz = 0
+            xiFehlges = 0
+            CSoffen(10) = False
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Erf005.PGM_Auftragsdateiname())))
+        End Sub
+
+        Private Shared Function Fehlerdatei() As String
+            Return Erf005.PGM_Auftragsdateiname() & ".ERR"
+        End Function
+
+        <Fact>
+        Public Sub FehlerKommtInDieFehlerdateiUndBrichtAb()
+            Erfz28.ALLG_FEHL_aufnehmen(2, 1, 0, String.Empty, 5)
+            Dim iNummer As Integer = 0
+            Try
+                erfz04.ALLG_FEHL_auswerten(0S)
+            Catch ex As Exception
+                iNummer = Err.Number
+            End Try
+            erfz99.AUFT_close()
+
+            Assert.Equal(210, iNummer)
+            Assert.True(gtDaten67.bFehlerInDatei)
+            Dim ySatz() As Byte = File.ReadAllBytes(Fehlerdatei())
+            Dim tSatz As New errrecord(ySatz)
+            Assert.Equal(ySatz.Length, tSatz.SizeOf())
+            Assert.Equal("AUSWERT", tSatz.programm.ToString().Trim())
+            Assert.Equal("Fehler Nr:  5", tSatz.fehler.ToString().Trim())
+            File.Delete(Fehlerdatei())
+        End Sub
+
+        <Fact>
+        Public Sub CloseSchliesstDieDateienDesAuftrags()
+            gtDaten67.sLosBelegNr = "L1"
+            erfz04.FehlerProt("Satz 1")
+            Assert.True(CSoffen(10))
+
+            erfz99.AUFT_close()
+
+            Assert.Equal(String.Empty, gtDaten67.sLosBelegNr)
+            ' Die Fehlerdatei ist zu: ihre Nummer ist wieder frei.
+            FileManager.FileOpen(33, Fehlerdatei(), OpenMode.Binary, OpenAccess.Read, OpenShare.Shared, -1)
+            FileManager.FileClose(33)
+            File.Delete(Fehlerdatei())
+        End Sub
+
+    End Class
+
+End Namespace

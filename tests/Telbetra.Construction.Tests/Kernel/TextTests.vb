@@ -1,0 +1,32 @@
+Imports Telbetra.Construction
+Imports Telbetra.Framework.ApplicationServices
+Imports Xunit
+
+Namespace Kernel
+
+    ''' <summary>
+    ''' Versions- und Programmtexte (J27) aus der Texttabelle der Startsprache (res_deU.dll).
+    ''' </summary>
+    <Collection("Kernel globals")>
+    Public Class TextTests
+
+        Public Sub New()
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+        End Sub
+
+        <Fact>
+        Public Sub VersionsUndFremdtexte()
+            Dim sText As String = "alt"
+            erfmod0.VersionsText(sText)
+            Assert.Equal("Konstruktion", sText)
+            erfmod0.MassivText(sText)
+            Assert.Equal("Auswertung", sText)
+            erfmod0.FremdTexte("KST_STUFE1", sText)
+            Assert.Equal("Stufe 1", sText)
+        End Sub
+
+    End Class
+
+End Namespace
