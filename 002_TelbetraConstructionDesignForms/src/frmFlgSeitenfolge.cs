@@ -361,10 +361,7 @@ namespace Telbetra.Construction.Design.Forms
 			}
 			else
 			{
-				// The OK button carries DialogResult.OK, so the form would close anyway. Clearing
-				// mbClose makes FormClosing cancel that close and keeps the dialog open for
-				// correction.
-				mbClose = false;
+				// The dialog stays open for correction.
 				short dummy = 0;
 				// Shows error message 561 for an invalid sequence.
 				Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, "", 561, false);

@@ -24,7 +24,8 @@ namespace Telbetra.Examples.ConstructionDesign
             {
                 bool rechteck = true;
                 short element = 0, feld = 1, anzahl = 4;
-                short[] snr = new short[5], lfdNr = new short[5], folge = new short[5];
+                // The four sides of the field, numbered in their order.
+                short[] snr = { 0, 1, 2, 3, 4 }, lfdNr = { 0, 1, 2, 3, 4 }, folge = new short[5];
                 bool ok = new frmFlgSeitenfolge().FLG_Seitenfolge(ref rechteck, ref element, ref feld, ref anzahl, ref snr, ref lfdNr, ref folge);
                 return ok + ", Folge " + string.Join(",", lfdNr);
             });

@@ -1,6 +1,7 @@
 using System;
 using System.Windows.Forms;
 using Telbetra.Construction;
+using Telbetra.Construction.Design.Constants;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.DockablePanel;
 
@@ -25,6 +26,13 @@ namespace Telbetra.Examples.ConstructionDesign
         {
             CallbackSlots.Register();
             ColourSchemes.Initialisieren();
+            // The characters each kind of input field accepts, in millimetres (the inch option changes 2, 10, 13 and 16).
+            Public60.gsEingabeMenge = new string[17];
+            Public60.gsEingabeMenge[2] = "0123456789.,";
+            Public60.gsEingabeMenge[(int)eKeyCode.glKcEinlegerfolge] = "0123456789/";
+            Public60.gsEingabeMenge[10] = "0123456789.,-";
+            Public60.gsEingabeMenge[13] = "0123456789.,/";
+            Public60.gsEingabeMenge[16] = "0123456789";
 
             // The tabs draw on WinForms canvases; the 3D/CAD engine is not part of the program.
             Publicg.gtSchalter.bK3Tec_Uebersichtszeichnungsfenster = false;

@@ -87,6 +87,24 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.Equal(2, wahl);
         }
 
+        [Fact]
+        public void SideOrderIsRefusedWithError561UnlessItNamesShownSides()
+        {
+            bool rechteck = true;
+            short element = 0, feld = 1, anzahl = 4;
+            short[] snr = { 0, 11, 12, 13, 14 }, lfdNr = { 0, 1, 2, 3, 4 }, folge = new short[5];
+            bool ok = false;
+            List<string> messages = Answer(() => ok = new frmFlgSeitenfolge().FLG_Seitenfolge(ref rechteck, ref element, ref feld, ref anzahl, ref snr, ref lfdNr, ref folge),
+                form => Ok(form, "ediFlgSeitenfolge", "1/7"),
+                form => Ok(form, "ediFlgSeitenfolge", "2/1"));
+            // The invalid order is reported and the dialog stays open for the valid one.
+            Assert.Single(messages);
+            Assert.True(ok);
+            Assert.Equal(2, anzahl);
+            Assert.Equal(new short[] { 0, 12, 11 }, snr);
+            Assert.Equal(new short[] { 0, 2, 1 }, lfdNr);
+        }
+
         private static void Ok(Form form, string field, string text)
         {
             form.Controls.Find(field, true)[0].Text = text;
