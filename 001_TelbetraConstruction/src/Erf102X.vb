@@ -146,7 +146,7 @@ Partial Public Module Erf102X
                     Case 18
                         Call KDIPX_fuelleSeite(1, pyPuffer, qdatk, qdvar, qdpuf, BS1z.rahmupd, BS1bldupd, BS1z.pfu, BS1pfueb)
                     Case 19
-                        Call KDIPX_fuellePfSuchKrit(BS1z.pfupd, BS1pfupd, pyPuffer, qdatk, qdvar, qdpuf)
+                        Call KDIP_fuellePfSuchKrit(BS1z.pfupd, BS1pfupd, pyPuffer, qdatk, qdvar, qdpuf)
                     Case 20
                         Call KDIPX_fuelleAufdp(1, pyPuffer, qdatk, qdvar, qdpuf, BS1z.aufdf, BS1aufdf, BS1z.AUFD, BS1aufd)
                     Case 21
@@ -166,7 +166,7 @@ Partial Public Module Erf102X
                     Case 26
                         Call KDIPX_fuelleSeite(2, pyPuffer, qdatk, qdvar, qdpuf, BS2z.rahmupd, BS2bldupd, BS2z.pfu, BS2pfueb)
                     Case 27
-                        Call KDIPX_fuellePfSuchKrit(BS2z.pfupd, BS2pfupd, pyPuffer, qdatk, qdvar, qdpuf)
+                        Call KDIP_fuellePfSuchKrit(BS2z.pfupd, BS2pfupd, pyPuffer, qdatk, qdvar, qdpuf)
                     Case 28
                         Call KDIPX_fuelleAufdp(2, pyPuffer, qdatk, qdvar, qdpuf, BS2z.aufdf, BS2aufdf, BS2z.AUFD, BS2aufd)
                     Case 29
@@ -191,9 +191,9 @@ Partial Public Module Erf102X
                         Call KDIPX_fuelleKantetab(CSanzk, kantetab, pyPuffer, qdatk, qdvar, qdpuf)
 
                     Case 37
-                        Call KDIPX_fuellePmff(BS1z.pmff, BS1pmff, pyPuffer, qdatk, qdvar, qdpuf)
+                        Call KDIP_fuellePmff(BS1z.pmff, BS1pmff, pyPuffer, qdatk, qdvar, qdpuf)
                     Case 38
-                        Call KDIPX_fuellePmff(BS2z.pmff, BS2pmff, pyPuffer, qdatk, qdvar, qdpuf)
+                        Call KDIP_fuellePmff(BS2z.pmff, BS2pmff, pyPuffer, qdatk, qdvar, qdpuf)
 
                     Case 51 'FBS
                         Call KDIPX_fuelleRolladenBereich(pyPuffer, qdatk, qdvar, qdpuf)

@@ -23,22 +23,26 @@ Namespace Kernel
             End If
         End Sub
 
-        <Fact>
-        Public Sub PositionWirdGeschriebenUndGelesen()
+        ''' <summary>
+        ''' Legt die Auftragsdatei eines neuen Auftrags an (Unicode- oder X-Beleg; der Schlüssel steht am
+        ''' Satzanfang) und öffnet sie wie das Programm.
+        ''' </summary>
+        Private Shared Function NeueAuftragsdatei(ByVal pbUnicode As Boolean) As String
             gtDaten67.sBelegEndung = "AUF"
-            gtDaten67.bUnicodeBeleg = True
+            gtDaten67.bUnicodeBeleg = pbUnicode
             CSaftmerk.auftrnr = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
             CSaftmerk.posnr = "1"
             Dim sDatei As String = Erf005.PGM_Auftragsdateiname()
             Dim sOrdner As String = Path.GetDirectoryName(Path.GetFullPath(sDatei))
             If Not String.IsNullOrEmpty(sOrdner) Then Directory.CreateDirectory(sOrdner)
 
+            Dim iSchluessel As Short = CShort(Erf005.PGM_BelegSchluessel("KD", True, 1).Length)
             Dim tCreate As New BtrieveCreate()
-            tCreate.recordlength = 24
+            tCreate.recordlength = iSchluessel
             tCreate.pagesize = 4096
             tCreate.numberofindex = 1
             tCreate.keys1.keyposition = 1
-            tCreate.keys1.keylength = 24
+            tCreate.keys1.keylength = iSchluessel
             Dim yLayout() As Byte = tCreate.Serialize()
             Dim yBlock(127) As Byte
             Assert.Equal(0S, Dec60g.BtrCreate(yBlock, yLayout, yLayout.Length, sDatei))
@@ -46,6 +50,12 @@ Namespace Kernel
             CSoffen(5) = False
             Erf005.PGM_OeffneAuftragsdatei(False)
             Assert.True(CSoffen(5))
+            Return sDatei
+        End Function
+
+        <Fact>
+        Public Sub PositionWirdGeschriebenUndGelesen()
+            Dim sDatei As String = NeueAuftragsdatei(True)
 
             ' KD-Satz 1: Schlüssel, dann Block 2 (mal) mit einem Rechteck 1000 x 1200.
             Dim tMal As New UMmalaktion()
@@ -92,6 +102,60 @@ Namespace Kernel
             Dec60g.BTRCALL(1, gtCSblk(5).y, Nothing, 0, Nothing, 0, 0)
             CSoffen(5) = False
             File.Delete(sDatei)
+        End Sub
+
+        Private Shared Sub Schreibe(ByVal pyKey() As Byte, ByVal pyDaten() As Byte)
+            Dim ySatz(pyKey.Length + pyDaten.Length - 1) As Byte
+            System.Buffer.BlockCopy(pyKey, 0, ySatz, 0, pyKey.Length)
+            System.Buffer.BlockCopy(pyDaten, 0, ySatz, pyKey.Length, pyDaten.Length)
+            Dim yKeyPuffer(pyKey.Length - 1) As Byte
+            Assert.Equal(0S, Dec60g.BTRCALL(2, gtCSblk(5).y, ySatz, ySatz.Length, yKeyPuffer, pyKey.Length, 0))
+        End Sub
+
+        ''' <summary>
+        ''' Die Position eines Nicht-Unicode-Belegs (X-Sätze, Texte im OEM-Zeichensatz 850):
+        ''' KDIPX_einlesen liest den Winkelblock in die Winkeltabelle.
+        ''' </summary>
+        <Fact>
+        Public Sub XPositionMitOemTextWirdGelesen()
+            ' Wie vor dem Einlesen einer Position: Tabellen leer, Material Holz, keine Ersetzungsregeln.
+            CSaftmerk.material = New Material(MaterialType.Unknown)
+            Variableninit("123456789")
+            CSaftmerk.material = New Material(MaterialType.Wood)
+            ReDim gtDiAa(0)
+            Utility.Initialize(gtDiAa)
+            Dim sDatei As String = NeueAuftragsdatei(False)
+
+            ' KV: eine Variante. KD 1: Block 11 (Winkel) mit einem X-Satz, Eingabe "Ä45" (Ä = 8E).
+            Dim iKv(65) As Short
+            iKv(0) = 1
+            Dim yKv(131) As Byte
+            System.Buffer.BlockCopy(iKv, 0, yKv, 0, 132)
+            Schreibe(Erf005.PGM_BelegSchluessel("KV", True, 0), yKv)
+            Dim tWinkel As New UMwinkeleingabeX()
+            tWinkel.bldrnr.y = BitConverter.GetBytes(3S)
+            tWinkel.eingabe.y = New Byte() {&H8E, &H34, &H35, 0, 0}
+            tWinkel.plwink.y = BitConverter.GetBytes(12.5F)
+            Dim yWinkel() As Byte = tWinkel.Serialize()
+            Dim iKopf() As Short = {11S, 1S, CShort(yWinkel.Length), 0S}
+            Dim yKd(8 + yWinkel.Length - 1) As Byte
+            System.Buffer.BlockCopy(iKopf, 0, yKd, 0, 8)
+            System.Buffer.BlockCopy(yWinkel, 0, yKd, 8, yWinkel.Length)
+            Schreibe(Erf005.PGM_BelegSchluessel("KD", True, 1), yKd)
+
+            Try
+                KDIPX_einlesen(0)
+
+                Assert.Equal(1S, CSanzw)
+                Assert.Equal(3S, winktab(1).bldrnr)
+                Assert.Equal("Ä45  ", winktab(1).eingabe.ToString())
+                Assert.Equal(12.5F, winktab(1).plwink)
+            Finally
+                Dec60g.BTRCALL(1, gtCSblk(5).y, Nothing, 0, Nothing, 0, 0)
+                CSoffen(5) = False
+                gtDaten67.bUnicodeBeleg = True
+                File.Delete(sDatei)
+            End Try
         End Sub
 
     End Class
