@@ -74,8 +74,11 @@ namespace Telbetra.Tests.StsClientUI
                     {
                         Assert.True(File.Exists(Path.Combine(root, info.SchemaId.ToString(), info.ContentId + ".local", "info.xml")));
                     }
-                    // What the folder holds now is listed as such (asked off the UI thread, as the form asks).
-                    ContentId[] held = System.Threading.Tasks.Task.Run(() => new ExternalDownloadManager().GetLocalContents(root)).Result.Select(local => local.Info.ContentId).ToArray();
+                    // What the folder holds now is listed as such (asked off the UI thread, as the form asks; the
+                    // test pumps while it waits, since Wait may run the task inline on this thread).
+                    var local = System.Threading.Tasks.Task.Run(() => new ExternalDownloadManager().GetLocalContents(root));
+                    Pump(() => local.IsCompleted);
+                    ContentId[] held = local.Result.Select(content => content.Info.ContentId).ToArray();
                     Assert.All(infos, info => Assert.Contains(info.ContentId, held));
                 }
             }
