@@ -124,7 +124,7 @@ Partial Public Module Publicg
     Public geFensterBreite As Single                                                 'Steuerung der Fenstergröße/-lage
 	Public geFensterHoehe As Single
 	
-	Public gtDiAa() As DatenImAuftragAendern
+	Public gtDiAa() As DatenImAuftragAendern = {New DatenImAuftragAendern()}
     
 	Public gtZaehlerErfHC() As ErfHolzCacheZaehler
 	Public gtZusSystemHC() As HolzCacheZusSystem

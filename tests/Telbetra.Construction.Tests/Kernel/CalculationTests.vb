@@ -24,43 +24,9 @@ Namespace Kernel
             End If
         End Sub
 
-        Private Shared Function Seite(ByVal ken As String, ByVal ax As Short, ByVal ay As Short, ByVal ex As Short, ByVal ey As Short) As rasterseite
-            Dim s As New rasterseite()
-            s.ken = ken
-            s.ax = ax : s.ay = ay : s.ex = ex : s.ey = ey
-            s.vorrang = Chr(0)
-            Return s
-        End Function
-
         <Fact>
         Public Sub RechteckFuelltBlendrahmen()
-            ' Variableninit clears the tables for the material as it stands; start from the unset one.
-            CSaftmerk.material = New Material(MaterialType.Unknown)
-            Variableninit("123456789")
-            CSaftmerk.material = New Material(MaterialType.Plastics)
-            ' Rahmensystem 1 (ohne Zusatzprofile je Element)
-            ReDim SSKrsysv(1) : Utility.Initialize(SSKrsysv)
-            ReDim SSKrsysa(1) : Utility.Initialize(SSKrsysa)
-            SSKz.iIdxRsys = 1
-            SSKrsysv(1).iPtrAllg = 1
-
-            ' Raster: waagerecht Koordinaten 1 (x = 0) und 2 (x = 1000), senkrecht 1 (oben,
-            ' y = 1200) und 2 (unten, y = 0); ohne Abtreppungen.
-            ReDim vbldrutab(2)
-            Utility.Initialize(vbldrutab)
-            vbldrutab(1).koord1 = 1 : vbldrutab(1).koord2 = 2 : vbldrutab(1).wert = 1000.0F
-            vbldrutab(2).koord1 = 1 : vbldrutab(2).koord2 = 2 : vbldrutab(2).wert = 1200.0F
-            For i As Integer = 0 To 4
-                CSvugr(i, 0) = 0 : CSvugr(i, 1) = 0
-            Next
-            ' Blendrahmen links hoch (1), oben nach rechts (3), rechts runter (5), unten zurück (7).
-            btz = 4
-            ReDim bldraster(4)
-            Utility.Initialize(bldraster)
-            bldraster(1) = Seite("l1", 1, 2, 1, 1)
-            bldraster(2) = Seite("l3", 1, 1, 2, 1)
-            bldraster(3) = Seite("l5", 2, 1, 2, 2)
-            bldraster(4) = Seite("l7", 2, 2, 1, 2)
+            Rechteckfenster.Raster()
 
             xiFehlanz = 0
             Dim sEinstieg() As String = {"", "U", ""}
