@@ -9,8 +9,8 @@ Namespace Kernel
 
     ''' <summary>
     ''' Das Rechteckfenster (Rechteckfenster.Anlegen) wird wie im Auswerten ganz berechnet
-    ''' (VTMB_Ablauf "ULAZPBVTF"); geprüft werden Aufdopplung (J12), Gesamtbemaßung der Skizze (J21)
-    ''' und Flächen/Laufmeter (J22).
+    ''' (VTMB_Ablauf "ULAZPBVTF"); geprüft werden Aufdopplung (J12), Plausibilität (J17),
+    ''' Gesamtbemaßung der Skizze (J21) und Flächen/Laufmeter (J22).
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
@@ -41,6 +41,18 @@ Namespace Kernel
             Assert.Equal(1S, BS1zwbld(3).anzaufd)
             Assert.Equal(1070.0F, BS1zwbld(3).aufdp.ax)
             Assert.Equal(1000.0F, BS1zwbld(3).aussen.ax)
+        End Sub
+
+        <Fact>
+        Public Sub AufdopplungOhneZulassungWirdGemeldet()
+            ' Der Stammdatenserver bestätigt für das Aufdopplungsprofil P70 keine Profilkombination
+            ' (Service 103): die Prüfung "D" meldet die Aufdopplung 1 mit ihrem Profil.
+            xiFehlges = 0
+            erf050.PLSB_Ablauf(0, "D")
+            Assert.Equal(1S, xiFehlges)
+            Assert.Equal(5107, CInt(xtFehler(1).iFehlerNr))
+            Assert.Equal(1, CInt(xtFehler(1).iIdNr))
+            Assert.Equal("P70", Trim(xtFehler(1).sText))
         End Sub
 
         <Fact>

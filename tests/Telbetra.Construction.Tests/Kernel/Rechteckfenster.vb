@@ -51,12 +51,14 @@ Namespace Kernel
             ReDim SSKrsysa(1) : Utility.Initialize(SSKrsysa)
             SSKz.iIdxRsys = 1
             SSKrsysv(1).iPtrAllg = 1
+            SSKrsysv(1).sKbez = "RS1" : SSKrsysv(1).sSystem = "RS1"
+            SSKrsysa(1).sKbez = "RS1"
         End Sub
 
         ''' <summary>
         ''' Das ganze Fenster: Raster, die Ecken des Rechtecks (Ecke i ist der Anfang der Seite i und
         ''' das Ende ihrer Vorgängerin) und die Stammdaten des Rahmensystems: auf allen vier Seiten
-        ''' das Hauptprofil 1 (70 breit) mit Gehrung, rechts (Lage 4) dazu eine Aufdopplung aus
+        ''' (Rahmensystem RS1) das Hauptprofil P70 (70 breit) mit Gehrung, rechts (Lage 4) dazu eine Aufdopplung aus
         ''' demselben Profil. Die Stammdaten-Zeitstempel kommen vom Anwendungsserver (J4).
         ''' </summary>
         Public Sub Anlegen()
@@ -82,7 +84,7 @@ Namespace Kernel
             ReDim SSKhpv(1) : Utility.Initialize(SSKhpv)
             ReDim SSKhp(1) : Utility.Initialize(SSKhp)
             SSKhpv(1).iPtrHP = 1
-            SSKhp(1).eBreite = 70
+            SSKhp(1).sKbez = "P70" : SSKhp(1).eBreite = 70
             ReDim SSKeckvb(1) : Utility.Initialize(SSKeckvb)
             SSKeckvb(1).sKbez = "GE/GE"
             SSKz.iBsysProf = 5
