@@ -118,12 +118,10 @@ Namespace Kernel
         ''' </summary>
         <Fact>
         Public Sub XPositionMitOemTextWirdGelesen()
-            ' Wie vor dem Einlesen einer Position: Tabellen leer, Material Holz, keine Ersetzungsregeln.
+            ' Wie vor dem Einlesen einer Position: Tabellen leer, Material Holz.
             CSaftmerk.material = New Material(MaterialType.Unknown)
             Variableninit("123456789")
             CSaftmerk.material = New Material(MaterialType.Wood)
-            ReDim gtDiAa(0)
-            Utility.Initialize(gtDiAa)
             Dim sDatei As String = NeueAuftragsdatei(False)
 
             ' KV: eine Variante. KD 1: Block 11 (Winkel) mit einem X-Satz, Eingabe "Ä45" (Ä = 8E).
