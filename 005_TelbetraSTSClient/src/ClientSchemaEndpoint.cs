@@ -2,15 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
-using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 
 using Telbetra.STS.Client.Contents;
+using Telbetra.STS.Client.ExternalDownload;
 using Telbetra.STS.Client.Settings;
 using Telbetra.STS.Client.Web;
 using Telbetra.STS.Shared;
-using Telbetra.STS.Shared.ClientInfo;
 using Telbetra.STS.Shared.Contents;
 using Telbetra.STS.Shared.Globalization;
 
@@ -31,7 +30,7 @@ namespace Telbetra.STS.Client
         private readonly ContentServer m_ContentServer;
         private readonly TransferSettings m_TransferSettings;
         private readonly IServerSchemaEndpointProxy m_ServerSchemaEndpoint;
-        private IClientSystemEndpoint m_SystemEndpoint;
+        private ClientSchemaEndpointImport m_Local;
 
         #endregion
         #region Constructors
@@ -112,15 +111,24 @@ namespace Telbetra.STS.Client
         /// </summary>
         public IClientSystemEndpoint SystemEndpoint
         {
-            get
-            {
-                if (m_SystemEndpoint == null) throw new InvalidOperationException("Client system endpoint is not connected.");
-                return m_SystemEndpoint;
-            }
+            get { return Local.SystemEndpoint; }
             internal set
             {
-                if (m_SystemEndpoint != null) throw new InvalidOperationException("Client system endpoint is already connected.");
-                m_SystemEndpoint = value ?? throw new ArgumentNullException("value");
+                if (m_Local != null) throw new InvalidOperationException("Client system endpoint is already connected.");
+                m_Local = new ClientSchemaEndpointImport(m_Id, m_Name, m_Storage.Location, value);
+            }
+        }
+
+        /// <summary>
+        /// The import endpoint over the same storage and system endpoint: it keeps the local
+        /// contents (list newer than the installed status, get, delete) for this endpoint.
+        /// </summary>
+        private ClientSchemaEndpointImport Local
+        {
+            get
+            {
+                if (m_Local == null) throw new InvalidOperationException("Client system endpoint is not connected.");
+                return m_Local;
             }
         }
 
@@ -138,7 +146,7 @@ namespace Telbetra.STS.Client
         /// </summary>
         public LanguageId[] GetSupportedLanguages()
         {
-            var clientInfo = GetClientHostInfo(SystemEndpoint.GetApplicableLanguages(), ContentTag.Empty);
+            var clientInfo = Local.GetClientHostInfoOfStatuses(SystemEndpoint.GetApplicableLanguages(), ContentTag.Empty);
             return CallServer(server => server.GetSupportedLanguages(clientInfo));
         }
 
@@ -152,7 +160,7 @@ namespace Telbetra.STS.Client
             if (contentReleaseInfo == null) throw new ArgumentNullException("contentReleaseInfo");
             if (tag == null) throw new ArgumentNullException("tag");
 
-            var clientInfo = GetClientHostInfo(SystemEndpoint.GetApplicableLanguages(), tag);
+            var clientInfo = Local.GetClientHostInfoOfStatuses(SystemEndpoint.GetApplicableLanguages(), tag);
             return CallServer(server => server.GetContentAccess(clientInfo, contentReleaseInfo.ContentId));
         }
 
@@ -291,65 +299,17 @@ namespace Telbetra.STS.Client
 
         public void DeleteLocalContents(ContentId[] contentIds)
         {
-            DeleteLocalContents(contentIds, false);
+            Local.DeleteLocalContents(contentIds);
         }
 
-        /// <summary>
-        /// Deletes the local contents.
-        /// </summary>
-        /// <param name="contentIds">Content ids.</param>
-        /// <param name="preserve">If true remove only local contents that are not in <paramref name="contentIds" />,
-        /// otherwise remove those that are.</param>
         public void DeleteLocalContents(ContentId[] contentIds, bool preserve)
         {
-            DeleteLocalContents(m_Storage, this.Id, contentIds, preserve);
-        }
-
-        /// <summary>
-        /// Deletes local contents of a storage of the schema <paramref name="id" /> (the live and the import endpoint).
-        /// </summary>
-        internal static void DeleteLocalContents(IContentLocalStorage storage, SchemaId id, ContentId[] contentIds, bool preserve)
-        {
-            if (contentIds == null) throw new ArgumentNullException("contentIds");
-
-            try
-            {
-                if (preserve)
-                {
-                    var localContents = storage.GetValues().Where(source => !contentIds.Contains(source.Info.ContentId)).ToArray();
-                    storage.Remove(localContents.GetIds());
-                }
-                else
-                {
-                    storage.Remove(contentIds);
-                }
-            }
-            catch (Exception ex)
-            {
-                throw new SchemaException("Cannot delete local contents.", ex, id);
-            }
+            Local.DeleteLocalContents(contentIds, preserve);
         }
 
         public void DeleteLocalContent(ContentId contentId)
         {
-            DeleteLocalContent(m_Storage, this.Id, contentId);
-        }
-
-        /// <summary>
-        /// Deletes one local content of a storage of the schema <paramref name="id" /> (the live and the import endpoint).
-        /// </summary>
-        internal static void DeleteLocalContent(IContentLocalStorage storage, SchemaId id, ContentId contentId)
-        {
-            if (contentId == null) throw new ArgumentNullException("contentId");
-
-            try
-            {
-                storage.Remove(contentId);
-            }
-            catch (Exception ex)
-            {
-                throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot delete local content: {0}.", contentId.ToString()), ex, id);
-            }
+            Local.DeleteLocalContent(contentId);
         }
 
         public bool HasLocalContent(ContentId contentId)
@@ -359,74 +319,32 @@ namespace Telbetra.STS.Client
 
         public ContentLocal[] GetLocalContents()
         {
-            return GetLocalContents(SystemEndpoint.GetApplicableLanguages(), false);
+            return Local.GetLocalContents();
         }
 
         public ContentLocal[] GetLocalContents(bool ignoreStatus)
         {
-            return GetLocalContents(SystemEndpoint.GetApplicableLanguages(), ignoreStatus);
+            return Local.GetLocalContents(ignoreStatus);
         }
 
         public ContentLocal[] GetLocalContents(LanguageId[] languageIds)
         {
-            return GetLocalContents(languageIds, false);
+            return Local.GetLocalContents(languageIds);
         }
 
-        /// <summary>
-        /// Gets the valid local contents of the given languages, newest status first.
-        /// </summary>
-        /// <param name="languageIds">Language ids.</param>
-        /// <param name="ignoreStatus">False to keep only contents newer than the system endpoint's status, true to keep all.</param>
         public ContentLocal[] GetLocalContents(LanguageId[] languageIds, bool ignoreStatus)
         {
-            if (languageIds == null) throw new ArgumentNullException("languageIds");
-
-            var contents = new List<ContentLocal>();
-            try
-            {
-                foreach (var localContent in m_Storage.GetValues())
-                {
-                    var status = localContent.Info.Status;
-                    if (languageIds.Contains(status.LanguageId) && (ignoreStatus || IsNewer(status)))
-                    {
-                        contents.Add(localContent);
-                    }
-                }
-
-                contents.RemoveAll(item => !IsValid(item.Info.ContentId));
-                contents.Sort((first, second) => second.Info.Status.Value.CompareTo(first.Info.Status.Value));
-            }
-            catch (Exception ex)
-            {
-                throw new SchemaException("Cannot get local contents.", ex, this.Id);
-            }
-
-            return contents.ToArray();
+            return Local.GetLocalContents(languageIds, ignoreStatus);
         }
 
         public ContentLocal GetLocalContent(ContentId contentId)
         {
-            if (contentId == null) throw new ArgumentNullException("contentId");
-
-            try
-            {
-                return m_Storage.GetValue(contentId);
-            }
-            catch (Exception ex)
-            {
-                throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot get local content: {0}.", contentId.ToString()), ex, this.Id);
-            }
+            return Local.GetLocalContent(contentId);
         }
 
         public ContentLocal GetLocalContent(ContentTag tag)
         {
-            ContentLocal content = null;
-            foreach (var item in GetLocalContents(true))
-            {
-                if (item.Info.HasTag(tag)) { content = item; }
-            }
-
-            return content;
+            return Local.GetLocalContent(tag);
         }
 
         public ContentReleaseInfo[] GetReleasedContents(LanguageId[] languageIds, ContentTag tag)
@@ -442,7 +360,7 @@ namespace Telbetra.STS.Client
         /// <param name="excludeLocalContents">True to leave out contents already in the local storage.</param>
         public ContentReleaseInfo[] GetReleasedContents(LanguageId[] languageIds, ContentTag tag, bool excludeLocalContents)
         {
-            var clientInfo = GetClientHostInfo(languageIds, tag);
+            var clientInfo = Local.GetClientHostInfoOfStatuses(languageIds, tag);
 
             var contents = new List<ContentReleaseInfo>(CallServer(server => server.GetReleasedContents(clientInfo)));
             if (excludeLocalContents)
@@ -464,7 +382,7 @@ namespace Telbetra.STS.Client
 
         public ContentAvailabilityInfo CheckContentAvailability(LanguageId[] languageIds, ContentTag tag)
         {
-            var clientInfo = GetClientHostInfo(languageIds, tag);
+            var clientInfo = Local.GetClientHostInfoOfStatuses(languageIds, tag);
             return CallServer(server => server.CheckContentAvailability(clientInfo));
         }
 
@@ -512,41 +430,6 @@ namespace Telbetra.STS.Client
             finally
             {
                 SynchronizationContext.SetSynchronizationContext(context);
-            }
-        }
-
-        /// <summary>
-        /// True when the status is newer than the system endpoint's status of its language.
-        /// </summary>
-        private bool IsNewer(ContentStatus status)
-        {
-            var current = SystemEndpoint.GetStatus(status.LanguageId);
-            return current == null || status.Value.CompareTo(current.Value) > 0;
-        }
-
-        /// <summary>
-        /// Describes this client with the system endpoint's statuses of the given languages.
-        /// </summary>
-        private ClientHostInfo GetClientHostInfo(LanguageId[] languageIds, ContentTag tag)
-        {
-            if (languageIds == null) throw new ArgumentNullException("languageIds");
-
-            try
-            {
-                var contentStatuses = new ContentStatusDictionary();
-                foreach (var languageId in languageIds)
-                {
-                    if (languageId != null && !contentStatuses.ContainsKey(languageId))
-                    {
-                        contentStatuses.Add(languageId, SystemEndpoint.GetStatus(languageId));
-                    }
-                }
-
-                return ClientHostInfo.New(SystemEndpoint.SchemaId, contentStatuses, tag ?? ContentTag.Empty);
-            }
-            catch (Exception ex)
-            {
-                throw new SchemaException("Cannot retrieve client host info.", ex, this.Id);
             }
         }
 

@@ -1,8 +1,11 @@
 using System;
+using System.Globalization;
+using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using Telbetra.STS.Client.Contents;
 using Telbetra.STS.Shared;
+using Telbetra.STS.Shared.ClientInfo;
 using Telbetra.STS.Shared.Contents;
 using Telbetra.STS.Shared.Globalization;
 
@@ -66,16 +69,56 @@ namespace Telbetra.STS.Client.ExternalDownload
 		}
 
 		/// <summary>
+		/// Describes the client with the system endpoint's statuses of the given languages; the live
+		/// endpoint asks the schema server with it.
+		/// </summary>
+		internal ClientHostInfo GetClientHostInfoOfStatuses(LanguageId[] languageIds, ContentTag tag)
+		{
+			return GetClientHostInfo(languageIds, tag);
+		}
+
+		/// <summary>
 		/// Deletes the given local contents, or with <paramref name="preserve" /> all others.
 		/// </summary>
 		public void DeleteLocalContents(ContentId[] contentIds, bool preserve)
 		{
-			ClientSchemaEndpoint.DeleteLocalContents(Storage, Id, contentIds, preserve);
+			if(contentIds == null)
+			{
+				throw new ArgumentNullException("contentIds");
+			}
+
+			try
+			{
+				if(preserve)
+				{
+					Storage.Remove(Storage.GetValues().Where(source => !contentIds.Contains(source.Info.ContentId)).ToArray().GetIds());
+				}
+				else
+				{
+					Storage.Remove(contentIds);
+				}
+			}
+			catch(Exception e)
+			{
+				throw new SchemaException("Cannot delete local contents.", e, Id);
+			}
 		}
 
 		public void DeleteLocalContent(ContentId contentId)
 		{
-			ClientSchemaEndpoint.DeleteLocalContent(Storage, Id, contentId);
+			if(contentId == null)
+			{
+				throw new ArgumentNullException("contentId");
+			}
+
+			try
+			{
+				Storage.Remove(contentId);
+			}
+			catch(Exception e)
+			{
+				throw new SchemaException(string.Format(CultureInfo.InvariantCulture, "Cannot delete local content: {0}.", contentId.ToString()), e, Id);
+			}
 		}
 
 		public bool HasLocalContent(ContentId contentId)

@@ -1,5 +1,4 @@
 using System;
-using System.Threading;
 using Telbetra.Framework.Ipc.Services;
 
 namespace Telbetra.STS.Client
@@ -10,7 +9,6 @@ namespace Telbetra.STS.Client
 	public abstract class SystemEndpointService
 	{
 		private readonly SystemEndpointServiceTarget m_Target;
-		private int m_BusyCount;
 
 		protected SystemEndpointService(SystemEndpointServiceTarget target)
 		{
@@ -30,22 +28,17 @@ namespace Telbetra.STS.Client
 		public abstract ServiceResult ExecuteService(ServiceRequest request, bool workAsync);
 
 		/// <summary>
-		/// Counts one running execution.
+		/// Marks the start of an execution (the services call it; nothing in the client waits on it).
 		/// </summary>
 		protected void ExecuteServiceBegin()
 		{
-			Interlocked.Increment(ref m_BusyCount);
 		}
 
 		/// <summary>
-		/// Ends one running execution; never counts below zero.
+		/// Marks the end of an execution.
 		/// </summary>
 		protected void ExecuteServiceFinish()
 		{
-			if (Interlocked.Decrement(ref m_BusyCount) < 0)
-			{
-				Interlocked.Exchange(ref m_BusyCount, 0);
-			}
 		}
 	}
 }
