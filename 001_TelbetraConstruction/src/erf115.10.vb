@@ -10,83 +10,14 @@ Partial Module erf115
     ''' (STDR_Rolladenleiste). pbVorhanden: der Dienst kennt das Profil.
     ''' </summary>
     Function STDRV_Rolladenprofil(ByVal psKz As String, ByVal psProfNr As String, ByVal pbAusDienst As Boolean, ByVal pbVorhanden As Boolean, Optional ByRef pbFehler As Boolean = False) As Short
-        Dim ProcErr As Integer = csFehlerzeile
-        csFehlerzeile = 6259120
-
-        Dim i As Short
-        STDRV_Rolladenprofil = 0
-        pbFehler = False
-
-        If psProfNr <= Space(Len(psProfNr)) Then
-            csFehlerzeile = ProcErr
-            Exit Function
-        End If
-
-        Dim sProfNr As String = Trim(psProfNr)
-        For i = 1 To SRSz.iLeisteK
-            If sProfNr = Trim(SRSleisteK(i).sKbez) Then
-                STDRV_Rolladenprofil = i
-                csFehlerzeile = ProcErr
-                Exit Function
-            End If
-        Next i
-
-        If pbAusDienst AndAlso gbNeueRollladenStammdaten Then
-            pbFehler = True
-        Else
-            STDRV_Rolladenprofil = STDR_Rolladenleiste(psKz, psProfNr)
-        End If
-        csFehlerzeile = ProcErr
+        Return STDRV_Leiste(False, psKz, psProfNr, pbAusDienst, pbFehler)
     End Function
 
     ''' <summary>
-    ''' Übernimmt ein Rollladenprofil des Dienstes in SRSleisteK, nach den Regeln von
-    ''' STDRW_Verstaerkung: leere Kurzbezeichnung 0, bekannte ihr Index, unbekannte nur mit
-    ''' Exist = 1, sonst Fehler 104.
+    ''' Übernimmt ein Rollladenprofil des Dienstes in SRSleisteK (STDRW_Leiste).
     ''' </summary>
     Function STDRW_Rolladenprofil(ByVal psKz As String, ByVal ptProfil As StammdatenOut) As Short
-        Dim csFehlerzeileAlt As Integer = csFehlerzeile
-        csFehlerzeile = 6259122
-
-        Dim i As Short
-        STDRW_Rolladenprofil = 0
-        If ptProfil Is Nothing Then
-            csFehlerzeile = csFehlerzeileAlt
-            Exit Function
-        End If
-
-        Dim sKbez As String = Trim(ptProfil.Kbez)
-        If sKbez = String.Empty Then
-            csFehlerzeile = csFehlerzeileAlt
-            Exit Function
-        End If
-
-        For i = 1 To SRSz.iLeisteK
-            If sKbez = Trim(SRSleisteK(i).sKbez) Then
-                STDRW_Rolladenprofil = i
-                csFehlerzeile = csFehlerzeileAlt
-                Exit Function
-            End If
-        Next i
-
-        If ptProfil.Exist.GetValueOrDefault() = 1 Then
-            SRSz.iLeisteK += 1S
-            ReDim Preserve SRSleisteK(SRSz.iLeisteK)
-            Utility.Initialize(SRSleisteK)
-            SRSleisteK(SRSz.iLeisteK).sKz = Text.StringTools.GetChar(psKz)
-            SRSleisteK(SRSz.iLeisteK).sKbez = sKbez
-            SRSleisteK(SRSz.iLeisteK).sBez = ptProfil.Bez
-            SRSleisteK(SRSz.iLeisteK).sDruckText(0) = ptProfil.Drucktext
-            SRSleisteK(SRSz.iLeisteK).sDruckText(1) = ptProfil.Drucktext2
-            STDRW_Rolladenprofil = SRSz.iLeisteK
-        ElseIf (Asc_C(CSaftmerk.merkmal1) And 32) = 0 Then
-            ALLG_FEHL_aufnehmen(2, CInt(5000 + Text.StringTools.Val(psKz)), 18, sKbez, 104, False)
-            If xiProgramm = 1 AndAlso xbLesenPos = True Then
-                ALLG_FEHL_aufnehmen(4, CInt(5000 + Text.StringTools.Val(psKz)), 18, sKbez, 104, False)
-            End If
-        End If
-
-        csFehlerzeile = csFehlerzeileAlt
+        Return STDRW_Leiste(False, psKz, ptProfil)
     End Function
 
     ''' <summary>
@@ -152,76 +83,89 @@ Partial Module erf115
     ''' STDHW_Rolladenleiste), sonst aus der Holzstandarddatei (STDH_Rolladenleiste).
     ''' </summary>
     Function STDHV_Rolladenleiste(ByVal psKz As String, ByVal psProfNr As String, ByVal pbAusDienst As Boolean, ByVal pbVorhanden As Boolean, Optional ByRef pbFehler As Boolean = False) As Short
+        Return STDRV_Leiste(True, psKz, psProfNr, pbAusDienst, pbFehler)
+    End Function
+
+    ''' <summary>
+    ''' Übernimmt eine Höhenrollladenleiste des Dienstes in SRSleisteH (STDRW_Leiste).
+    ''' </summary>
+    Function STDHW_Rolladenleiste(ByVal psKz As String, ByVal ptProfil As StammdatenOut) As Short
+        Return STDRW_Leiste(True, psKz, ptProfil)
+    End Function
+
+    ''' <summary>
+    ''' STDRV_Rolladenprofil (SRSleisteK) und STDHV_Rolladenleiste (pbHolz: SRSleisteH): ohne
+    ''' Dienst liest die Standarddatei (STDR_/STDH_Rolladenleiste, die zuerst im Cache suchen),
+    ''' mit dem Dienst nur der Cache; pbFehler: dort nicht gefunden.
+    ''' </summary>
+    Private Function STDRV_Leiste(ByVal pbHolz As Boolean, ByVal psKz As String, ByVal psProfNr As String, ByVal pbAusDienst As Boolean, ByRef pbFehler As Boolean) As Short
         Dim ProcErr As Integer = csFehlerzeile
-        csFehlerzeile = 6259126
+        csFehlerzeile = 6259120
 
-        Dim i As Short
-        STDHV_Rolladenleiste = 0
         pbFehler = False
-
-        If psProfNr <= Space(Len(psProfNr)) Then
-            csFehlerzeile = ProcErr
-            Exit Function
-        End If
-
-        Dim sProfNr As String = Trim(psProfNr)
-        For i = 1 To SRSz.iLeisteH
-            If sProfNr = Trim(SRSleisteH(i).sKbez) Then
-                STDHV_Rolladenleiste = i
-                csFehlerzeile = ProcErr
-                Exit Function
-            End If
-        Next i
-
-        If pbAusDienst AndAlso gbNeueRollladenStammdaten Then
-            pbFehler = True
+        If Not (pbAusDienst AndAlso gbNeueRollladenStammdaten) Then
+            STDRV_Leiste = If(pbHolz, STDH_Rolladenleiste(psKz, psProfNr), STDR_Rolladenleiste(psKz, psProfNr))
+        ElseIf psProfNr <= Space(Len(psProfNr)) Then
+            STDRV_Leiste = 0
         Else
-            STDHV_Rolladenleiste = STDH_Rolladenleiste(psKz, psProfNr)
+            STDRV_Leiste = STDRV_LeisteImCache(pbHolz, Trim(psProfNr))
+            pbFehler = (STDRV_Leiste = 0)
         End If
         csFehlerzeile = ProcErr
     End Function
 
-    ''' <summary>
-    ''' Übernimmt eine Höhenrollladenleiste des Dienstes in SRSleisteH (Regeln wie
-    ''' STDRW_Rolladenprofil).
-    ''' </summary>
-    Function STDHW_Rolladenleiste(ByVal psKz As String, ByVal ptProfil As StammdatenOut) As Short
-        Dim csFehlerzeileAlt As Integer = csFehlerzeile
-        csFehlerzeile = 6259128
-
+    ''' <summary>Index der Leiste psKbez in SRSleisteK (pbHolz: SRSleisteH), sonst 0.</summary>
+    Private Function STDRV_LeisteImCache(ByVal pbHolz As Boolean, ByVal psKbez As String) As Short
         Dim i As Short
-        STDHW_Rolladenleiste = 0
-        If ptProfil Is Nothing Then
-            csFehlerzeile = csFehlerzeileAlt
-            Exit Function
-        End If
-
-        Dim sKbez As String = Trim(ptProfil.Kbez)
-        If sKbez = String.Empty Then
-            csFehlerzeile = csFehlerzeileAlt
-            Exit Function
-        End If
-
-        For i = 1 To SRSz.iLeisteH
-            If sKbez = Trim(SRSleisteH(i).sKbez) Then
-                STDHW_Rolladenleiste = i
-                csFehlerzeile = csFehlerzeileAlt
-                Exit Function
-            End If
+        For i = 1 To If(pbHolz, SRSz.iLeisteH, SRSz.iLeisteK)
+            If psKbez = Trim(If(pbHolz, SRSleisteH(i).sKbez, SRSleisteK(i).sKbez)) Then Return i
         Next i
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Übernimmt eine Leiste des Dienstes in SRSleisteK (mit Drucktexten, Fehlerbereich 18) bzw.
+    ''' bei pbHolz in SRSleisteH (Fehlerbereich 11), nach den Regeln von STDRW_Verstaerkung: leere
+    ''' Kurzbezeichnung 0, bekannte ihr Index, unbekannte nur mit Exist = 1, sonst Fehler 104.
+    ''' </summary>
+    Private Function STDRW_Leiste(ByVal pbHolz As Boolean, ByVal psKz As String, ByVal ptProfil As StammdatenOut) As Short
+        Dim csFehlerzeileAlt As Integer = csFehlerzeile
+        csFehlerzeile = 6259122
+
+        STDRW_Leiste = 0
+        Dim sKbez As String = String.Empty
+        If ptProfil IsNot Nothing Then sKbez = Trim(ptProfil.Kbez)
+        If sKbez <> String.Empty Then STDRW_Leiste = STDRV_LeisteImCache(pbHolz, sKbez)
+        If sKbez = String.Empty OrElse STDRW_Leiste > 0 Then
+            csFehlerzeile = csFehlerzeileAlt
+            Exit Function
+        End If
 
         If ptProfil.Exist.GetValueOrDefault() = 1 Then
-            SRSz.iLeisteH += 1S
-            ReDim Preserve SRSleisteH(SRSz.iLeisteH)
-            Utility.Initialize(SRSleisteH)
-            SRSleisteH(SRSz.iLeisteH).sKz = Text.StringTools.GetChar(psKz)
-            SRSleisteH(SRSz.iLeisteH).sKbez = sKbez
-            SRSleisteH(SRSz.iLeisteH).sBez = ptProfil.Bez
-            STDHW_Rolladenleiste = SRSz.iLeisteH
+            If pbHolz Then
+                SRSz.iLeisteH += 1S
+                ReDim Preserve SRSleisteH(SRSz.iLeisteH)
+                Utility.Initialize(SRSleisteH)
+                SRSleisteH(SRSz.iLeisteH).sKz = Text.StringTools.GetChar(psKz)
+                SRSleisteH(SRSz.iLeisteH).sKbez = sKbez
+                SRSleisteH(SRSz.iLeisteH).sBez = ptProfil.Bez
+                STDRW_Leiste = SRSz.iLeisteH
+            Else
+                SRSz.iLeisteK += 1S
+                ReDim Preserve SRSleisteK(SRSz.iLeisteK)
+                Utility.Initialize(SRSleisteK)
+                SRSleisteK(SRSz.iLeisteK).sKz = Text.StringTools.GetChar(psKz)
+                SRSleisteK(SRSz.iLeisteK).sKbez = sKbez
+                SRSleisteK(SRSz.iLeisteK).sBez = ptProfil.Bez
+                SRSleisteK(SRSz.iLeisteK).sDruckText(0) = ptProfil.Drucktext
+                SRSleisteK(SRSz.iLeisteK).sDruckText(1) = ptProfil.Drucktext2
+                STDRW_Leiste = SRSz.iLeisteK
+            End If
         ElseIf (Asc_C(CSaftmerk.merkmal1) And 32) = 0 Then
-            ALLG_FEHL_aufnehmen(2, CInt(5000 + Text.StringTools.Val(psKz)), 11, sKbez, 104, False)
+            Dim iBereich As Short = If(pbHolz, 11S, 18S)
+            ALLG_FEHL_aufnehmen(2, CInt(5000 + Text.StringTools.Val(psKz)), iBereich, sKbez, 104, False)
             If xiProgramm = 1 AndAlso xbLesenPos = True Then
-                ALLG_FEHL_aufnehmen(4, CInt(5000 + Text.StringTools.Val(psKz)), 11, sKbez, 104, False)
+                ALLG_FEHL_aufnehmen(4, CInt(5000 + Text.StringTools.Val(psKz)), iBereich, sKbez, 104, False)
             End If
         End If
 

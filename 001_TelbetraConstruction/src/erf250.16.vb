@@ -210,23 +210,31 @@ Partial Public Module erf250
         csFehlerzeile = 6080244
 
         Dim i As Short
-        Dim l As Short
-        Dim bEnde(2) As Boolean
-        Dim sEckVb(2) As String
-        Dim eWinkel(2) As Single
         For i = 1 To BS1z.PRS
             If BS1prs(i).kz <> "F"c AndAlso BS1prs(i).stdptr > 0 AndAlso BS1prs(i).stdptr < 1000 Then
-                For l = 1 To 2
-                    bEnde(l) = BS1prs(i).vbptr(l) > 0
-                    sEckVb(l) = "  "
-                    eWinkel(l) = 90
-                    If bEnde(l) Then sEckVb(l) = erf110n.STDK_Eckverb_Get(BS1iverb(BS1prs(i).vbptr(l)).ptr, 1)
-                Next l
-                VBPR_ZuordnungIndex_Objekt(7, i, BS1prs(i).stdptr, 0, bEnde, sEckVb, eWinkel)
+                VBPR_ZuordnungIndex_Innen(7, i, BS1prs(i).stdptr, BS1prs(i).vbptr)
             End If
         Next i
 
         csFehlerzeile = miFehlerzeileAlt
+    End Sub
+
+    ''' <summary>
+    ''' Verbinder an beiden Enden eines Objekts mit innenliegenden Verbindungen (BS1iverb über
+    ''' piVbPtr), Anschluss im rechten Winkel.
+    ''' </summary>
+    Private Sub VBPR_ZuordnungIndex_Innen(ByVal piWas As Short, ByVal piIdx As Short, ByVal piStdPtr As Short, ByVal piVbPtr() As Short)
+        Dim l As Short
+        Dim bEnde(2) As Boolean
+        Dim sEckVb(2) As String
+        Dim eWinkel(2) As Single
+        For l = 1 To 2
+            bEnde(l) = piVbPtr(l) > 0
+            sEckVb(l) = "  "
+            eWinkel(l) = 90
+            If bEnde(l) Then sEckVb(l) = erf110n.STDK_Eckverb_Get(BS1iverb(piVbPtr(l)).ptr, 1)
+        Next l
+        VBPR_ZuordnungIndex_Objekt(piWas, piIdx, piStdPtr, 0, bEnde, sEckVb, eWinkel)
     End Sub
 
     ''' <summary>
@@ -285,22 +293,12 @@ Partial Public Module erf250
         csFehlerzeile = 6080248
 
         Dim i As Short
-        Dim l As Short
         Dim e As Short
-        Dim bEnde(2) As Boolean
-        Dim sEckVb(2) As String
-        Dim eWinkel(2) As Single
         For i = 1 To BS1fz.einlf
             e = BS1einlf(i)
             If e > 0 AndAlso (Asc_C(BS1einl(e).kz) And 8) = 0 AndAlso Not BS1einl(e).bGeteilt _
                 AndAlso BS1einl(e).stdptr > 0 AndAlso BS1einl(e).stdptr < 1000 Then
-                For l = 1 To 2
-                    bEnde(l) = BS1einl(e).vbptr(l) > 0
-                    sEckVb(l) = "  "
-                    eWinkel(l) = 90
-                    If bEnde(l) Then sEckVb(l) = erf110n.STDK_Eckverb_Get(BS1iverb(BS1einl(e).vbptr(l)).ptr, 1)
-                Next l
-                VBPR_ZuordnungIndex_Objekt(9, e, BS1einl(e).stdptr, 0, bEnde, sEckVb, eWinkel)
+                VBPR_ZuordnungIndex_Innen(9, e, BS1einl(e).stdptr, BS1einl(e).vbptr)
             End If
         Next i
 

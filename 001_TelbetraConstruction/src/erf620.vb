@@ -2716,16 +2716,7 @@ fehler:
     ''' </summary>
     Public Function SPR_B_KreisYausX(ByVal peMx As Single, ByVal peMy As Single, ByVal peRadius As Single, _
                                      ByVal peX As Single, ByRef peY1 As Single, ByRef peY2 As Single) As Short
-        Dim d As Double = CDbl(peRadius) * peRadius - CDbl(peX - peMx) * (peX - peMx)
-        If d < -0.01 Then Return 0
-        If d < 0.01 Then
-            peY1 = peMy : peY2 = peMy
-            Return 1
-        End If
-        Dim w As Double = Math.Sqrt(d)
-        peY1 = CSng(peMy - w)
-        peY2 = CSng(peMy + w)
-        Return 2
+        Return SPR_B_KreisXausY(peMy, peMx, peRadius, peX, peY1, peY2)
     End Function
 
 End Module

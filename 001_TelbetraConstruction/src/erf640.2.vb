@@ -482,22 +482,15 @@ Partial Public Module erf640
         If t.IstBogen Then
             ' exact crossing of the straight chord with the circle of the edge
             Dim dx As Double = e.X - s.X, dy As Double = e.Y - s.Y
-            Dim fx As Double = s.X - t.Mx, fy As Double = s.Y - t.My
-            Dim a As Double = dx * dx + dy * dy
-            Dim b As Double = 2 * (fx * dx + fy * dy)
-            Dim c As Double = fx * fx + fy * fy - t.R(k) * t.R(k)
-            Dim disk As Double = b * b - 4 * a * c
-            If a > 0 AndAlso disk >= 0 Then
-                Dim w As Double = Math.Sqrt(disk)
-                Dim t1 As Double = (-b - w) / (2 * a), t2 As Double = (-b + w) / (2 * a)
-                Dim tb As Double = If(Math.Abs(t1 - q) < Math.Abs(t2 - q), t1, t2)
+            Dim tb As Double
+            If SPR_B_GeradeKreis(s.X, s.Y, dx, dy, t.Mx, t.My, t.R(k), q, tb) Then
                 x = s.X + dx * tb : y = s.Y + dy * tb
             End If
         End If
         If s.Ptr > 0 AndAlso s.Typ <> "l"c Then
             ' the field side is an arc: move the point onto its circle, along the divider
             Dim mx As Double = BSbogen(s.Ptr).mpx, my As Double = BSbogen(s.Ptr).mpy, rr As Double = BSbogen(s.Ptr).radius
-            Dim px As Double, py As Double, ux As Double, uy As Double
+            Dim ux As Double, uy As Double
             If t.IstBogen Then
                 ' radial direction of the divider circle
                 ux = x - t.Mx : uy = y - t.My
@@ -512,17 +505,29 @@ Partial Public Module erf640
                 If l1 < 0.000001 Then Exit Sub
                 ux /= l1 : uy /= l1
             End If
-            px = x - mx : py = y - my
-            Dim bb As Double = 2 * (px * ux + py * uy)
-            Dim cc As Double = px * px + py * py - rr * rr
-            Dim dd As Double = bb * bb - 4 * cc
-            If dd >= 0 Then
-                Dim w As Double = Math.Sqrt(dd)
-                Dim s1 As Double = (-bb - w) / 2, s2 As Double = (-bb + w) / 2
-                Dim sb As Double = If(Math.Abs(s1) < Math.Abs(s2), s1, s2)
+            Dim sb As Double
+            If SPR_B_GeradeKreis(x, y, ux, uy, mx, my, rr, 0, sb) Then
                 x += ux * sb : y += uy * sb
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Where the line (px, py) + s * (dx, dy) meets the circle (mx, my, r): ps is the s nearest
+    ''' to peNahe; False when they do not meet.
+    ''' </summary>
+    Private Function SPR_B_GeradeKreis(ByVal px As Double, ByVal py As Double, ByVal dx As Double, ByVal dy As Double, _
+                                       ByVal mx As Double, ByVal my As Double, ByVal r As Double, ByVal peNahe As Double, ByRef ps As Double) As Boolean
+        Dim fx As Double = px - mx, fy As Double = py - my
+        Dim a As Double = dx * dx + dy * dy
+        Dim b As Double = 2 * (fx * dx + fy * dy)
+        Dim c As Double = fx * fx + fy * fy - r * r
+        Dim disk As Double = b * b - 4 * a * c
+        If a <= 0 OrElse disk < 0 Then Return False
+        Dim w As Double = Math.Sqrt(disk)
+        Dim s1 As Double = (-b - w) / (2 * a), s2 As Double = (-b + w) / (2 * a)
+        ps = If(Math.Abs(s1 - peNahe) < Math.Abs(s2 - peNahe), s1, s2)
+        Return True
+    End Function
 
 End Module

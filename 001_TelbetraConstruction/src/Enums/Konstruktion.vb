@@ -130,7 +130,6 @@ End Enum
 
 ''' <summary>BSfmodus().iMassLinie.</summary>
 Public Enum enumMasslinieGesucht2 As Short
-    mgg_Aussenmass = 0
     mgg_Lichtmass = 1
 End Enum
 
@@ -158,7 +157,6 @@ Public Enum ENUM_IdenId As Short
 End Enum
 
 Public Enum ENUM_PunkteRechteck As Short
-    PR_Breite = 1
     PR_Hoehe = 2
 End Enum
 
