@@ -43,14 +43,21 @@ Public Module Erf005
         Dim lError As Integer = csFehlerzeile
         csFehlerzeile = klModulID + 2
 
-        Dim sDatei As String = PGM_Auftragsdateiname()
-        Dim iStatus As Short = BtrOpen(gtCSblk(5).y, sDatei)
-        CSoffen(5) = (iStatus = 0)
-        If Not CSoffen(5) Then
-            Loggen("PGM_OeffneAuftragsdatei " & sDatei & " Status " & iStatus.ToString)
-        End If
+        PGM_OeffneDatei(5, PGM_Auftragsdateiname(), "PGM_OeffneAuftragsdatei")
 
         csFehlerzeile = lError
+    End Sub
+
+    ''' <summary>
+    ''' Öffnet psDatei mit dem Positionsblock gtCSblk(piDatei); CSoffen(piDatei) sagt, ob das
+    ''' gelang, ein Fehlschlag wird mit psWer protokolliert.
+    ''' </summary>
+    Private Sub PGM_OeffneDatei(ByVal piDatei As Short, ByVal psDatei As String, ByVal psWer As String)
+        Dim iStatus As Short = BtrOpen(gtCSblk(piDatei).y, psDatei)
+        CSoffen(piDatei) = (iStatus = 0)
+        If Not CSoffen(piDatei) Then
+            Loggen(psWer & " " & psDatei & " Status " & iStatus.ToString)
+        End If
     End Sub
 
     ''' <summary>
@@ -109,12 +116,7 @@ Public Module Erf005
         Dim lError As Integer = csFehlerzeile
         csFehlerzeile = klModulID + 6
 
-        Dim sDatei As String = SystemSettings.Instance.StdPath & Trim(CSaftmerk.glas.ToString) & "1.gl1" & ksDateiSuffix
-        Dim iStatus As Short = BtrOpen(gtCSblk(11).y, sDatei)
-        CSoffen(11) = (iStatus = 0)
-        If Not CSoffen(11) Then
-            Loggen("PGM_OeffneGL1 " & sDatei & " Status " & iStatus.ToString)
-        End If
+        PGM_OeffneDatei(11, SystemSettings.Instance.StdPath & Trim(CSaftmerk.glas.ToString) & "1.gl1" & ksDateiSuffix, "PGM_OeffneGL1")
 
         csFehlerzeile = lError
     End Sub
