@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
 using System.Threading;
@@ -8,7 +7,6 @@ using System.Threading.Tasks;
 using Telbetra.STS.Client.Contents;
 using Telbetra.STS.Client.ExternalDownload;
 using Telbetra.STS.Client.Settings;
-using Telbetra.STS.Client.Web;
 using Telbetra.STS.Shared;
 using Telbetra.STS.Shared.Contents;
 using Telbetra.STS.Shared.Globalization;
@@ -29,7 +27,6 @@ namespace Telbetra.STS.Client
         private readonly SchemaServer m_SchemaServer;
         private readonly ContentServer m_ContentServer;
         private readonly TransferSettings m_TransferSettings;
-        private readonly IServerSchemaEndpointProxy m_ServerSchemaEndpoint;
         private ClientSchemaEndpointImport m_Local;
 
         #endregion
@@ -64,10 +61,6 @@ namespace Telbetra.STS.Client
             {
                 if (ContentExportCompleted != null) { ContentExportCompleted(this, e); }
             };
-            if (schemaServer != null)
-            {
-                m_ServerSchemaEndpoint = new ServerSchemaEndpointProxy(schemaServer.ToString());
-            }
         }
 
         #endregion
@@ -132,22 +125,12 @@ namespace Telbetra.STS.Client
             }
         }
 
-        private IServerSchemaEndpointProxy ServerSchemaEndpoint
-        {
-            get
-            {
-                if (m_ServerSchemaEndpoint == null) throw new InvalidOperationException(string.Format(CultureInfo.InvariantCulture, "Schema '{0}' has no schema server.", m_Name));
-                return m_ServerSchemaEndpoint;
-            }
-        }
-
         /// <summary>
         /// Gets the languages the schema server supports for this schema.
         /// </summary>
         public LanguageId[] GetSupportedLanguages()
         {
-            var clientInfo = Local.GetClientHostInfoOfStatuses(SystemEndpoint.GetApplicableLanguages(), ContentTag.Empty);
-            return CallServer(server => server.GetSupportedLanguages(clientInfo));
+            return CallServer(SystemEndpoint.GetApplicableLanguages(), ContentTag.Empty, server => server.GetSupportedLanguages());
         }
 
         public ContentAccessInfo GetContentAccess(ContentReleaseInfo contentReleaseInfo)
@@ -157,11 +140,7 @@ namespace Telbetra.STS.Client
 
         public ContentAccessInfo GetContentAccess(ContentReleaseInfo contentReleaseInfo, ContentTag tag)
         {
-            if (contentReleaseInfo == null) throw new ArgumentNullException("contentReleaseInfo");
-            if (tag == null) throw new ArgumentNullException("tag");
-
-            var clientInfo = Local.GetClientHostInfoOfStatuses(SystemEndpoint.GetApplicableLanguages(), tag);
-            return CallServer(server => server.GetContentAccess(clientInfo, contentReleaseInfo.ContentId));
+            return CallServer(SystemEndpoint.GetApplicableLanguages(), tag, server => server.GetContentAccess(contentReleaseInfo, tag));
         }
 
         public Task DownloadContentAsync(ContentReleaseInfo contentReleaseInfo)
@@ -360,30 +339,12 @@ namespace Telbetra.STS.Client
         /// <param name="excludeLocalContents">True to leave out contents already in the local storage.</param>
         public ContentReleaseInfo[] GetReleasedContents(LanguageId[] languageIds, ContentTag tag, bool excludeLocalContents)
         {
-            var clientInfo = Local.GetClientHostInfoOfStatuses(languageIds, tag);
-
-            var contents = new List<ContentReleaseInfo>(CallServer(server => server.GetReleasedContents(clientInfo)));
-            if (excludeLocalContents)
-            {
-                try
-                {
-                    var localIds = new HashSet<ContentId>(GetLocalContents(languageIds, true).GetIds());
-                    contents.RemoveAll(item => localIds.Contains(item.ContentId));
-                    contents.Sort((first, second) => second.Status.Value.CompareTo(first.Status.Value));
-                }
-                catch (Exception ex)
-                {
-                    throw new SchemaException("Cannot get released contents.", ex, this.Id);
-                }
-            }
-
-            return contents.ToArray();
+            return CallServer(languageIds, tag, server => server.GetReleasedContents(languageIds, tag, excludeLocalContents));
         }
 
         public ContentAvailabilityInfo CheckContentAvailability(LanguageId[] languageIds, ContentTag tag)
         {
-            var clientInfo = Local.GetClientHostInfoOfStatuses(languageIds, tag);
-            return CallServer(server => server.CheckContentAvailability(clientInfo));
+            return CallServer(languageIds, tag, server => server.CheckContentAvailability(languageIds, tag));
         }
 
         public void ExportContentToDirectory(string directory, ContentId contentId)
@@ -415,12 +376,15 @@ namespace Telbetra.STS.Client
         #region Methods
 
         /// <summary>
-        /// Calls the schema server without the caller's synchronization context: under Mono a
-        /// synchronous web call made on the WinForms UI thread otherwise waits for itself.
+        /// Calls the schema server through the offline download endpoint, set up with this client's
+        /// current statuses of the given languages and the tag; without the caller's synchronization
+        /// context, since under Mono a synchronous web call made on the WinForms UI thread otherwise
+        /// waits for itself.
         /// </summary>
-        private T CallServer<T>(Func<IServerSchemaEndpointProxy, T> call)
+        private T CallServer<T>(LanguageId[] languageIds, ContentTag tag, Func<ClientSchemaEndpointDownload, T> call)
         {
-            var server = ServerSchemaEndpoint;
+            if (m_SchemaServer == null) throw new InvalidOperationException(string.Format(CultureInfo.InvariantCulture, "Schema '{0}' has no schema server.", m_Name));
+            var server = new ClientSchemaEndpointDownload(StorageLocation, new ExternalDownloadInfo(m_SchemaServer, m_ContentServer, m_Name, Local.GetClientHostInfoOfStatuses(languageIds, tag)));
             var context = SynchronizationContext.Current;
             SynchronizationContext.SetSynchronizationContext(null);
             try
