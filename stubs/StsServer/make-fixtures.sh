@@ -31,7 +31,7 @@ content() {
     openssl dgst -sha1 -sign "$keys/k.pem" -out "$dir/$(basename "$f").sig" "$f"
   done
   cat > "$dir/release.xml" <<EOF
-<release language="$lcid" kind="$kind" status="$status" tags="$tags" released="$(date -u +%Y-%m-%dT%H:%M:%SZ)" />
+<release language="$lcid" kind="$kind" status="$status" tags="$tags" released="${released:-$(date -u +%Y-%m-%dT%H:%M:%SZ)}" />
 EOF
 }
 
@@ -60,5 +60,8 @@ content "$PREREQUISITES" 6f1d2c3b-0002-4a00-8000-000000000090 127 Version 9.0.0.
 content "$HOTFIXES" 6f1d2c3b-0003-4a00-8000-000000000001 127 PatchVersion "$PRODUCT-1" "" Telbetra_Fix_1.cab
 content "$ECONTROL" 6f1d2c3b-0004-4a00-8000-000000000001 127 PatchVersion "$PRODUCT-1" "" econtrol_0007.cab
 content "$MESSAGING" 6f1d2c3b-0005-4a00-8000-000000000001 1031 DateTime "$(date -u +%Y-%m-%dT%H:%M:%SZ)" "" message.cab
+# A message released 120 days ago: the client deletes it on the next check after downloading it (older than 90 days).
+old=$(date -u -d '120 days ago' +%Y-%m-%dT%H:%M:%SZ)
+released=$old content "$MESSAGING" 6f1d2c3b-0005-4a00-8000-000000000002 1031 DateTime "$old" "" message.cab
 rm -rf "$work"
 echo "repository: $repo"

@@ -43,7 +43,7 @@ namespace Telbetra.Contents.Tasks
             var panel = new TaskPanelDownload(contentReleaseInfo, tag, continuation);
             // Each job becomes one panel, and removing a panel when its job ends or is cancelled
             // is what counts as "no tasks left".
-            m_TableLayoutPanel.Controls.Add(panel, 1, m_TableLayoutPanel.RowCount);
+            m_TableLayoutPanel.Controls.Add(panel, 0, m_TableLayoutPanel.RowCount);
 
             panel.ContentDownloadCompleted += new EventHandler<ContentDownloadCompletedEventArgs>(panel_ContentDownloadCompleted);
             panel.ContentDownloadCancelled += new EventHandler<EventArgs>(TaskCancelledCallback);
@@ -52,7 +52,7 @@ namespace Telbetra.Contents.Tasks
         public void Import(ContentReleaseInfo contentReleaseInfo, ContentTag tag, Action<System.Threading.Tasks.Task> continuation, ClientSchemaEndpointImport schemaEndpointImport)
         {
             var panel = new TaskPanelImport(contentReleaseInfo, tag, continuation, schemaEndpointImport);
-            m_TableLayoutPanel.Controls.Add(panel, 1, m_TableLayoutPanel.RowCount);
+            m_TableLayoutPanel.Controls.Add(panel, 0, m_TableLayoutPanel.RowCount);
 
             panel.ContentImportCompleted += new EventHandler<ContentImportCompletedEventArgs>(panel_ContentImportCompleted);
             panel.ContentImportCancelled += new EventHandler<EventArgs>(TaskCancelledCallback);

@@ -1,41 +1,32 @@
 using System;
+using System.Diagnostics;
 using System.IO;
-using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
-using System.Windows.Forms;
-using Telbetra.Framework;
-using Telbetra.Framework.ApplicationServices;
 using Telbetra.Framework.Exchange;
 using Telbetra.Framework.Ipc.Services;
-using Telbetra.STS.Client;
-using Telbetra.STS.Client.Notification;
 using Telbetra.STS.Shared;
 using Xunit;
 
 namespace Telbetra.Tests.Notification
 {
     /// <summary>
-    /// The notification service (007) as the host starts it: NotificationApplication.Run on its own UI thread,
-    /// reached over the IPC channel "StsNotification". Every schema of part 004 is on the server replacement that
-    /// .ci/run starts (schema server 127.0.0.1:8731, FTP 127.0.0.1:2121, repository /tmp/sts). Installed product 1.0.0.0.
+    /// The notification service (007) as the host starts it: Telbetra.STS.Client.Notification.exe (built beside the
+    /// tests) in a process of its own under the tests' DISPLAY, reached over the IPC channel "StsNotification"; its
+    /// dialogs are driven with xdotool. Fresh data, app-data and install folders; every schema of part 004 on the
+    /// server replacement that .ci/run starts (schema server 127.0.0.1:8731, repository /tmp/sts) with the given
+    /// content server. Installed product 1.0.0.0.
     /// </summary>
-    public sealed class NotificationFixture : IDisposable
+    public sealed class NotificationService : IDisposable
     {
-        private static readonly string[] s_Variables = { "TELBETRA_DATA", "TELBETRA_APPDATA", "TELBETRA_INSTALL", "TELBETRA_CODESIGN_CA" };
-        private readonly string[] m_Saved;
-        private readonly string m_ProductFile = Path.Combine(Paths.GetDirectory(ApplicationDirectory.Root), "product.ini");
-        private Thread m_UiThread;
+        private readonly string m_Bin = Path.GetDirectoryName(new Uri(typeof(NotificationService).Assembly.CodeBase).LocalPath);
+        private readonly Process m_Process;
 
-        public NotificationFixture()
+        public NotificationService(string contentServer = "ftp://127.0.0.1:2121/", string codesignCa = "/tmp/sts/keys/c.pem")
         {
             Directory = Path.Combine(Path.GetTempPath(), "notification-tests-" + Guid.NewGuid().ToString("N"));
-            m_Saved = s_Variables.Select(Environment.GetEnvironmentVariable).ToArray();
-            Environment.SetEnvironmentVariable("TELBETRA_DATA", Path.Combine(Directory, "Data"));
-            Environment.SetEnvironmentVariable("TELBETRA_APPDATA", Path.Combine(Directory, "AppData"));
-            Environment.SetEnvironmentVariable("TELBETRA_INSTALL", Path.Combine(Directory, "Install"));
-            Environment.SetEnvironmentVariable("TELBETRA_CODESIGN_CA", "/tmp/sts/keys/c.pem");
-            File.WriteAllText(m_ProductFile, "[Product]\nVersion=1.0.0.0\n");
+            System.IO.Directory.CreateDirectory(Path.Combine(Directory, "Data"));
+            File.WriteAllText(Path.Combine(m_Bin, "product.ini"), "[Product]\nVersion=1.0.0.0\n");
 
             string schemas = "";
             foreach (var schema in new[] { "Updates", "Hotfixes", "EControl", "Prerequisites", "Licenses", "Messaging" })
@@ -44,43 +35,35 @@ namespace Telbetra.Tests.Notification
                     "<SchemaServer Uri=\"http://127.0.0.1:8731/sts/schema\" /><ContentServer Id=\"ftp\" />" +
                     "<SystemEndpoint Assembly=\"Telbetra.Contents\" Type=\"Telbetra.Contents.Systems." + schema + ".SystemEndpoint\" /></Schema>";
             }
-            string configuration = Path.Combine(Paths.GetDirectory(ApplicationDirectory.Data), ClientSchemaHost.ConfigurationFileName);
-            File.WriteAllText(configuration,
+            File.WriteAllText(Path.Combine(Directory, "Data", "Telbetra.STS.Configuration.Client.xml"),
                 "<Configuration xmlns=\"http://schemas.vendor.example/STS/2015.04/configuration/client\">" +
-                "<Transfer ConnectionRetries=\"3\" ConnectionRetryWaitMS=\"500\" /><ContentServers>" +
-                "<ContentServer Id=\"ftp\" Uri=\"ftp://127.0.0.1:2121/\" Username=\"sts\" Password=\"sts\" />" +
+                "<Transfer ConnectionRetries=\"3\" ConnectionRetryWaitMS=\"2000\" /><ContentServers>" +
+                "<ContentServer Id=\"ftp\" Uri=\"" + contentServer + "\" Username=\"sts\" Password=\"sts\" />" +
                 "</ContentServers><Schemas>" + schemas + "<Schema Id=\"" + SchemaId.Global + "\" Name=\"Global\" StorageLocation=\"STS/Global\">" +
                 "<SystemEndpoint Assembly=\"Telbetra.Contents\" Type=\"Telbetra.Contents.Systems.Global.GlobalSystemEndpoint\" /></Schema></Schemas></Configuration>");
 
-            SingletonBase<ClientSchemaHost>.DestroyInstance();
-            SingletonBase<ClientSchemaHost>.CreateInstance(configuration);
-            Start();
+            // The service name is one per machine (a socket in the temporary folder).
+            Assert.False(Ping().Error is ServiceNotFoundException, "another StsNotification service is running");
+            var start = new ProcessStartInfo("mono", "\"" + Path.Combine(m_Bin, "Telbetra.STS.Client.Notification.exe") + "\"") { UseShellExecute = false };
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            start.EnvironmentVariables["TELBETRA_DATA"] = Path.Combine(Directory, "Data");
+            start.EnvironmentVariables["TELBETRA_APPDATA"] = Path.Combine(Directory, "AppData");
+            start.EnvironmentVariables["TELBETRA_INSTALL"] = Path.Combine(Directory, "Install");
+            start.EnvironmentVariables["TELBETRA_CODESIGN_CA"] = codesignCa;
+            m_Process = Process.Start(start);
+            Pump(() => Ping().Error is ServiceNotFoundException);
         }
 
         public string Directory { get; private set; }
 
         public string Downloaded
         {
-            get { return Path.Combine(Paths.GetDirectory(ApplicationDirectory.AppData), "downloaded", "1_0_0_0"); }
+            get { return Path.Combine(Directory, "AppData", "downloaded", "1_0_0_0"); }
         }
 
         public ServiceClient Client
         {
             get { return ServiceClientRegistry.Instance["StsNotification"]; }
-        }
-
-        /// <summary>
-        /// Starts the service and waits until it answers.
-        /// </summary>
-        private void Start()
-        {
-            // The service name is one per machine (a socket in the temporary folder).
-            Assert.False(Ping().Error is ServiceNotFoundException, "another StsNotification service is running");
-            m_UiThread = new Thread(() => new NotificationApplication(false).Run());
-            m_UiThread.SetApartmentState(ApartmentState.STA);
-            m_UiThread.IsBackground = true;
-            m_UiThread.Start();
-            Pump(() => Ping().Error is ServiceNotFoundException);
         }
 
         private ServiceResult Ping()
@@ -89,10 +72,9 @@ namespace Telbetra.Tests.Notification
         }
 
         /// <summary>
-        /// Sends a request ("key=value" items) while <paramref name="answer" /> acts on the UI thread the first time a
-        /// form of type <typeparamref name="TForm" /> is open.
+        /// Sends a request ("key=value" items) as the host does; the answer comes once its dialogs are closed.
         /// </summary>
-        public ServiceResult Call<TForm>(string service, Action<TForm> answer, params string[] items) where TForm : Form
+        public Task<ServiceResult> Call(string service, params string[] items)
         {
             var data = new ExchangeItemDictionary("service_data");
             foreach (string item in items)
@@ -102,68 +84,89 @@ namespace Telbetra.Tests.Notification
                 data.Add(new ExchangeItemValue(parts[0], bool.TryParse(parts[1], out flag) ? (object)flag : parts[1]));
             }
 
-            Task<ServiceResult> call = Task.Run(() => Client.RequestService(new ServiceRequest(service, data, IntPtr.Zero)));
-            bool answered = answer == null;
-            Pump(() =>
-            {
-                TForm form = answered ? null : OpenForms().OfType<TForm>().FirstOrDefault(f => f.Visible);
-                if (form != null)
-                {
-                    answered = true;
-                    form.Invoke(new MethodInvoker(() => answer(form)));
-                }
-                return call.IsCompleted;
-            });
-            Assert.True(answered, "no " + typeof(TForm).Name + " was shown");
+            return Task.Run(() => Client.RequestService(new ServiceRequest(service, data, IntPtr.Zero)));
+        }
+
+        public bool Ended()
+        {
+            return m_Process.WaitForExit(10000);
+        }
+
+        public static ServiceResult Result(Task<ServiceResult> call)
+        {
+            Assert.True(call.Wait(120000), "no answer");
+            Assert.True(call.Result.ServiceReturn, Convert.ToString(call.Result.Error));
             return call.Result;
         }
 
-        public static Form[] OpenForms()
+        /// <summary>
+        /// Waits for a window whose title matches <paramref name="title" /> (a regular expression) to be on screen and
+        /// clicks at (x, y) inside it.
+        /// </summary>
+        public static void Click(string title, int x = 5, int y = 5)
         {
-            try
-            {
-                return Application.OpenForms.Cast<Form>().ToArray();
-            }
-            catch (InvalidOperationException)
-            {
-                return new Form[0];
-            }
+            XDoTool("mousemove", "--window", Window(title), x.ToString(), y.ToString(), "click", "1");
         }
 
-        public static T Field<T>(object owner, string name)
+        /// <summary>
+        /// Waits for a window whose title matches <paramref name="title" /> to be on screen.
+        /// </summary>
+        public static string Window(string title)
         {
-            return (T)owner.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(owner);
+            string window = null;
+            Pump(() => (window = XDoTool("search", "--onlyvisible", "--name", title).Split('\n')[0]) != "");
+            return window;
+        }
+
+        public static bool IsShown(string title)
+        {
+            return XDoTool("search", "--onlyvisible", "--name", title) != "";
+        }
+
+        private static string XDoTool(params string[] arguments)
+        {
+            var start = new ProcessStartInfo("xdotool", string.Join(" ", Array.ConvertAll(arguments, a => "\"" + a + "\"")))
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true,
+            };
+            using (Process process = Process.Start(start))
+            {
+                string output = process.StandardOutput.ReadToEnd();
+                process.WaitForExit();
+                return output.Trim();
+            }
         }
 
         public static void Pump(Func<bool> done)
         {
-            DateTime end = DateTime.Now.AddSeconds(120);
+            DateTime end = DateTime.Now.AddSeconds(60);
             while (!done())
             {
                 Assert.True(DateTime.Now < end, "timed out");
-                Thread.Sleep(100);
+                Thread.Sleep(200);
             }
         }
 
         public void Dispose()
         {
-            if (m_UiThread.IsAlive)
+            if (!m_Process.HasExited)
             {
-                Client.RequestTerminate(true);
-                m_UiThread.Join(10000);
+                Task.Run(() => Client.RequestTerminate(true));
+                if (!m_Process.WaitForExit(10000))
+                {
+                    m_Process.Kill();
+                }
             }
-            SingletonBase<ClientSchemaHost>.DestroyInstance();
-            for (int i = 0; i < s_Variables.Length; i++)
-            {
-                Environment.SetEnvironmentVariable(s_Variables[i], m_Saved[i]);
-            }
-            File.Delete(m_ProductFile);
+            m_Process.Dispose();
+            File.Delete(Path.Combine(m_Bin, "product.ini"));
             try { System.IO.Directory.Delete(Directory, true); } catch (IOException) { }
         }
     }
 
     /// <summary>
-    /// The service, the schema host and the task window are one per process: these tests run alone.
+    /// The service is one per machine: these tests run alone, one after another.
     /// </summary>
     [CollectionDefinition("Notification", DisableParallelization = true)]
     public class NotificationCollection

@@ -151,8 +151,7 @@ namespace Telbetra.Contents.Systems.Global.Services
                 }
 
                 // Same rule as for the control: the first prerequisite is imported on its own only
-                // when no update already carries it. If an update does carry it, the prerequisites
-                // array stays as returned by the endpoint, with all its entries.
+                // when no update already carries it.
                 if (prerequisite != null)
                 {
                     var equalResult = false;
@@ -165,10 +164,7 @@ namespace Telbetra.Contents.Systems.Global.Services
                         }
                     }
 
-                    if (!equalResult)
-                    {
-                        prerequisites = new[] { prerequisite };
-                    }
+                    prerequisites = equalResult ? new PrerequisitesContentReleaseInfo[0] : new[] { prerequisite };
                 }
 
                 hasUpdate = updates.Length > 0;
