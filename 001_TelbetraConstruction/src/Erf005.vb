@@ -14,8 +14,8 @@ Public Module Erf005
     Const klModul As Short = 6002
     Const klModulID As Integer = 6002000
 
-    ''' <summary>Größter Satz, den ein Lesen abholt.</summary>
-    Private Const kiMaxBelegLaenge As Integer = 65535
+    ''' <summary>Größter Satz, den ein Lesen abholt (die Grunddaten GD eines Unicode-Belegs sind gut 94 KB lang).</summary>
+    Private Const kiMaxBelegLaenge As Integer = 131072
     ''' <summary>Dateinummer der Fehlerdatei (FilePut in erfz04).</summary>
     Private Const kiErrorDateiNr As Integer = 33
 

@@ -24,7 +24,8 @@ Partial Public Module erf050
         For i = 1 To CShort(Len(psPruefungen))
             Select Case Mid(psPruefungen, i, 1)
                 Case "A"
-                    PLSB_FertigbreiteMinMax()
+                    ' The finished widths are checked against the wood cross sections (SSHbldq).
+                    If CSaftmerk.material.IsWoodOrWoodAluminum Then PLSB_FertigbreiteMinMax()
                 Case "B"
                     For d = iVon To iBis
                         If d = 1 Then

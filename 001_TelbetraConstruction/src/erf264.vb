@@ -398,6 +398,16 @@ Public Module erf264
         ' The redraw switch is kept and turned off for the duration, and put back at the end.
         mif_MerkNeuZeichnen = gtSchalter.bBearbeitenBldEinleger : gtSchalter.bBearbeitenBldEinleger = False '*Vers 2.68
 
+        ' As MBRA_EckigRund for the frame: every field side starts with its plain values, which a
+        ' rounded insert below then bends (the glass and the drawing read only these).
+        For ili = 1 To BS1fz.fseite
+            BS1felds(ili).sTypiER = BS1felds(ili).typ
+            BS1felds(ili).iPtrI = BS1felds(ili).ptr
+            BS1felds(ili).eBreiteER = BS1felds(ili).breite
+            BS1felds(ili).eEinlbrER = BS1felds(ili).einlbr
+            BS1felds(ili).tAussenER = BS1felds(ili).aussen.Clone
+        Next
+
         miAnzEinl = BSz.iEinlER
 
         For ili = 1 To miAnzEinl

@@ -47,6 +47,8 @@ namespace Telbetra.Examples.ConstructionDesign
             Callbacks.ErsetzeAltF4 = () => Reported("ErsetzeAltF4");
             Callbacks.ESP_BemassungAktiv = () => false;
             Callbacks.ProgressSetzen = wert => Reported("ProgressSetzen");
+            Callbacks.AUFT_Berechtigungen = grunddaten => Reported("AUFT_Berechtigungen");
+            Callbacks.HSRO_Status_Systemdaten = profile => Reported("HSRO_Status_Systemdaten");
             Callbacks.AddErrorHandlerCookie = (sammeln, still) => IntPtr.Zero;
             Callbacks.RemoveErrorHandlerCookie = cookie => { };
         }

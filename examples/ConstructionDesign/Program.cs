@@ -48,6 +48,7 @@ namespace Telbetra.Examples.ConstructionDesign
 
             HostForm host = new HostForm();
             Session.Start(host);
+            Position.Oeffnen();
             host.Text += " - Auftrag " + Public50.CSaftmerk.auftrnr + " Pos. " + Public50.CSaftmerk.posnr + " - " + Session.Rechte + ", " + Session.Lizenz;
             // The side panels exist before the main panel: its tab pages take their controls.
             DockablePanelProxy.CreateInstance(new SidePanels(host.DockPane));

@@ -1,0 +1,162 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using Telbetra.Construction;
+using Telbetra.Construction.Types;
+
+namespace Telbetra.Examples.ConstructionDesign
+{
+    /// <summary>
+    /// The position the front end opens: it writes the order file of a made-up order (one rectangular single-sash
+    /// plastic window, 1000 x 1200) as the capture wrote it, then lets part 001 read it as the front end did: base data
+    /// (GD), the master data of its systems, then the position (KV, KD) read and computed.
+    /// </summary>
+    public static class Position
+    {
+        /// <summary>
+        /// Writes the order file and reads and computes its position; returns the kernel's error count afterwards.
+        /// </summary>
+        public static int Oeffnen()
+        {
+            Publicg.gtDaten67.sBelegEndung = "AUF";
+            Publicg.gtDaten67.bUnicodeBeleg = true;
+            Publicg.gtDaten67.sSprache2 = "D";
+            Public50.CSaftmerk.material = new Material(MaterialType.Plastics);
+            Publicg.gbKkiKkoServiceWithoutFiles = true;
+            Schreiben();
+
+            string[] nutFalz = { string.Empty, string.Empty, string.Empty };
+            string zubehoer = string.Empty;
+            bool holz = false;
+            // The first position of the session: its master data are loaded anew.
+            Publicg.gtVerglGrdDat.sDatumZeit[0] = string.Empty;
+            erf10ag.AUFT_GrundatenVergleichen(false, false, false);
+            // The kernel's tables, with those of the plastic master data.
+            string tabellen = "123456789";
+            Erfz09.Variableninit(ref tabellen);
+            erf10ag.AUFT_LesenGrunddaten(ref zubehoer, ref nutFalz, ref holz);
+            erf10ag.AUFT_LesenStandardStammdaten(ref nutFalz);
+            erf10ag.AUFT_LesenUndBerechnenPosition(3);
+            return Public50.xiFehlanz;
+        }
+
+        /// <summary>
+        /// The order file with the base data (GD), the variant pointers (KV) and the position's one KD record.
+        /// </summary>
+        private static void Schreiben()
+        {
+            string datei = Erf005.PGM_Auftragsdateiname();
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(datei)));
+            File.Delete(datei);
+            short schluessel = (short)Erf005.PGM_BelegSchluessel("KD", true, 1).Length;
+            BtrieveCreate layout = new BtrieveCreate();
+            layout.recordlength = schluessel;
+            layout.pagesize = 4096;
+            layout.numberofindex = 1;
+            layout.keys1.keyposition = 1;
+            layout.keys1.keylength = schluessel;
+            byte[] create = layout.Serialize();
+            byte[] block = new byte[128];
+            int laenge = create.Length;
+            Dec60g.BtrCreate(block, create, ref laenge, datei);
+            Public50.CSoffen[5] = false;
+            Erf005.PGM_OeffneAuftragsdatei(false);
+
+            UMPosGrunddaten gd = new UMPosGrunddaten();
+            Text(gd.sKunstProfGruppe.y, "K1");
+            Text(gd.sKunstSerie.y, "S70");
+            Text(gd.sKunstRahmensystem.y, "R70");
+            Text(gd.sKunstFluegelsystem.y, "F70");
+            Text(gd.sKunstVgTab.y, "VG24");
+            Text(gd.sBeschlagsGruppe.y, "DK");
+            Satz("GD", false, 0, gd.Serialize());
+
+            short[] kv = new short[66];
+            kv[0] = 1;
+            byte[] kvDaten = new byte[132];
+            Buffer.BlockCopy(kv, 0, kvDaten, 0, kvDaten.Length);
+            Satz("KV", true, 0, kvDaten);
+
+            List<byte> kd = new List<byte>();
+            UMCSaftmerk aftmerk = new UMCSaftmerk();
+            // The order status (Auftrag.ini): with bit 32 the position is computed (fittings and construction).
+            aftmerk.gstatus = (byte)Public50.CSaftmerk.gstatus;
+            aftmerk.bldr.y = BitConverter.GetBytes((short)1);
+            aftmerk.rechteck = (byte)'K';
+            Block(kd, 1, aftmerk.Serialize());
+            // The frame's grid: horizontal coordinates 1 (x = 0) and 2 (x = 1000), vertical 1 (top) and 2 (bottom);
+            // the sides left up, top, right down, bottom back.
+            Block(kd, 3, Seite("l1", 1, 2, 1, 1), Seite("l3", 1, 1, 2, 1), Seite("l5", 2, 1, 2, 2), Seite("l7", 2, 2, 1, 2));
+            // Corner i starts side i and ends the side before it.
+            short[] x = { 0, 0, 1000, 1000 }, y = { 0, 1200, 1200, 0 };
+            List<byte[]> ecken = new List<byte[]>();
+            for (short i = 1; i <= 4; i++)
+            {
+                UMecksatz ecke = new UMecksatz();
+                ecke.ax.y = BitConverter.GetBytes(x[i - 1]);
+                ecke.ay.y = BitConverter.GetBytes(y[i - 1]);
+                ecke.anz.y = BitConverter.GetBytes((short)2);
+                ecke.zutr[0].kenn = (byte)'B';
+                ecke.zutr[0].nr.y = BitConverter.GetBytes(i);
+                ecke.zutr[0].vb = (byte)'A';
+                ecke.zutr[1].kenn = (byte)'B';
+                ecke.zutr[1].nr.y = BitConverter.GetBytes((short)(i == 1 ? 4 : i - 1));
+                ecke.zutr[1].vb = (byte)'E';
+                ecken.Add(ecke.Serialize());
+            }
+            Block(kd, 5, ecken.ToArray());
+            Block(kd, 6, Mass(1000), Mass(1200));
+            Satz("KD", true, 1, kd.ToArray());
+        }
+
+        private static byte[] Seite(string ken, short ax, short ay, short ex, short ey)
+        {
+            UMrasterseite seite = new UMrasterseite();
+            seite.ax.y = BitConverter.GetBytes(ax);
+            seite.ay.y = BitConverter.GetBytes(ay);
+            seite.ex.y = BitConverter.GetBytes(ex);
+            seite.ey.y = BitConverter.GetBytes(ey);
+            Text(seite.ken.y, ken);
+            return seite.Serialize();
+        }
+
+        private static byte[] Mass(float wert)
+        {
+            UMutlg mass = new UMutlg();
+            mass.wert.y = BitConverter.GetBytes(wert);
+            mass.koord1.y = BitConverter.GetBytes((short)1);
+            mass.koord2.y = BitConverter.GetBytes((short)2);
+            return mass.Serialize();
+        }
+
+        private static void Text(byte[] feld, string text)
+        {
+            erfz25.ALLG_StringInByte(text, 1, feld.Length / 2, feld);
+        }
+
+        /// <summary>A block of a KD record: its 8-byte head (id, count, length of one entry, 0), then the entries.</summary>
+        private static void Block(List<byte> satz, short id, params byte[][] eintraege)
+        {
+            short[] kopf = { id, (short)eintraege.Length, (short)eintraege[0].Length, 0 };
+            byte[] kopfBytes = new byte[8];
+            Buffer.BlockCopy(kopf, 0, kopfBytes, 0, 8);
+            satz.AddRange(kopfBytes);
+            foreach (byte[] eintrag in eintraege)
+            {
+                satz.AddRange(eintrag);
+            }
+        }
+
+        /// <summary>One record of the order file: its key, then the data.</summary>
+        private static void Satz(string typ, bool position, int nr, byte[] daten)
+        {
+            byte[] key = Erf005.PGM_BelegSchluessel(typ, position, nr);
+            byte[] satz = new byte[key.Length + daten.Length];
+            Buffer.BlockCopy(key, 0, satz, 0, key.Length);
+            Buffer.BlockCopy(daten, 0, satz, key.Length, daten.Length);
+            byte[] keyPuffer = new byte[key.Length];
+            int laenge = satz.Length;
+            Dec60g.BTRCALL(2, Public50.gtCSblk[5].y, satz, ref laenge, keyPuffer, (short)key.Length, 0);
+        }
+    }
+}
