@@ -70,6 +70,17 @@ namespace Telbetra.Framework.ApplicationServices
             }
 
             Application.ThreadException += (sender, e) => HandleException(e.Exception);
+
+            // Under Mono ExitThread ends only the innermost message loop (a dialog open when the shutdown began).
+            CancellationTokenSource shutdown = null;
+            MasterProcessLink.Instance.AddCancellationToken(ref shutdown);
+            Application.Idle += (sender, e) =>
+            {
+                if (shutdown.IsCancellationRequested)
+                {
+                    Application.ExitThread();
+                }
+            };
             if (Startup != null)
             {
                 Startup(this, EventArgs.Empty);
