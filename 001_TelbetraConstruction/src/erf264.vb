@@ -398,16 +398,6 @@ Public Module erf264
         ' The redraw switch is kept and turned off for the duration, and put back at the end.
         mif_MerkNeuZeichnen = gtSchalter.bBearbeitenBldEinleger : gtSchalter.bBearbeitenBldEinleger = False '*Vers 2.68
 
-        ' As MBRA_EckigRund for the frame: every field side starts with its plain values, which a
-        ' rounded insert below then bends (the glass and the drawing read only these).
-        For ili = 1 To BS1fz.fseite
-            BS1felds(ili).sTypiER = BS1felds(ili).typ
-            BS1felds(ili).iPtrI = BS1felds(ili).ptr
-            BS1felds(ili).eBreiteER = BS1felds(ili).breite
-            BS1felds(ili).eEinlbrER = BS1felds(ili).einlbr
-            BS1felds(ili).tAussenER = BS1felds(ili).aussen.Clone
-        Next
-
         miAnzEinl = BSz.iEinlER
 
         For ili = 1 To miAnzEinl
@@ -1212,6 +1202,16 @@ Public Module erf264
         Dim ilI, ila As System.Int16
         Dim mfz_i, mfz_j As System.Int16
 
+        ' As MBRA_EckigRund for the frame: every field side starts with its plain values; the
+        ' inserts (MBFE_fuellen) and the glass read these, MBFE_EckigRund bends them for a round top.
+        For il = 1 To BS1fz.fseite
+            BS1felds(il).sTypER = BS1felds(il).typ
+            BS1felds(il).sTypiER = BS1felds(il).typ
+            BS1felds(il).iPtrI = BS1felds(il).ptr
+            BS1felds(il).eBreiteER = BS1felds(il).breite
+            BS1felds(il).eEinlbrER = BS1felds(il).einlbr
+            BS1felds(il).tAussenER = BS1felds(il).aussen.Clone
+        Next
         If InStr(psEinstieg, "I") > 0 Then
             ilI = piAnzind
             For il = 1 To ilI

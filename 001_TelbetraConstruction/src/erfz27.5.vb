@@ -153,8 +153,11 @@ Partial Public Module erfz27
                     eAusOben = BS1felds(datenEckEinl(1).iProfil).aussen.ay _
                             - BS1felds(datenEckEinl(1).iProfil).breite _
                             - BS1felds(datenEckEinl(1).iProfil).einlbr
+                    ' The coupling inset comes, as in UMRI_Einleger_AnzeigeBerechnung, from the wood
+                    ' rebate table or from the main profile's rebate mark.
                     eAusUnten = eAusOben + BS1einl(datenEckEinl(1).iIdx).breite _
-                            - STDH_HoleEinstandKopplungEinleger(datenEckEinl(1).iIdx, BS1einl)
+                            - If(CSaftmerk.material.IsWoodOrWoodAluminum, STDH_HoleEinstandKopplungEinleger(datenEckEinl(1).iIdx, BS1einl),
+                                 SSKhpfakz(SSKhp(SSKhpv(BS1einl(datenEckEinl(1).iIdx).stdptr).iPtrHP).iPtrFalzKz(2)).eKpEkoppl)
                 Else
                     ' In mode 1 the loop below takes the minimum and maximum over all infills
                     ' instead.

@@ -159,7 +159,6 @@ namespace Telbetra.Construction.Design.Forms
             // 
             this.m_Ok.BackColor = System.Drawing.SystemColors.Control;
             this.m_Ok.Cursor = System.Windows.Forms.Cursors.Default;
-            this.m_Ok.DialogResult = System.Windows.Forms.DialogResult.OK;
             this.m_Ok.ForeColor = System.Drawing.SystemColors.ControlText;
             this.m_Ok.Location = new System.Drawing.Point(4, 314);
             this.m_Ok.Name = "m_Ok";

@@ -1,7 +1,10 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Text;
+using Telbetra.Construction.Types;
 
 namespace Telbetra.Examples.ConstructionDesign
 {
@@ -66,7 +69,28 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Entwurf Startform", () => new frmEntwOption().ShowDialog().ToString());
             Add(menu, "Einzeltyp", () => new frmEinzelTyp().ShowDialog().ToString());
-            Add(menu, "Eckig/rund einfügen", () => new frmEckigRund().EingabeEckigRundOk("E").ToString());
+            Add(menu, "Eckig/rund einfügen", () =>
+            {
+                // The capture marks the fields whose insert gets the round top: field 1 of the position.
+                Public50.BSeinlER[0].sFeld = StringTools.GetString((short)1);
+                bool ok = new frmEckigRund().EingabeEckigRundOk("E");
+                return ok + ", Stich " + Public50.BSeinlER[Public50.BSz.iEinlER].sStich + " (Einleger " + Public50.BSz.iEinlER + ")";
+            });
+            Add(menu, "Türkonfigurator", () =>
+            {
+                // The capture hands the dialog the position's field 1 for a filling of the first configured supplier.
+                string produzent = Public50.gtTuerKonfiguratorInfo[1].sLieferant;
+                short objekt = 0, feld = 1, anzahl = 1, bedingung = 4;
+                FuellungsGeneratorBearbeitung[] bearb = new FuellungsGeneratorBearbeitung[2];
+                Utility.Initialize(bearb);
+                bearb[1].iFeldNr = feld;
+                bearb[1].bChecked = true;
+                bearb[1].bRechteck = erfz27.ALLG_Feld_Rechteck(ref feld, ref bedingung);
+                FuellungsGeneratorObjekt fuellung = new FuellungsGeneratorObjekt { sProduzent = produzent };
+                bool ok = new frmTuerKonfigurator().FLLG_Konfigurator(ref produzent, ref objekt, ref feld, ref anzahl, ref bearb, ref fuellung);
+                string modell = ok ? Public50.BSfuellitem.Skip(1).First(x => x.iId == 2).sItem : string.Empty;
+                return ok + ", " + produzent + " Feld " + feld + " " + bearb[1].iBrHoe[0, 0] + " x " + bearb[1].iBrHoe[0, 1] + " " + modell;
+            });
             Add(menu, "Beenden?", () =>
             {
                 // The capture logic marks the position changed after an edit; without a change nothing is asked.

@@ -106,6 +106,13 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             Block(kd, 5, ecken.ToArray());
             Block(kd, 6, Mass(1000), Mass(1200));
+            // The field's sash: sash system F70 with the fitting group of the base data.
+            UMfeldupdate feld = new UMfeldupdate();
+            feld.ebene = (byte)'A';
+            feld.rang = (byte)'1';
+            Text(feld.flgsystem[0].y, "F70");
+            Text(feld.beschlag.y, "DK");
+            Block(kd, 22, feld.Serialize());
             Satz("KD", true, 1, kd.ToArray());
         }
 

@@ -3,6 +3,7 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 using Telbetra.Construction;
+using Telbetra.Construction.Types;
 using Telbetra.Framework;
 using Telbetra.Framework.ApplicationServices;
 using Telbetra.Framework.Interop.Win32;
@@ -46,6 +47,30 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.CSaftmerk.posnr = Lesen(auftrag, "Auftrag", "Position");
             Public50.CSaftmerk.bearbeiter = Lesen(auftrag, "Auftrag", "Bearbeiter");
             Public50.CSaftmerk.gstatus = (char)Kernel32.GetPrivateProfileInt("Auftrag", "Status", 0, auftrag);
+
+            // The door-leaf configurators of the front end's settings, one entry per supplier (FLLG_IdxKonfigurator).
+            string konfiguratoren = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tuerkonfiguratoren.ini");
+            string[] lieferanten = { "NORVIVEX", "TORVAVIK", "DORMENIA", "DPI" };
+            Public50.gtTuerKonfiguratorInfo = new TuerkonfiguratorDaten[lieferanten.Length + 1];
+            Utility.Initialize(Public50.gtTuerKonfiguratorInfo);
+            Public50.giAnzTuerKonfigurator = 0;
+            foreach (string lieferant in lieferanten)
+            {
+                string token = Lesen(konfiguratoren, lieferant, "Token");
+                if (token.Length > 0)
+                {
+                    TuerkonfiguratorDaten info = Public50.gtTuerKonfiguratorInfo[++Public50.giAnzTuerKonfigurator];
+                    info.sLieferant = lieferant;
+                    info.sBez = Lesen(konfiguratoren, lieferant, "Bezeichnung");
+                    info.sToken = token;
+                    info.sSortKz = Lesen(konfiguratoren, lieferant, "SortKz");
+                    info.sAusgabePfad = Lesen(konfiguratoren, lieferant, "Ausgabepfad");
+                    info.bAktiv = true;
+                    info.bPreisBasisBrutto = Kernel32.GetPrivateProfileInt(lieferant, "PreisBasisBrutto", 0, konfiguratoren) == 1;
+                    info.bPreiseBearbeiten = Kernel32.GetPrivateProfileInt(lieferant, "PreiseBearbeiten", 0, konfiguratoren) == 1;
+                    info.bBestellInfoSpeichern = Kernel32.GetPrivateProfileInt(lieferant, "BestellInfoSpeichern", 0, konfiguratoren) == 1;
+                }
+            }
         }
 
         /// <summary>What the rights gateway granted, and what the licence said.</summary>
