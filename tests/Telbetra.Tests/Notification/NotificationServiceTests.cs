@@ -125,7 +125,7 @@ namespace Telbetra.Tests.Notification
         }
 
         [Fact]
-        public void TerminateIsRefusedWhileADownloadRunsAndAcceptedAfter()
+        public void TerminateIsRefusedWhileADownloadRunsAndEndsTheServiceAfter()
         {
             // Nothing listens at the content server's address: each file is tried three times, two seconds apart.
             using (var service = new NotificationService("ftp://127.0.0.1:2139/"))
@@ -146,6 +146,10 @@ namespace Telbetra.Tests.Notification
                     return terminate.IsCompleted;
                 });
                 Assert.False(terminate.Result);
+
+                // Accepted once the download is over, also while a dialog is open.
+                service.Call("show_contents");
+                NotificationService.Window(ContentDialog);
                 Assert.True(service.Client.RequestTerminate(false));
                 Assert.True(service.Ended());
             }
