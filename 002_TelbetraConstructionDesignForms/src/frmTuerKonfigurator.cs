@@ -725,8 +725,9 @@ namespace Telbetra.Construction.Design.Forms
             }
             finally
             {
-                // Konfigurator schließen, damit Daten abgeholt werden können
-                Close();
+                // Konfigurator schließen, damit Daten abgeholt werden können; once the browser's modal
+                // loop has ended (under Mono a Close from inside it leaves this dialog open).
+                BeginInvoke(new MethodInvoker(Close));
             }
 
 
