@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.Command;
+using Telbetra.Construction.Text;
 using Telbetra.Examples.ConstructionDesign;
 using Xunit;
 
@@ -103,6 +104,21 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.Equal(2, anzahl);
             Assert.Equal(new short[] { 0, 12, 11 }, snr);
             Assert.Equal(new short[] { 0, 2, 1 }, lfdNr);
+        }
+
+        [Fact]
+        public void RoundInsertRiseIsRefusedWithError470WhenTooHighAndTakenOtherwise()
+        {
+            // The opened position's sash has one insert on top; the capture marks its field for the round insert.
+            Public50.BSeinlER[0].sFeld = StringTools.GetString((short)1);
+            bool ok = false;
+            List<string> messages = Answer(() => ok = new frmEckigRund().EingabeEckigRundOk("E"),
+                form => Ok(form, "ediEckigRundStich", "50"),
+                form => Ok(form, "ediEckigRundStich", "10"));
+            // Part 001 finds no room for a rise of 50 above the insert (error 470); the dialog stays open for 10.
+            Assert.Single(messages);
+            Assert.True(ok);
+            Assert.Contains(Public50.BSeinlER.Skip(1), insert => insert.sStich == "10");
         }
 
         private static void Ok(Form form, string field, string text)
