@@ -1,4 +1,7 @@
+using System;
+using System.Configuration;
 using System.Windows.Forms;
+using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.DockablePanel;
 using Telbetra.Construction.Design.Forms.Proxy;
@@ -24,6 +27,15 @@ namespace Telbetra.Tests.ConstructionStart
             if (DockablePanelProxy.HasInstance)
             {
                 DockablePanelProxy.DestroyInstance();
+            }
+            // Part 001's settings: in the test runner's domain there is no entry assembly, and Mono's settings provider
+            // then reads System.dll's config instead of this test's (which ConfigurationManager reads); so the partner
+            // addresses of this test's config are handed to the settings before a Web* module makes its client.
+            var settings = (ApplicationSettingsBase)typeof(WebDormenia).Assembly.GetType("Telbetra.Construction.My.MySettings").GetProperty("Default").GetValue(null);
+            var section = (ClientSettingsSection)ConfigurationManager.GetSection("applicationSettings/Telbetra.Construction.My.MySettings");
+            foreach (SettingElement setting in section.Settings)
+            {
+                settings[setting.Name] = new Uri(setting.Value.ValueXml.InnerText);
             }
             Host = Program.Start();
             Application.DoEvents();

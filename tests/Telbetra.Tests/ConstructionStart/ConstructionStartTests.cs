@@ -1,12 +1,14 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Net;
 using System.Reflection;
 using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.Command;
 using Telbetra.Construction.Text;
+using Telbetra.Construction.Types;
 using Telbetra.Examples.ConstructionDesign;
 using Xunit;
 
@@ -119,6 +121,34 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.Single(messages);
             Assert.True(ok);
             Assert.Contains(Public50.BSeinlER.Skip(1), insert => insert.sStich == "10");
+        }
+
+        [Fact]
+        public void DoorLeafConfiguratorFetchesTheConfigurationMadeAtThePartner()
+        {
+            ToolStripItem entry = m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
+                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == "Türkonfigurator");
+            List<string> messages = Answer(entry.PerformClick,
+                dialog => ((Button)dialog.Controls.Find("cmdKonfStart", true)[0]).PerformClick(),
+                dialog =>
+                {
+                    // The user configures a door on the partner's page (blank under Mono) for the page's transaction
+                    // key and position, and closes the page.
+                    var fields = BindingFlags.Instance | BindingFlags.NonPublic;
+                    var fuellung = (FuellungsGeneratorObjekt)typeof(frmTuerKonfigurator).GetField("mtObj", fields).GetValue(dialog);
+                    string pos = ((FuellungsGeneratorBearbeitung[])typeof(frmTuerKonfigurator).GetField("mtBearb", fields).GetValue(dialog))[1].sPos;
+                    using (var client = new WebClient())
+                    {
+                        client.UploadData("http://127.0.0.1:8764/files/" + pos + ".jpg", "PUT", new byte[] { 0xFF, 0xD8, 0xFF, 0xD9 });
+                        client.UploadString("http://127.0.0.1:8764/dormenia/store?token=&session=&transkey=" + fuellung.sTransKey + "&pos=" + pos,
+                            "{\"PosID\":\"" + pos + "\",\"modellnr\":\"DM 5\",\"breite\":\"704\",\"hoehe\":\"884\",\"Picture_outside\":\"127.0.0.1:8764/files/" + pos + ".jpg\"}");
+                    }
+                    Application.OpenForms.OfType<frmWebBrowser>().Single().Close();
+                });
+            Assert.Empty(messages);
+            // The dialog returns the fetched configuration on field 1 of the computed position; part 001 filled its items.
+            Assert.Equal("Türkonfigurator: True, DORMENIA Feld 1 704 x 884 DM 5", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
+            Assert.Contains(Public50.BSfuellitem, item => item.iId == 16 && item.sItem == "704\u0001884");
         }
 
         private static void Ok(Form form, string field, string text)
