@@ -95,7 +95,10 @@ namespace Telbetra.Tests.ConstructionStart
         {
             bool rechteck = true;
             short element = 0, feld = 1, anzahl = 4;
-            short[] snr = { 0, 11, 12, 13, 14 }, lfdNr = { 0, 1, 2, 3, 4 }, folge = new short[5];
+            // The four sides of field 1 (BS1felds 1-4), numbered in their order, as the front end passes them.
+            short[] snr = { 0, 1, 2, 3, 4 }, lfdNr = { 0, 1, 2, 3, 4 }, folge = new short[5];
+            // The front end's picture of the plastic window is drawn in one run; the dialog numbers that run's sides.
+            Publicg.gtDarstPar.iLauf = 1;
             bool ok = false;
             List<string> messages = Answer(() => ok = new frmFlgSeitenfolge().FLG_Seitenfolge(ref rechteck, ref element, ref feld, ref anzahl, ref snr, ref lfdNr, ref folge),
                 form => Ok(form, "ediFlgSeitenfolge", "1/7"),
@@ -104,7 +107,7 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.Single(messages);
             Assert.True(ok);
             Assert.Equal(2, anzahl);
-            Assert.Equal(new short[] { 0, 12, 11 }, snr);
+            Assert.Equal(new short[] { 0, 2, 1 }, snr);
             Assert.Equal(new short[] { 0, 2, 1 }, lfdNr);
         }
 
