@@ -38,6 +38,14 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
 
+            // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
+            // which the dialogs' pictures read to pick their side tables.
+            GuiCallbacks.BILD_darstellen = (ref string was) =>
+            {
+                Reported("BILD_darstellen");
+                Publicg.gtDarstPar.iLauf = 1;
+            };
+
             // The program part of the shown tab is active: 100 per tab index (overview 0, outline 100 … construction reference 1000).
             Callbacks.Modul_Initialisiert = programmTeil =>
                 MainWindowProxy.HasInstance && programmTeil == MainWindowProxy.Instance.TabControl.SelectedIndex * 100;
