@@ -22,6 +22,8 @@ Public Module erfz99
 
         ' FileClose without arguments closes every file opened with FileManager.FileOpen.
         FileManager.FileClose()
+        ' The error file is among them: FehlerProt opens it again.
+        CSoffen(10) = False
         csFehlerzeile = slModulId ' zurücksetzen
 
         Return
