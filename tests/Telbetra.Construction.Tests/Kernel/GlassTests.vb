@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
 Imports Telbetra.Framework
@@ -28,13 +27,8 @@ Namespace Kernel
         <Fact>
         Public Sub GlasmassAusFeldUndEinstand()
             xiProgramm = 2
-            gtDaten67.sBelegEndung = "AUF"
-            gtDaten67.bUnicodeBeleg = True
             gtDaten67.sSprache2 = "D"
             CSaftmerk.material = New Material(MaterialType.Plastics)
-            CSaftmerk.auftrnr = "G" & Guid.NewGuid().ToString("N").Substring(0, 8)
-            CSaftmerk.fertauftrnr = CSaftmerk.auftrnr
-            CSaftmerk.posnr = "1"
             CSaftmerk.gstatus = Chr(32)
             gbKkiKkoServiceWithoutFiles = True
             Schreiben()
@@ -75,20 +69,8 @@ Namespace Kernel
         End Sub
 
         Private Shared Sub Schreiben()
-            Dim sDatei As String = Erf005.PGM_Auftragsdateiname()
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(sDatei)))
-            Dim iSchluessel As Short = CShort(Erf005.PGM_BelegSchluessel("KD", True, 1).Length)
-            Dim tCreate As New BtrieveCreate()
-            tCreate.recordlength = iSchluessel
-            tCreate.pagesize = 4096
-            tCreate.numberofindex = 1
-            tCreate.keys1.keyposition = 1
-            tCreate.keys1.keylength = iSchluessel
-            Dim yLayout() As Byte = tCreate.Serialize()
-            Dim yBlock(127) As Byte
-            Assert.Equal(0S, Dec60g.BtrCreate(yBlock, yLayout, yLayout.Length, sDatei))
-            CSoffen(5) = False
-            Erf005.PGM_OeffneAuftragsdatei(False)
+            OrderFileTests.NeueAuftragsdatei(True)
+            CSaftmerk.fertauftrnr = CSaftmerk.auftrnr
 
             Dim tGd As New UMPosGrunddaten()
             Text(tGd.sKunstProfGruppe.y, "K1")
