@@ -23,7 +23,6 @@ namespace Telbetra.Tests.FrameworkHost
             {
                 s_UiThread = Thread.CurrentThread.ManagedThreadId;
                 host.Start();
-                Console.WriteLine("ready");
             };
             application.Exit += delegate { host.Dispose(); };
             application.Run();

@@ -17,16 +17,22 @@ namespace Telbetra.Tests.Framework
         {
             string name = "TbTest" + Process.GetCurrentProcess().Id;
             string host = Path.Combine(Path.GetDirectoryName(new Uri(typeof(IpcTests).Assembly.CodeBase).LocalPath), "Telbetra.Tests.FrameworkHost.exe");
-            var startInfo = new ProcessStartInfo("mono", "\"" + host + "\" " + name) { UseShellExecute = false, RedirectStandardOutput = true };
+            var startInfo = new ProcessStartInfo("mono", "\"" + host + "\" " + name) { UseShellExecute = false };
             using (Process process = Process.Start(startInfo))
             {
                 try
                 {
-                    Assert.Equal("ready", process.StandardOutput.ReadLine());
-
+                    // The host is asked until it listens, instead of reading its "ready" line: under Mono that read
+                    // now and then ended at once (null) while the other tests of this process ran.
                     var data = new ExchangeItemDictionary("service_data");
                     data.Add(new ExchangeItemValue("text", "Hallo"));
-                    ServiceResult result = ServiceClientRegistry.Instance[name].RequestService(new ServiceRequest("echo", data));
+                    ServiceResult result;
+                    DateTime end = DateTime.Now.AddSeconds(20);
+                    while (!(result = ServiceClientRegistry.Instance[name].RequestService(new ServiceRequest("echo", data))).ServiceReturn
+                        && !process.HasExited && DateTime.Now < end)
+                    {
+                        System.Threading.Thread.Sleep(100);
+                    }
 
                     Assert.True(result.ServiceReturn, Convert.ToString(result.Error));
                     ExchangeItemValue text, thread;
