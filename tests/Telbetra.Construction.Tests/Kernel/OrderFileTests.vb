@@ -27,7 +27,7 @@ Namespace Kernel
         ''' Legt die Auftragsdatei eines neuen Auftrags an (Unicode- oder X-Beleg; der Schlüssel steht am
         ''' Satzanfang) und öffnet sie wie das Programm.
         ''' </summary>
-        Friend Shared Function NeueAuftragsdatei(ByVal pbUnicode As Boolean) As String
+        Private Shared Function NeueAuftragsdatei(ByVal pbUnicode As Boolean) As String
             gtDaten67.sBelegEndung = "AUF"
             gtDaten67.bUnicodeBeleg = pbUnicode
             CSaftmerk.auftrnr = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
