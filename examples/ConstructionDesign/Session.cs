@@ -12,7 +12,7 @@ namespace Telbetra.Examples.ConstructionDesign
 {
     /// <summary>
     /// Starts the construction session through part 001, as the front end did before it showed the panel:
-    /// the application (its data settings give the data paths), design mode, the owner window of the server calls, System.ini switches, the kernel's tables, the tenant and the project folder.
+    /// the application (its data settings give the data paths), design mode, the owner window of the server calls, System.ini switches, the tenant and the project folder.
     /// Then the user rights and the licence (the licence service refuses: every licensed feature stays off), and the
     /// order and position the front end had opened (Auftrag.ini beside the program).
     /// </summary>
@@ -27,9 +27,6 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.xiProgramm = 1;
             SingletonBase<SystemSettings>.Instance.ParentWindowHandle = owner;
             erfz99.ALLG_SystemIni_Auslesen();
-            // The kernel's tables, empty, as before the first position.
-            string tabellen = "123456789";
-            Erfz09.Variableninit(ref tabellen);
             erf000.LeseMandant();
             erf000.LeseProjektverzeichnis();
             try
