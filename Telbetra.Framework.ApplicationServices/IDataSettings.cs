@@ -88,7 +88,7 @@ namespace Telbetra.Framework.ApplicationServices
 
     /// <summary>
     /// The data settings of a single-mandator installation: every connection has the data folder
-    /// &lt;Data&gt;\&lt;mandator&gt; and the master data folder &lt;Data&gt;; the start mandator is the default one.
+    /// &lt;Data&gt;\&lt;mandator&gt;\ and the master data folder &lt;Data&gt;; the start mandator is the default one.
     /// </summary>
     public class DataSettings : IDataSettings
     {
@@ -96,7 +96,9 @@ namespace Telbetra.Framework.ApplicationServices
         public DataConnection GetConnection(string key, string mandator)
         {
             string data = Paths.GetDirectory(ApplicationDirectory.Data);
-            return new DataConnection(new DataLocation(Path.Combine(data, mandator)), new DataLocation(data));
+            // Like the program's folders (Paths), the mandator's data folder is made when it is missing.
+            string mandatorData = Directory.CreateDirectory(Path.Combine(data, mandator)).FullName + Path.DirectorySeparatorChar;
+            return new DataConnection(new DataLocation(mandatorData), new DataLocation(data));
         }
 
         /// <inheritdoc/>

@@ -38,6 +38,9 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
 
+            // The front end's check of a glazing-bar shape's name: a name that is not empty is accepted.
+            GuiCallbacks.ESP_FormNameOk = (ref string name) => name.Trim().Length > 0;
+
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.
             GuiCallbacks.BILD_darstellen = (ref string was) =>

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using Telbetra.Construction;
@@ -19,7 +20,14 @@ namespace Telbetra.Examples.ConstructionDesign
             ToolStripDropDownButton menu = new ToolStripDropDownButton("Dialoge");
             Add(menu, "Zweipunktmaß setzen", () => { short wahl = 0; bool ok = new frmBem2Punkt().BEM_Setzen2Punkt(ref wahl); return ok + ", Auswahl " + wahl; });
             Add(menu, "Zweipunktmaße löschen", () => { short wahl = 0; bool ok = new frmBem2PunktNeu().BEM_Loeschen2Punkt(ref wahl); return ok + ", Auswahl " + wahl; });
-            Add(menu, "Gleichteilung aufheben", () => { string was = string.Empty; bool ok = new frmBemGleich().BEM_AuswahlLageAufhebung(ref was); return ok + ", Seiten " + was; });
+            Add(menu, "Gleichteilung aufheben", () =>
+            {
+                // The capture hands the sides of the dimension chain the user picked: the position's first, its width
+                // (part 001 takes entry 1 as horizontal unless it is marked left or right): below and above.
+                string was = Public50.vbldrutab[1].kennung == 'L' || Public50.vbldrutab[1].kennung == 'R' ? "LR" : "UO";
+                bool ok = new frmBemGleich().BEM_AuswahlLageAufhebung(ref was);
+                return ok + ", Seiten " + was;
+            });
             Add(menu, "Flügeloptionen Feld", () => { bool muss = false, nicht = false; bool ok = new frmFlgOptionFeld().FLG_AuswahlOptionFeld(ref muss, ref nicht); return ok + ", System muss " + muss + ", nicht zulässig " + nicht; });
             Add(menu, "Flügeloptionen", () => new frmFlgOptionFib().FLG_AuswahlOptionFib(false, false).ToString());
             Add(menu, "Flügeloptionen Seite", () => new frmFlgOptionSeite().FLG_AuswahlOptionSeite("F").ToString());
@@ -37,7 +45,11 @@ namespace Telbetra.Examples.ConstructionDesign
             {
                 short variante = 1;
                 string aussen = string.Empty, innen = string.Empty;
-                string[] varianten = { string.Empty, string.Empty, string.Empty };
+                // The names of the filling variants 0 to 2 (both sides, inside, outside), as part 001's texts give them.
+                texte[] namen = new texte[2];
+                Utility.Initialize(namen);
+                erfmod0.FuellenText(namen, "ERFASSNG.T0027", false, true);
+                string[] varianten = { namen[1].text[1].Value.TrimEnd(), namen[1].text[2].Value.TrimEnd(), namen[1].text[3].Value.TrimEnd() };
                 bool ok = new frmGlsBearbeiten().GLS_FuellungBearbeiten(ref variante, ref aussen, ref innen, ref varianten);
                 return ok + ", Variante " + variante + ", außen " + aussen + ", innen " + innen;
             });
@@ -86,6 +98,19 @@ namespace Telbetra.Examples.ConstructionDesign
                 bearb[1].iFeldNr = feld;
                 bearb[1].bChecked = true;
                 bearb[1].bRechteck = erfz27.ALLG_Feld_Rechteck(ref feld, ref bedingung);
+                // The sash's outside and the glass: the extent of the field's sides (their ring in part 001's BS1felds).
+                List<Tfeldseite> seiten = new List<Tfeldseite>();
+                short start = Public50.BSfeldueb[feld].fptr[1], seite = start;
+                do
+                {
+                    seiten.Add(Public50.BS1felds[seite]);
+                    seite = Public50.BS1felds[seite].wptr;
+                }
+                while (seite != start);
+                bearb[1].eBreite = seiten.Max(s => s.aussen.ex) - seiten.Min(s => s.aussen.ex);
+                bearb[1].eHoehe = seiten.Max(s => s.aussen.ey) - seiten.Min(s => s.aussen.ey);
+                bearb[1].eGlasBreite = seiten.Max(s => s.glasax) - seiten.Min(s => s.glasax);
+                bearb[1].eGlasHoehe = seiten.Max(s => s.glasay) - seiten.Min(s => s.glasay);
                 FuellungsGeneratorObjekt fuellung = new FuellungsGeneratorObjekt { sProduzent = produzent };
                 bool ok = new frmTuerKonfigurator().FLLG_Konfigurator(ref produzent, ref objekt, ref feld, ref anzahl, ref bearb, ref fuellung);
                 string modell = ok ? Public50.BSfuellitem.Skip(1).First(x => x.iId == 2).sItem : string.Empty;

@@ -161,7 +161,10 @@ namespace Telbetra.Examples.ConstructionDesign
                 {
                     if (item is ToolStripButton button && button.Tag is int id && id == e.UiElementData.ID)
                     {
-                        button.Enabled = e.UiElementData.Enabled;
+                        if (e.UiElementData.EnabledChanged())
+                        {
+                            button.Enabled = e.UiElementData.Enabled;
+                        }
                         button.Checked = e.UiElementData.Checked;
                     }
                 }

@@ -28,6 +28,8 @@ namespace Telbetra.Examples.ConstructionDesign
             SingletonBase<SystemSettings>.Instance.ParentWindowHandle = owner;
             erfz99.ALLG_SystemIni_Auslesen();
             erf000.LeseMandant();
+            // The order's number (Auftrag.ini) is the process whose project folder part 001 asks for.
+            Publicg.gtDaten67.sVorgangNr = Lesen(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini"), "Auftrag", "Nummer");
             erf000.LeseProjektverzeichnis();
             try
             {

@@ -154,7 +154,7 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.Contains(Public50.BSfuellitem, item => item.iId == 16 && item.sItem == "704\u0001884");
         }
 
-        private static void Ok(Form form, string field, string text)
+        internal static void Ok(Form form, string field, string text)
         {
             form.Controls.Find(field, true)[0].Text = text;
             ((Button)form.Controls.Find("m_Ok", true)[0]).PerformClick();
@@ -164,7 +164,7 @@ namespace Telbetra.Tests.ConstructionStart
         /// Runs <paramref name="open"/> while a timer answers what it shows: each message box is read and closed, each
         /// other window gets the next step. Returns the texts of the message boxes.
         /// </summary>
-        private static List<string> Answer(Action open, params Action<Form>[] steps)
+        internal static List<string> Answer(Action open, params Action<Form>[] steps)
         {
             var messages = new List<string>();
             var todo = new Queue<Action<Form>>(steps);
