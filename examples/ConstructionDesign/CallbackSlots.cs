@@ -5,6 +5,9 @@ using System.Reflection;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.Proxy;
+using Telbetra.Construction.Design.Shared;
+using Telbetra.Construction.Design.Shared.Enums;
+using Telbetra.Construction.Types;
 
 namespace Telbetra.Examples.ConstructionDesign
 {
@@ -38,6 +41,39 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
 
+            // The tab that is left (the panel sets the new index after this call) is computed by part 001 as at open
+            // (AUFT_LesenUndBerechnenPosition): VTMB_Ablauf with the letters of that tab's part of the construction,
+            // when the order status lets the position be computed; 99 means nothing was changed there.
+            GuiCallbacks.Modul_Auswerten = (ref short fehler) =>
+            {
+                int tab = GlobalShared.giIndexMain;
+                if (fehler != 99 && tab >= 0 && tab < s_Einstiege.Length && (erfz25.Asc_C(Public50.CSaftmerk.gstatus) & 32) == 32)
+                {
+                    string[] einstieg = { string.Empty, s_Einstiege[tab], Public50.CSaftmerk.material.IsWoodAluminum ? s_Einstiege[tab].Replace("U", string.Empty) : string.Empty };
+                    bool statusBeschlag = Publicg.gtBenutzer.bStatusBeschlagBeiEnde;
+                    Publicg.gtBenutzer.bStatusBeschlagBeiEnde = false;
+                    short durchlauf = 1;
+                    erf250.VTMB_Ablauf(ref durchlauf, ref einstieg, true);
+                    Publicg.gtBenutzer.bStatusBeschlagBeiEnde = statusBeschlag;
+                    if (Public50.xiFehlanz > 0)
+                    {
+                        erfz04.ALLG_FEHL_auswerten(ref fehler);
+                    }
+                    // The panel's status text shows the computed glass of the position's field (the extent of its corners).
+                    Tfeldseite[] seiten = Public50.BS1felds.Skip(1).Take(Public50.BS1fz.fseite).ToArray();
+                    MainWindowProxy.Instance.StatusBar.Labels[(int)Enu_Statuszeile.TEXT].Text = "Berechnet (" + s_Einstiege[tab] + "): Glas "
+                        + (seiten.Max(s => s.glasax) - seiten.Min(s => s.glasax)) + " x " + (seiten.Max(s => s.glasay) - seiten.Min(s => s.glasay));
+                }
+                Reported("Modul_Auswerten");
+            };
+
+            // The capture marks the position changed after an accepted edit; closing then runs the close-time checks.
+            GuiCallbacks.SetzePgmAenderung = () =>
+            {
+                Reported("SetzePgmAenderung");
+                Publicg.gtSchalter.bProgrammAenderung = true;
+            };
+
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.
             GuiCallbacks.BILD_darstellen = (ref string was) =>
@@ -59,7 +95,22 @@ namespace Telbetra.Examples.ConstructionDesign
             Callbacks.HSRO_Status_Systemdaten = profile => Reported("HSRO_Status_Systemdaten");
             Callbacks.AddErrorHandlerCookie = (sammeln, still) => IntPtr.Zero;
             Callbacks.RemoveErrorHandlerCookie = cookie => { };
+            Callbacks.GFP_LinieBogenKreis = (aktion, linienArt, typ, bogPtr, koord, abzug, loeschen, aspect, aspectWert, zweiteLaengsseite) => Reported("GFP_LinieBogenKreis");
+            Callbacks.ESP_PflickenBeiLoeschen = (short idxBen, short sprFeldNr, ref SprossenEingabe eingabe) => Reported("ESP_PflickenBeiLoeschen");
+            Callbacks.UEB_Spiegeln_AbgleichGlasFuPtr = (short glasNr, short fuPtr, ref short lieferArt, ref short lieferArtGll, ref bool hatTuerFuellung) =>
+            {
+                Reported("UEB_Spiegeln_AbgleichGlasFuPtr");
+                return 0;
+            };
+            Callbacks.UEB_Spiegeln_SprFelderAbgleichen = idx => Reported("UEB_Spiegeln_SprFelderAbgleichen");
+            Callbacks.UEB_Spiegeln_SprBenutzerUmsetzen = (idx, fehler) => Reported("UEB_Spiegeln_SprBenutzerUmsetzen");
         }
+
+        /// <summary>
+        /// The calculation letters of VTMB_Ablauf for the tabs 0 to 8 (outline U, frame L A Z P B V T, sash F with its
+        /// inserts, glass, bars and fittings); a tab's letters hold the parts that follow from its input.
+        /// </summary>
+        private static readonly string[] s_Einstiege = { "ULAZPBVTF", "ULAZPBVTF", "ULAZPBVTF", "F", "F", "LAZPBVTF", "F", "F", "LAZPBVTF" };
 
         private static void Reported(string name)
         {

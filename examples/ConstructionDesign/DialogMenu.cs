@@ -74,6 +74,10 @@ namespace Telbetra.Examples.ConstructionDesign
                 // The capture marks the fields whose insert gets the round top: field 1 of the position.
                 Public50.BSeinlER[0].sFeld = StringTools.GetString((short)1);
                 bool ok = new frmEckigRund().EingabeEckigRundOk("E");
+                if (ok)
+                {
+                    GuiCallbacks.SetzePgmAenderung();
+                }
                 return ok + ", Stich " + Public50.BSeinlER[Public50.BSz.iEinlER].sStich + " (Einleger " + Public50.BSz.iEinlER + ")";
             });
             Add(menu, "Türkonfigurator", () =>
@@ -93,8 +97,7 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Beenden?", () =>
             {
-                // The capture logic marks the position changed after an edit; without a change nothing is asked.
-                Publicg.gtSchalter.bProgrammAenderung = true;
+                // Without a change (an accepted edit) nothing is asked.
                 return new frmEndeAbfrage().EndeAbfrage("Position speichern?").ToString();
             });
             Add(menu, "Analyse", () =>

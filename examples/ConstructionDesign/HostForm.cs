@@ -134,6 +134,21 @@ namespace Telbetra.Examples.ConstructionDesign
         public void Init()
         {
             m_DesignPanel = DesignPanel.CreateInstance();
+            // The position closes when the panel's closing (its checks, exit question) went through: part 001 shows the
+            // errors recorded on the way and ends the order (AUFT_close).
+            MainWindowProxy.Instance.Closing += (sender, e) =>
+            {
+                if (!e.Cancel)
+                {
+                    short fehler = 0;
+                    bool letztePosition = true;
+                    if (Telbetra.Construction.Public50.xiFehlanz > 0)
+                    {
+                        Telbetra.Construction.erfz04.ALLG_FEHL_auswerten(ref fehler);
+                    }
+                    Telbetra.Construction.erfz99.AUFT_close(ref letztePosition);
+                }
+            };
             m_DesignPanel.Dock = DockStyle.Fill;
             m_PanelArea.Controls.Add(m_DesignPanel);
             m_DesignPanel.SetMainPanelActionsInterface(this);

@@ -1,0 +1,131 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Telbetra.Construction;
+using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Design.Forms.Command;
+using Telbetra.Construction.Design.Forms.Proxy;
+using Telbetra.Examples.ConstructionDesign;
+using Xunit;
+
+namespace Telbetra.Tests.ConstructionStart
+{
+    /// <summary>
+    /// The construction program started as its front end starts it (examples/ConstructionDesign): an accepted edit is
+    /// computed by part 001 when the tab is left, the position closes through part 001, part 001's callbacks are all
+    /// registered.
+    /// </summary>
+    [Collection("ConstructionStart")]
+    public class RecalculationAndCloseTests
+    {
+        private readonly HostForm m_Host;
+
+        public RecalculationAndCloseTests(ConstructionStartFixture fixture)
+        {
+            m_Host = fixture.Host;
+        }
+
+        [Fact]
+        public void LeavingTheSashTabComputesTheAcceptedRoundInsert()
+        {
+            m_Host.SelectTab(0);
+            m_Host.SelectTab(4);
+            string vorher = Status();
+
+            // The round insert on field 1 with a rise of 5, then the user goes back to the overview.
+            Answer(Entry("Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "5"));
+            Assert.True(Publicg.gtSchalter.bProgrammAenderung);
+            m_Host.SelectTab(0);
+
+            // Part 001 computed the sash (F): field 1 has the insert, its glass got the round top.
+            Assert.StartsWith("Berechnet (F): Glas 732 x ", Status());
+            Assert.NotEqual(vorher.Substring(vorher.IndexOf(':')), Status().Substring(Status().IndexOf(':')));
+            Assert.Contains(Public50.BS1felds.Skip(1), seite => seite.sTypiER == 'i' && seite.eEinlbrER > 20);
+        }
+
+        [Fact]
+        public void ClosingTheChangedPositionAsksAndEndsTheOrder()
+        {
+            Answer(Entry("Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "8"));
+            // The window stays for the other tests: it is held after the position closed.
+            EventHandler<FormClosingEventArgs> halten = (sender, e) => e.Cancel = true;
+            MainWindowProxy.Instance.Closing += halten;
+            var fragen = new List<string>();
+            List<string> messages;
+            try
+            {
+                messages = Answer(() => DesignPanel.Instance.DoCommand((int)EnuCommandProgram.CloseApp, "CloseApp", false, false), form =>
+                {
+                    fragen.Add(form.GetType().Name);
+                    ((Button)form.Controls.Find("m_Yes", true)[0]).PerformClick();
+                });
+            }
+            finally
+            {
+                MainWindowProxy.Instance.Closing -= halten;
+            }
+            // The edit made the panel ask; the close-time checks recorded nothing to show.
+            Assert.Equal(new[] { "frmEndeAbfrage" }, fragen);
+            Assert.Empty(messages);
+        }
+
+        [Fact]
+        public void EveryCallbackOfPart001IsRegistered()
+        {
+            IEnumerable<string> leer = typeof(Callbacks).GetProperties(BindingFlags.Public | BindingFlags.Static)
+                .Where(slot => slot.GetValue(null) == null).Select(slot => slot.Name);
+            Assert.Empty(leer);
+        }
+
+        private string Status()
+        {
+            return m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text;
+        }
+
+        private ToolStripItem Entry(string text)
+        {
+            return m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
+                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
+        }
+
+        private static void Ok(Form form, string field, string text)
+        {
+            form.Controls.Find(field, true)[0].Text = text;
+            ((Button)form.Controls.Find("m_Ok", true)[0]).PerformClick();
+        }
+
+        /// <summary>
+        /// Runs <paramref name="open"/> while a timer answers what it shows: each message box is read and closed, each
+        /// other window gets the next step. Returns the texts of the message boxes.
+        /// </summary>
+        private static List<string> Answer(Action open, params Action<Form>[] steps)
+        {
+            var messages = new List<string>();
+            var todo = new Queue<Action<Form>>(steps);
+            using (var timer = new Timer { Interval = 200 })
+            {
+                timer.Tick += (sender, e) =>
+                {
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && !(f is HostForm)).ToArray())
+                    {
+                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic);
+                        if (text != null)
+                        {
+                            messages.Add((string)text.GetValue(form));
+                            form.Close();
+                        }
+                        else if (form.Modal && todo.Count > 0)
+                        {
+                            form.BeginInvoke(todo.Dequeue(), form);
+                        }
+                    }
+                };
+                timer.Start();
+                open();
+            }
+            return messages;
+        }
+    }
+}
