@@ -46,11 +46,16 @@ namespace Telbetra.Tests.ConstructionStart
         }
 
         [Fact]
-        public void ClosingTheChangedPositionAsksAndEndsTheOrder()
+        public void ClosingTheEditedPositionAsksWhetherToSaveAndGoesThrough()
         {
             Answer(Entry("Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "8"));
             // The window stays for the other tests: it is held after the position closed.
-            EventHandler<FormClosingEventArgs> halten = (sender, e) => e.Cancel = true;
+            bool durch = false;
+            EventHandler<FormClosingEventArgs> halten = (sender, e) =>
+            {
+                durch = !e.Cancel;
+                e.Cancel = true;
+            };
             MainWindowProxy.Instance.Closing += halten;
             var fragen = new List<string>();
             List<string> messages;
@@ -66,8 +71,9 @@ namespace Telbetra.Tests.ConstructionStart
             {
                 MainWindowProxy.Instance.Closing -= halten;
             }
-            // The edit made the panel ask; the close-time checks recorded nothing to show.
+            // The edit made the panel ask; after "Ja" the position closed (AUFT_close), the close-time checks had nothing to show.
             Assert.Equal(new[] { "frmEndeAbfrage" }, fragen);
+            Assert.True(durch);
             Assert.Empty(messages);
         }
 
