@@ -35,6 +35,8 @@ namespace Telbetra.Examples.ConstructionDesign
             string tabellen = "123456789";
             Erfz09.Variableninit(ref tabellen);
             erf10ag.AUFT_LesenGrunddaten(ref zubehoer, ref nutFalz, ref holz);
+            // The order holds its fitting data (BS).
+            erf10ag.AUFT_LesenBesGrdBlob();
             erf10ag.AUFT_LesenStandardStammdaten(ref nutFalz);
             erf10ag.AUFT_LesenUndBerechnenPosition(3);
             return Public50.xiFehlanz;
@@ -70,6 +72,8 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(gd.sKunstVgTab.y, "VG24");
             Text(gd.sBeschlagsGruppe.y, "DK");
             Satz("GD", false, 0, gd.Serialize());
+            // The order's fitting data: the fitting group of the base data.
+            Satz("BS", false, 0, System.Text.Encoding.Unicode.GetBytes("DK"));
 
             short[] kv = new short[66];
             kv[0] = 1;

@@ -49,7 +49,12 @@ namespace Telbetra.Examples.ConstructionDesign
             HostForm host = new HostForm();
             Session.Start(host);
             Position.Oeffnen();
-            host.Text += " - Auftrag " + Public50.CSaftmerk.auftrnr + " Pos. " + Public50.CSaftmerk.posnr + " - " + Session.Rechte + ", " + Session.Lizenz;
+            // The title: the program's version text, the order and position with the position's Uw value (0: no Uf or Ug value).
+            string version = string.Empty;
+            erfmod0.VersionsText(ref version);
+            float uw2 = 0;
+            float uw = erfz27.UwWert(ref uw2);
+            host.Text = version + " - Auftrag " + Public50.CSaftmerk.auftrnr + " Pos. " + Public50.CSaftmerk.posnr + " (Uw " + uw + ") - " + Session.Rechte + ", " + Session.Lizenz;
             // The side panels exist before the main panel: its tab pages take their controls.
             DockablePanelProxy.CreateInstance(new SidePanels(host.DockPane));
             DesignPanel.SetMainPanelStarter(host);

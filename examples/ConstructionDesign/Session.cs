@@ -27,6 +27,9 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.xiProgramm = 1;
             SingletonBase<SystemSettings>.Instance.ParentWindowHandle = owner;
             erfz99.ALLG_SystemIni_Auslesen();
+            // K3Tec.cfg and TRACE.INI in the working folder: the outside-view switch and the trace switches.
+            erfz99.ALLG_K3TecCfg_Auslesen();
+            erfz25.ALLG_TraceEinstellungen();
             erf000.LeseMandant();
             erf000.LeseProjektverzeichnis();
             try
