@@ -5,6 +5,7 @@ using System.Reflection;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
 using Telbetra.Construction.Design.Forms.Proxy;
+using Telbetra.Construction.Types;
 
 namespace Telbetra.Examples.ConstructionDesign
 {
@@ -37,6 +38,12 @@ namespace Telbetra.Examples.ConstructionDesign
             // Slots whose work is part 001's.
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
+            // The F1 buttons of the frame, sash and filling tabs and of the coupling material: part 001's F1 list of the
+            // main profiles of their use (2 frame, 5 sash, 7 sash insert, 8 coupling); picking one is the front end's.
+            GuiCallbacks.BLD_cmdF1 = index => F1Liste("BLD_cmdF1", 2);
+            GuiCallbacks.FLG_cmdF1 = index => F1Liste("FLG_cmdF1", 5);
+            GuiCallbacks.GLS_cmdF1 = index => F1Liste("GLS_cmdF1", 7);
+            GuiCallbacks.PRS_F1 = () => F1Liste("PRS_F1", 8);
 
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.
@@ -64,6 +71,21 @@ namespace Telbetra.Examples.ConstructionDesign
         private static void Reported(string name)
         {
             Report(name);
+        }
+
+        /// <summary>
+        /// Reports the entries of part 001's F1 list of the main profiles of use <paramref name="kenn"/>.
+        /// </summary>
+        private static void F1Liste(string name, short kenn)
+        {
+            short anzahl = 0, anzahlAktiv = 0;
+            int anzahlStuetzweiten = 0, anzahlProfile = 0;
+            F1KunstDaten[] daten = new F1KunstDaten[1];
+            string[] aktiv = new string[1];
+            F1Stuetzweiten[] stuetzweiten = new F1Stuetzweiten[1];
+            F1Baugruppenprofil[] profile = new F1Baugruppenprofil[1];
+            erf110n.STDK_F1Hauptprofil(ref kenn, ref anzahl, ref daten, ref anzahlAktiv, ref aktiv, ref anzahlStuetzweiten, ref stuetzweiten, ref anzahlProfile, ref profile);
+            Reported(name + ": " + string.Join(", ", daten.Skip(1).Take(anzahl).Select(d => d.sKbez.Trim() + " " + d.sBez.Trim())));
         }
     }
 }

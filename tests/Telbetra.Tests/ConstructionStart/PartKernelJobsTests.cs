@@ -32,5 +32,29 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.StartsWith("Konstruktion - Auftrag ", m_Host.Text);
             Assert.Contains("(Uw ", m_Host.Text);
         }
+
+        [Fact]
+        public void F1ButtonsShowPartOnesListOfTheirField()
+        {
+            // The frame tab's F1 button lists the frame profiles of the master data; the sash tab's the sash profiles.
+            m_Host.SelectTab(5);
+            Click("cmdF1Rahmen0");
+            Assert.Equal("Callback: BLD_cmdF1: R70 Blendrahmen 70 mm", CallbackText());
+            m_Host.SelectTab(4);
+            Click("cmdF1Fluegel0");
+            Assert.Equal("Callback: FLG_cmdF1: F78 Flügelrahmen 78 mm", CallbackText());
+            m_Host.SelectTab(0);
+        }
+
+        private void Click(string button)
+        {
+            Button control = (Button)m_Host.Controls.Find(button, true).Single();
+            control.PerformClick();
+        }
+
+        private string CallbackText()
+        {
+            return m_Host.Controls.OfType<StatusStrip>().Single().Items[1].Text;
+        }
     }
 }
