@@ -99,10 +99,30 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Analyse", () =>
             {
+                // As the analysis host: the position read and computed for production (program 2) while frmAnalysis
+                // shows that it runs; then the design mode again.
                 frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
                 frmAnalysis.ShowS(false);
-                frmAnalysis.CloseS();
-                return "geschlossen";
+                Public50.xiProgramm = 2;
+                string ergebnis = "berechnet";
+                try
+                {
+                    // The position read anew into fresh tables, as at opening.
+                    string tabellen = "123456789";
+                    Erfz09.Variableninit(ref tabellen);
+                    erf10ag.AUFT_LesenUndBerechnenPosition(3);
+                }
+                catch (Exception ex)
+                {
+                    // Part 001 ends the run with error 210 when it recorded errors.
+                    ergebnis = "abgebrochen: " + ex.Message;
+                }
+                finally
+                {
+                    Public50.xiProgramm = 1;
+                    frmAnalysis.CloseS();
+                }
+                return ergebnis + ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, Fertigungs-Ids:" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
             });
             return menu;
 

@@ -4,6 +4,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Telbetra.Construction;
+using Telbetra.Construction.Design.Forms;
 using Telbetra.Examples.ConstructionDesign;
 using Xunit;
 
@@ -44,6 +45,33 @@ namespace Telbetra.Tests.ConstructionStart
             Click("cmdF1Fluegel0");
             Assert.Equal("Callback: FLG_cmdF1: F78 Flügelrahmen 78 mm", CallbackText());
             m_Host.SelectTab(0);
+        }
+
+        [Fact]
+        public void AnalysisComputesThePositionForProductionAndRestoresTheDesignMode()
+        {
+            // What part 001 calls back while it computes: the program mode and whether the analysis window is open.
+            var seen = new List<string>();
+            Action<string> report = CallbackSlots.Report;
+            CallbackSlots.Report = name => seen.Add(Public50.xiProgramm + " " + Application.OpenForms.OfType<frmAnalysis>().Count());
+            try
+            {
+                Entry("Dialoge", "Analyse").PerformClick();
+            }
+            finally
+            {
+                CallbackSlots.Report = report;
+            }
+            Assert.Contains("2 1", seen);
+            Assert.StartsWith("Analyse: berechnet, 0 Fehler in der Fehlerdatei", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
+            Assert.Equal(1, Public50.xiProgramm);
+            Assert.Empty(Application.OpenForms.OfType<frmAnalysis>());
+        }
+
+        private ToolStripItem Entry(string menu, string text)
+        {
+            return m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
+                .Single(m => m.Text == menu).DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
         }
 
         private void Click(string button)
