@@ -11,7 +11,7 @@ Imports Telbetra.Construction.Services.Outgoing
 Imports Telbetra.Construction.Utility
 Imports Telbetra.Framework.Ipc.Services
 
-Module erf031
+Public Module erf031
     Private Const klModul As Short = 6014 'Modulnummer
     Private Const klModulID As Integer = 6014000 'ModulID
 

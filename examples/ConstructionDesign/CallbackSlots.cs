@@ -44,6 +44,17 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.FLG_cmdF1 = index => F1Liste("FLG_cmdF1", 5);
             GuiCallbacks.GLS_cmdF1 = index => F1Liste("GLS_cmdF1", 7);
             GuiCallbacks.PRS_F1 = () => F1Liste("PRS_F1", 8);
+            // At the close: part 001's fitting analysis of the position's sashes (fitting rebates, the fitting service,
+            // each sash's fitting checked); the status bar shows each sash's fitting, rebate size and handle height.
+            GuiCallbacks.GetFittingTemplateInputService = () =>
+            {
+                bool holz = Public50.CSaftmerk.material.IsWoodOrWoodAluminum;
+                short klasse = 410;
+                erf031.MBBS_Beschlagsfalz(ref holz, ref klasse);
+                Reported("GetFittingTemplateInputService: " + string.Join(", ", Enumerable.Range(1, Public50.BSz.feldueb).Select(feld =>
+                    Public50.BSbeschlag[Public50.BSfeldupd[feld].bptr].kbez.ToString().Trim() + " " + Public50.BSfeldueb[feld].eBeschlBr + " x "
+                    + Public50.BSfeldueb[feld].eBeschlHoe + ", Griff " + Public50.BSfeldupd[feld].eGriffsitz)));
+            };
 
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.

@@ -99,30 +99,30 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Analyse", () =>
             {
-                // As the analysis host: the position read and computed for production (program 2) while frmAnalysis
-                // shows that it runs; then the design mode again.
+                // As the analysis host: the position opened, read and computed for production (program 2) with its
+                // fittings while frmAnalysis shows that it runs; then opened again in the design mode.
                 frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
                 frmAnalysis.ShowS(false);
                 Public50.xiProgramm = 2;
                 string ergebnis = "berechnet";
                 try
                 {
-                    // The position read anew into fresh tables, as at opening.
-                    string tabellen = "123456789";
-                    Erfz09.Variableninit(ref tabellen);
-                    erf10ag.AUFT_LesenUndBerechnenPosition(3);
+                    Position.Oeffnen();
+                    // The fittings of each sash for production (its export values, MBBS_AuswertenExport).
+                    bool holz = Public50.CSaftmerk.material.IsWoodOrWoodAluminum;
+                    short klasse = 410;
+                    erf031.MBBS_Beschlagsfalz(ref holz, ref klasse);
                 }
                 catch (Exception ex)
                 {
                     // Part 001 ends the run with error 210 when it recorded errors.
                     ergebnis = "abgebrochen: " + ex.Message;
                 }
-                finally
-                {
-                    Public50.xiProgramm = 1;
-                    frmAnalysis.CloseS();
-                }
-                return ergebnis + ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, Fertigungs-Ids:" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
+                ergebnis += ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, Fertigungs-Ids:" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
+                frmAnalysis.CloseS();
+                Public50.xiProgramm = 1;
+                Position.Oeffnen();
+                return ergebnis;
             });
             return menu;
 

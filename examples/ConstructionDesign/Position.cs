@@ -70,10 +70,10 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(gd.sKunstRahmensystem.y, "R70");
             Text(gd.sKunstFluegelsystem.y, "F70");
             Text(gd.sKunstVgTab.y, "VG24");
-            Text(gd.sBeschlagsGruppe.y, "DK");
+            Text(gd.sBeschlagsGruppe.y, "DK1");
             Satz("GD", false, 0, gd.Serialize());
             // The order's fitting data: the fitting group of the base data.
-            Satz("BS", false, 0, System.Text.Encoding.Unicode.GetBytes("DK"));
+            Satz("BS", false, 0, System.Text.Encoding.Unicode.GetBytes("DK1"));
 
             short[] kv = new short[66];
             kv[0] = 1;

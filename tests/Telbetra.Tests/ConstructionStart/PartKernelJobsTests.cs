@@ -29,7 +29,7 @@ namespace Telbetra.Tests.ConstructionStart
         {
             // K3Tec.cfg beside the program lets the user set the outside view; the order's BS record is read.
             Assert.True(Publicg.gbAllowViewAsFromOutside);
-            Assert.EndsWith("DK", Publicg.gtSpezDat.sGrdBlobBeschlag.TrimEnd());
+            Assert.EndsWith("DK1", Publicg.gtSpezDat.sGrdBlobBeschlag.TrimEnd());
             Assert.StartsWith("Konstruktion - Auftrag ", m_Host.Text);
             Assert.Contains("(Uw ", m_Host.Text);
         }
@@ -66,6 +66,16 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.StartsWith("Analyse: berechnet, 0 Fehler in der Fehlerdatei", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
             Assert.Equal(1, Public50.xiProgramm);
             Assert.Empty(Application.OpenForms.OfType<frmAnalysis>());
+        }
+
+        [Fact]
+        public void FittingAnalysisAtTheCloseReportsTheSashFittingAndItsRebate()
+        {
+            // The close runs the slot: part 001 computes the fitting rebate (the frame opening, 1000 - 2 x 70) and calls the
+            // fitting analysis; the sash has the fitting DK of the order's fitting group.
+            GuiCallbacks.GetFittingTemplateInputService();
+            Assert.Equal("Callback: GetFittingTemplateInputService: DK 860 x 1060, Griff 0", CallbackText());
+            Assert.Equal(0, Public50.xiFehlanz);
         }
 
         private ToolStripItem Entry(string menu, string text)
