@@ -118,7 +118,7 @@ namespace Telbetra.Examples.ConstructionDesign
                     // Part 001 ends the run with error 210 when it recorded errors.
                     ergebnis = "abgebrochen: " + ex.Message;
                 }
-                ergebnis += ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, Fertigungs-Ids:" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
+                ergebnis += ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, " + Public50.BSz.iPrfCh + " Fertigungs-Ids" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
                 frmAnalysis.CloseS();
                 Public50.xiProgramm = 1;
                 Position.Oeffnen();

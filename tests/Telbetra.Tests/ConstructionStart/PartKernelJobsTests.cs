@@ -63,7 +63,7 @@ namespace Telbetra.Tests.ConstructionStart
                 CallbackSlots.Report = report;
             }
             Assert.Contains("2 1", seen);
-            Assert.StartsWith("Analyse: berechnet, 0 Fehler in der Fehlerdatei", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
+            Assert.Equal("Analyse: berechnet, 0 Fehler in der Fehlerdatei, 0 Fertigungs-Ids", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
             Assert.Equal(1, Public50.xiProgramm);
             Assert.Empty(Application.OpenForms.OfType<frmAnalysis>());
         }
