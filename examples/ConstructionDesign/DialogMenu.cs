@@ -99,8 +99,9 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Analyse", () =>
             {
-                // As the analysis host: the position opened, read and computed for production (program 2) with its
-                // fittings while frmAnalysis shows that it runs; then opened again in the design mode.
+                // As the analysis host: the position opened as at the start (Position.Oeffnen: read into fresh tables and
+                // computed), here for production (program 2) and with its fittings, while frmAnalysis shows that it runs;
+                // then opened again in the design mode.
                 frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
                 frmAnalysis.ShowS(false);
                 Public50.xiProgramm = 2;
