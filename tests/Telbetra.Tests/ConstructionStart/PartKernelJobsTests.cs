@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
