@@ -40,6 +40,23 @@ namespace Telbetra.Examples.ConstructionDesign
             // Slots whose work is part 001's.
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
+            // The F1 buttons of the frame, sash and filling tabs and of the coupling material: part 001's F1 list of the
+            // main profiles of their use (2 frame, 5 sash, 7 sash insert, 8 coupling); picking one is the front end's.
+            GuiCallbacks.BLD_cmdF1 = index => F1Liste("BLD_cmdF1", 2);
+            GuiCallbacks.FLG_cmdF1 = index => F1Liste("FLG_cmdF1", 5);
+            GuiCallbacks.GLS_cmdF1 = index => F1Liste("GLS_cmdF1", 7);
+            GuiCallbacks.PRS_F1 = () => F1Liste("PRS_F1", 8);
+            // At the close: part 001's fitting analysis of the position's sashes (fitting rebates, the fitting service,
+            // each sash's fitting checked); the status bar shows each sash's fitting, rebate size and handle height.
+            GuiCallbacks.GetFittingTemplateInputService = () =>
+            {
+                bool holz = Public50.CSaftmerk.material.IsWoodOrWoodAluminum;
+                short klasse = 410;
+                erf031.MBBS_Beschlagsfalz(ref holz, ref klasse);
+                Reported("GetFittingTemplateInputService: " + string.Join(", ", Enumerable.Range(1, Public50.BSz.feldueb).Select(feld =>
+                    Public50.BSbeschlag[Public50.BSfeldupd[feld].bptr].kbez.ToString().Trim() + " " + Public50.BSfeldueb[feld].eBeschlBr + " x "
+                    + Public50.BSfeldueb[feld].eBeschlHoe + ", Griff " + Public50.BSfeldupd[feld].eGriffsitz)));
+            };
 
             // The front end's check of a glazing-bar shape's name: a name that is not empty is accepted.
             GuiCallbacks.ESP_FormNameOk = (ref string name) => name.Trim().Length > 0;
@@ -118,6 +135,21 @@ namespace Telbetra.Examples.ConstructionDesign
         private static void Reported(string name)
         {
             Report(name);
+        }
+
+        /// <summary>
+        /// Reports the entries of part 001's F1 list of the main profiles of use <paramref name="kenn"/>.
+        /// </summary>
+        private static void F1Liste(string name, short kenn)
+        {
+            short anzahl = 0, anzahlAktiv = 0;
+            int anzahlStuetzweiten = 0, anzahlProfile = 0;
+            F1KunstDaten[] daten = new F1KunstDaten[1];
+            string[] aktiv = new string[1];
+            F1Stuetzweiten[] stuetzweiten = new F1Stuetzweiten[1];
+            F1Baugruppenprofil[] profile = new F1Baugruppenprofil[1];
+            erf110n.STDK_F1Hauptprofil(ref kenn, ref anzahl, ref daten, ref anzahlAktiv, ref aktiv, ref anzahlStuetzweiten, ref stuetzweiten, ref anzahlProfile, ref profile);
+            Reported(name + ": " + string.Join(", ", daten.Skip(1).Take(anzahl).Select(d => d.sKbez.Trim() + " " + d.sBez.Trim())));
         }
     }
 }

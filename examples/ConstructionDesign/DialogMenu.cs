@@ -127,10 +127,31 @@ namespace Telbetra.Examples.ConstructionDesign
             });
             Add(menu, "Analyse", () =>
             {
+                // As the analysis host: the position opened as at the start (Position.Oeffnen: read into fresh tables and
+                // computed), here for production (program 2) and with its fittings, while frmAnalysis shows that it runs;
+                // then opened again in the design mode.
                 frmAnalysis.InitS(IntPtr.Zero, "Analyse läuft");
                 frmAnalysis.ShowS(false);
+                Public50.xiProgramm = 2;
+                string ergebnis = "berechnet";
+                try
+                {
+                    Position.Oeffnen();
+                    // The fittings of each sash for production (its export values, MBBS_AuswertenExport).
+                    bool holz = Public50.CSaftmerk.material.IsWoodOrWoodAluminum;
+                    short klasse = 410;
+                    erf031.MBBS_Beschlagsfalz(ref holz, ref klasse);
+                }
+                catch (Exception ex)
+                {
+                    // Part 001 ends the run with error 210 when it recorded errors.
+                    ergebnis = "abgebrochen: " + ex.Message;
+                }
+                ergebnis += ", " + Public50.xiFehlanz + " Fehler in der Fehlerdatei, " + Public50.BSz.iPrfCh + " Fertigungs-Ids" + string.Concat(Public50.BSprfch.Skip(1).Take(Public50.BSz.iPrfCh).Select(p => " " + p.iWas + ":" + string.Join(".", p.iId)));
                 frmAnalysis.CloseS();
-                return "geschlossen";
+                Public50.xiProgramm = 1;
+                Position.Oeffnen();
+                return ergebnis;
             });
             return menu;
 

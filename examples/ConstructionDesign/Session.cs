@@ -27,6 +27,9 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.xiProgramm = 1;
             SingletonBase<SystemSettings>.Instance.ParentWindowHandle = owner;
             erfz99.ALLG_SystemIni_Auslesen();
+            // K3Tec.cfg and TRACE.INI in the working folder: the outside-view switch and the trace switches.
+            erfz99.ALLG_K3TecCfg_Auslesen();
+            erfz25.ALLG_TraceEinstellungen();
             erf000.LeseMandant();
             // The order's number (Auftrag.ini) is the process whose project folder part 001 asks for.
             Publicg.gtDaten67.sVorgangNr = Lesen(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini"), "Auftrag", "Nummer");
