@@ -34,7 +34,7 @@ Public Module erf162
                 ' The buffer is sized to exactly one record so FileGet reads one whole SKOtyp1
                 ' record from the position stored in merkmass.y.
                 ReDim ltInifile(ltSKOsatz.SizeOf - 1)
-                FileGet(70, ltInifile, llSatzposition, False, False)
+                FileManager.FileGet(70, ltInifile, llSatzposition, False, False)
                 '//                      Daten aus Zwischenpuffer 
                 '//                      in Satzformat übertragen
 
@@ -50,7 +50,7 @@ Public Module erf162
                 '//                      Puffer in den ltTempdb
                 '//                      zurückschreiben
 
-                FilePut(70, ltSKOsatz.Serialize, llSatzposition, False, False)
+                FileManager.FilePut(70, ltSKOsatz.Serialize, llSatzposition, False, False)
 
             End If
         End With
@@ -88,7 +88,7 @@ Public Module erf162
         ' Mode X writes to the record file; any other mode keeps the record in memory instead.
         If (ptPkopf.modus = "X") Then
             If gbTempOpen(11) = True Then      '//Umfangsvariable kZmasslinien
-                Call FilePut(70, ptSkosatz1.Serialize, ptPkopf.adr, False, False)
+                Call FileManager.FilePut(70, ptSkosatz1.Serialize, ptPkopf.adr, False, False)
                 ' Each record takes one position, so the next record goes to the following
                 ' position.
                 ptPkopf.adr += 1
@@ -131,7 +131,7 @@ Public Module erf162
         ' Unlike type 1, a type 2 record is dropped when the record file is not used.
         If (ptPkopf.modus = "X") _
           And (gbTempOpen(11) = True) Then      '//Umfangsvariable kZmasslinien
-            Call FilePut(70, ptSkosatz2.Serialize, ptPkopf.adr, False, False)
+            Call FileManager.FilePut(70, ptSkosatz2.Serialize, ptPkopf.adr, False, False)
             ptPkopf.adr = ptPkopf.adr + 1
         End If
 

@@ -142,6 +142,18 @@ namespace Telbetra.Framework.IO
                 throw new ArgumentNullException("value", "A " + type.Name + " must exist before it is read.");
             }
 
+            Array array = current as Array;
+            if (array != null)
+            {
+                // An array of fixed size: its elements one after the other.
+                for (int i = 0; i < array.Length; i++)
+                {
+                    array.SetValue(ReadValue(type.GetElementType(), array.GetValue(i)), i);
+                }
+
+                return array;
+            }
+
             const BindingFlags flags = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
             Type actual = current.GetType();
             MethodInfo sizeOf = actual.GetMethod("SizeOf", flags, null, Type.EmptyTypes, null);

@@ -38,6 +38,9 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.ALLG_ProgrammEndeBeiFehler = () => erfz25.ALLG_ProgrammEndeBeiFehler();
             GuiCallbacks.FuellenText = (texte, keywort, mitKlaeswor) => erfmod0.FuellenText(texte, keywort, mitKlaeswor);
 
+            // The front end's sketch renderer (plain stand-in, Skizze): part 001's sketch of the position on the shown tab's canvas.
+            GuiCallbacks.Grafik_Paint = () => Skizze.Zeichnen(Public60.gpicMassbild, Skizze.Erstellen());
+
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.
             GuiCallbacks.BILD_darstellen = (ref string was) =>

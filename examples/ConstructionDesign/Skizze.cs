@@ -1,0 +1,220 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Text;
+using Microsoft.VisualBasic;
+using Telbetra.Construction;
+using Telbetra.Construction.Types;
+using Telbetra.Framework;
+using DesignPictureBox = Telbetra.Construction.Design.Controls.PictureBox;
+
+namespace Telbetra.Examples.ConstructionDesign
+{
+    /// <summary>
+    /// A plain stand-in for the front end's sketch renderer: it lets part 001's sketch writers (SKO_*) write the
+    /// computed position's sketch into the sketch file (file 70, mode "X"), as the front end did, and draws the lines,
+    /// arcs and texts of its records with GDI+ on a canvas. No 3D, no hatching, no symbols.
+    /// </summary>
+    public static class Skizze
+    {
+        private const int s_Datei = 70;
+
+        /// <summary>
+        /// Part 001's sketch of the computed position, run 1: frame outer and inner lines, mullions, each field's sash
+        /// outline, sash inner line, inserts and glazing bars, and the overall dimensions (line and value).
+        /// </summary>
+        public static List<object> Erstellen()
+        {
+            short lauf = 1;
+            echtkoord gesamt = new echtkoord();
+            string kz = "A", auswert = " ";
+            float qm = 0f, lfm = 0f;
+            short stueckart = 0, zzwbld = Public50.BS1z.zwbld;
+            bool rechteck = false;
+            erf164.GRZ_fenster(ref lauf, ref zzwbld, ref Public50.BS1zwbld, ref gesamt, ref kz, ref auswert, ref qm, ref lfm, ref stueckart, ref rechteck);
+            float umdreh = gesamt.ey - gesamt.ay;
+
+            int laenge = Math.Max(new SKOtyp1().SizeOf(), new SKOtyp2().SizeOf());
+            string datei = Path.GetTempFileName();
+            FileManager.FileOpen(s_Datei, datei, OpenMode.Random, OpenAccess.ReadWrite, OpenShare.Shared, laenge);
+            Publicg.gbTempOpen[11] = true;
+            try
+            {
+                pufferheader kopf = new pufferheader();
+                kopf.modus = 'X';
+                kopf.adr = 1;
+                short zbld = Public50.BS1z.bld, zzwnb = Public50.BS1z.zwnb, zprs = Public50.BS1z.PRS;
+                for (short bldueb = 1; bldueb <= Public50.BS1z.bldueb; bldueb++)
+                {
+                    erf167.SKO_bldaussen(ref lauf, ref bldueb, ref gesamt, ref umdreh, ref kopf, ref Public50.BS1bldueb, ref zbld, ref Public50.BS1bld);
+                    erf166.SKO_bldinnen(ref lauf, ref bldueb, ref gesamt, ref umdreh, ref kopf, ref Public50.BS1bldueb, ref Public50.BS1bld, ref zzwnb, ref Public50.BS1zwnb, ref Public50.BS1felds);
+                    erf166.SKO_pfosten(ref lauf, ref bldueb, ref gesamt, ref umdreh, ref kopf, ref Public50.BS1bldueb, ref Public50.BS1bld, ref zprs, ref Public50.BS1prs,
+                        ref Public50.BS1iverb, ref Public50.BS1averb, ref Public50.BS1akverb, ref Public50.BS1felds);
+                }
+                for (short feld = 1; feld <= Public50.BSz.feldueb; feld++)
+                {
+                    Tfeldueberblick ueb = Public50.BSfeldueb[feld];
+                    bool uebersicht = true, verbund = false;
+                    short stulpfolge = ueb.iStulpfolge;
+                    if (ueb.fptr[1] > 0)
+                    {
+                        erf167.SKO_flgausseneinzel(ref uebersicht, ref lauf, feld, ref verbund, ref stulpfolge, ueb.fptr[1], ref gesamt, ref umdreh, ref kopf, ref Public50.BS1felds);
+                        erf167.SKO_flgeinlgeinzel(ref lauf, ref verbund, ueb.fptr[1], ref gesamt, ref umdreh, ref kopf, ref Public50.BS1felds);
+                    }
+                    erf167.SKO_einlegerflg(lauf, 0, false, ueb.rang.ToString(), ueb.ebene.ToString(), gesamt, umdreh, kopf, Public50.BS1fz, Public50.BS1felds,
+                        Public50.BS1bldfelds, Public50.BS1bldfeldsteil, Public50.BS1einlf, Public50.BS1einl, Public50.BS1iverb);
+                    string alle = "M";
+                    short nr = feld;
+                    erf167.SKO_sprosse(ref alle, ref lauf, ref verbund, ref nr, ref gesamt, ref umdreh, ref kopf);
+                }
+                Vermassen(gesamt, umdreh, kopf);
+            }
+            finally
+            {
+                Publicg.gbTempOpen[11] = false;
+                FileManager.FileClose(s_Datei);
+            }
+            List<object> saetze = Lesen(File.ReadAllBytes(datei), laenge);
+            File.Delete(datei);
+            return saetze;
+        }
+
+        /// <summary>
+        /// The overall dimensions part 001 lists (SKO_vermassungGesamt), each as a dimension line beside its edge, one
+        /// level further out per earlier line on the same side, with its length as the text.
+        /// </summary>
+        private static void Vermassen(echtkoord gesamt, float umdreh, pufferheader kopf)
+        {
+            short anzahl = 0, zzwbld = Public50.BS1z.zwbld;
+            aussenmass[] masse = null;
+            erf165.SKO_vermassungGesamt(ref gesamt, ref anzahl, ref masse, ref zzwbld, ref Public50.BS1zwbld);
+            Dictionary<char, int> ebenen = new Dictionary<char, int>();
+            for (int i = 1; i <= anzahl; i++)
+            {
+                echtkoord k = masse[i].koord;
+                char kurs = masse[i].kurs;
+                int ebene;
+                ebenen.TryGetValue(kurs, out ebene);
+                ebenen[kurs] = ++ebene;
+                float abstand = 120f * ebene;
+                float dx = kurs == '1' ? -abstand : kurs == '5' ? abstand : 0f;
+                float dy = kurs == '3' ? abstand : kurs == '7' ? -abstand : 0f;
+                int winkel = k.ax == k.ex ? 90 : 0;
+                erf161.SKO_vermassung(gesamt, umdreh, 1, ebene, winkel, k.ax + dx, k.ex + dx, k.ay + dy, k.ey + dy, kopf);
+                short textEbene = (short)ebene;
+                double wert = Math.Sqrt((k.ex - k.ax) * (k.ex - k.ax) + (k.ey - k.ay) * (k.ey - k.ay));
+                erf161.SKO_text(1, gesamt, umdreh, 1, ref textEbene, winkel, (k.ax + k.ex) / 2 + dx, (k.ay + k.ey) / 2 + dy, wert, kopf);
+            }
+        }
+
+        /// <summary>The records of the sketch file: texts (actions 12-14) as type 2, the rest as type 1.</summary>
+        private static List<object> Lesen(byte[] daten, int laenge)
+        {
+            List<object> saetze = new List<object>();
+            for (int pos = 0; pos + laenge <= daten.Length; pos += laenge)
+            {
+                byte[] satz = new byte[laenge];
+                Buffer.BlockCopy(daten, pos, satz, 0, laenge);
+                short aktion = BitConverter.ToInt16(satz, 0);
+                if (aktion >= 12 && aktion <= 14)
+                {
+                    saetze.Add(new SKOtyp2(satz.Take(new SKOtyp2().SizeOf()).ToArray()));
+                }
+                else
+                {
+                    saetze.Add(new SKOtyp1(satz.Take(new SKOtyp1().SizeOf()).ToArray()));
+                }
+            }
+            return saetze;
+        }
+
+        /// <summary>The text of a text record (16-bit characters, as many as its length byte says).</summary>
+        public static string Text(SKOtyp2 satz)
+        {
+            return Encoding.Unicode.GetString(satz.text.y, 0, Math.Min(satz.textbyte * 2, satz.text.y.Length & ~1));
+        }
+
+        /// <summary>
+        /// Draws the records on the canvas, scaled to fit with y downwards as the records hold it: lines (action 1 and
+        /// its numbered forms 21-25), arcs (4, with aspect 44) as polylines, circles (3), triangles (16) and texts.
+        /// </summary>
+        public static void Zeichnen(DesignPictureBox bild, List<object> saetze)
+        {
+            bild.Clear();
+            List<PointF> punkte = new List<PointF>();
+            foreach (object satz in saetze)
+            {
+                SKOtyp1 s1 = satz as SKOtyp1;
+                float[] d = s1 != null ? s1.daten : ((SKOtyp2)satz).daten;
+                int aktion = s1 == null ? 0 : s1.aktion >= 40 ? s1.aktion - 40 : s1.aktion;
+                punkte.Add(new PointF(d[0], d[1]));
+                if (aktion == 4)
+                {
+                    punkte.Add(new PointF(d[3], d[4]));
+                    punkte.Add(new PointF(d[5], d[6]));
+                }
+                else if (s1 != null && aktion != 3)
+                {
+                    punkte.Add(new PointF(d[2], d[3]));
+                }
+            }
+            if (punkte.Count == 0)
+            {
+                return;
+            }
+            float minX = punkte.Min(p => p.X), minY = punkte.Min(p => p.Y);
+            float breite = Math.Max(1f, punkte.Max(p => p.X) - minX), hoehe = Math.Max(1f, punkte.Max(p => p.Y) - minY);
+            float rand = 40f;
+            float mst = Math.Min((bild.ClientSize.Width - 2 * rand) / breite, (bild.ClientSize.Height - 2 * rand) / hoehe);
+            Func<float, float, PointF> px = (x, y) => new PointF(rand + (x - minX) * mst, rand + (y - minY) * mst);
+            Action<float, float, float, float> linie = (x1, y1, x2, y2) =>
+            {
+                PointF a = px(x1, y1), b = px(x2, y2);
+                bild.Line(a.X, a.Y, b.X, b.Y, Color.Black);
+            };
+            foreach (object satz in saetze)
+            {
+                SKOtyp2 s2 = satz as SKOtyp2;
+                if (s2 != null)
+                {
+                    if (s2.aktion != 13)
+                    {
+                        string text = Text(s2);
+                        PointF p = px(s2.daten[0], s2.daten[1]);
+                        bild.Print(text, p.X - bild.TextWidth(text) / 2, p.Y - bild.Font.Height / 2);
+                    }
+                    continue;
+                }
+                SKOtyp1 s = (SKOtyp1)satz;
+                float[] d = s.daten;
+                int aktion = s.aktion >= 40 ? s.aktion - 40 : s.aktion;
+                if (aktion == 1 || (aktion >= 21 && aktion <= 25))
+                {
+                    linie(d[0], d[1], d[2], d[3]);
+                }
+                else if (aktion == 3 || aktion == 4)
+                {
+                    // The angles are those of the record (counter-clockwise with y upwards); a circle goes all round.
+                    double von = aktion == 3 ? 0 : s.wink[1], bis = aktion == 3 ? 360 : s.wink[0];
+                    if (bis <= von)
+                    {
+                        bis += 360;
+                    }
+                    for (double w = von; w < bis; w += 5)
+                    {
+                        double w2 = Math.Min(bis, w + 5) * Math.PI / 180, w1 = w * Math.PI / 180;
+                        linie(d[0] + d[2] * (float)Math.Cos(w1), d[1] - d[2] * (float)Math.Sin(w1), d[0] + d[2] * (float)Math.Cos(w2), d[1] - d[2] * (float)Math.Sin(w2));
+                    }
+                }
+                else if (aktion == 16)
+                {
+                    linie(d[0], d[1], d[2], d[3]);
+                    linie(d[2], d[3], d[4], d[5]);
+                    linie(d[4], d[5], d[0], d[1]);
+                }
+            }
+        }
+    }
+}
