@@ -29,6 +29,7 @@ Partial Public Module erf260
         Dim ix, k As Short
         Dim iVglKrit As Short
         Dim ptPruefKrit(4) As Types.Vergleichskriterien
+        Utility.Initialize(ptPruefKrit)
         Dim bPruefOk(4) As Boolean
 
         '========================== Anfang der Prozedur ================================
@@ -529,6 +530,7 @@ Partial Public Module erf260
 
         '---------------------- Declare Statements Record ----------------------------------
         Dim ptVergleichsKrit(4) As Types.Vergleichskriterien
+        Utility.Initialize(ptVergleichsKrit)
         Dim ptZutrFelder() As Types.ZutreffendeFelder
 
         '---------------------- Declare Statements Single ----------------------------------
@@ -749,6 +751,7 @@ Partial Public Module erf260
                                 'zutreffendes Feld gefunden
                                 falsch = falsch + 1
                                 ReDim Preserve ptZutrFelder(falsch)
+                                Utility.Initialize(ptZutrFelder)
                                 ptZutrFelder(falsch).iFeldNr = FeldNummer(ix2)          'Nummer der zutreffenden Update Bereiche
                                 ptZutrFelder(falsch).iAnzKrit = iZutrKrit
                                 ptZutrFelder(falsch).bAlleKriterienOk = bAlleKritOk

@@ -84,6 +84,12 @@ namespace Telbetra.Examples.ConstructionDesign
             aftmerk.bldr.y = BitConverter.GetBytes((short)1);
             aftmerk.rechteck = (byte)'K';
             Block(kd, 1, aftmerk.Serialize());
+            if (Public50.CSaftmerk.posnr == "2")
+            {
+                Position2(kd);
+                Satz("KD", true, 1, kd.ToArray());
+                return;
+            }
             // The frame's grid: horizontal coordinates 1 (x = 0) and 2 (x = 1000), vertical 1 (top) and 2 (bottom);
             // the sides left up, top, right down, bottom back.
             Block(kd, 3, Seite("l1", 1, 2, 1, 1), Seite("l3", 1, 1, 2, 1), Seite("l5", 2, 1, 2, 2), Seite("l7", 2, 2, 1, 2));
@@ -116,6 +122,74 @@ namespace Telbetra.Examples.ConstructionDesign
             Satz("KD", true, 1, kd.ToArray());
         }
 
+        /// <summary>
+        /// Position 2 (Auftrag.ini Position=2): a two-field window, 1000 x 1200, split by a mullion at 500, each field
+        /// with the sash of position 1.
+        /// </summary>
+        private static void Position2(List<byte> kd)
+        {
+            // The grid: horizontal coordinates 1 (x = 0), 2 (the mullion, x = 500) and 3 (x = 1000), vertical 1 (top)
+            // and 2 (bottom).
+            Block(kd, 3, Seite("l1", 1, 2, 1, 1), Seite("l3", 1, 1, 3, 1), Seite("l5", 3, 1, 3, 2), Seite("l7", 3, 2, 1, 2));
+            // The mullion (kind 1, vertical) from the bottom (corner 5) up to the top (corner 6).
+            UMprssatz pfosten = new UMprssatz();
+            pfosten.kode.y = BitConverter.GetBytes((short)1);
+            pfosten.ax.y = BitConverter.GetBytes((short)2);
+            pfosten.ay.y = BitConverter.GetBytes((short)2);
+            pfosten.ex.y = BitConverter.GetBytes((short)2);
+            pfosten.ey.y = BitConverter.GetBytes((short)1);
+            pfosten.nr1.y = BitConverter.GetBytes((short)5);
+            pfosten.nr2.y = BitConverter.GetBytes((short)6);
+            pfosten.koppl[0] = (byte)'0';
+            pfosten.koppl[1] = (byte)'0';
+            Block(kd, 4, pfosten.Serialize());
+            // The frame's corners as in position 1; corners 5 and 6 where the mullion meets the bottom and the top,
+            // which run through.
+            short[] x = { 0, 0, 1000, 1000, 500, 500 }, y = { 0, 1200, 1200, 0, 0, 1200 };
+            List<byte[]> ecken = new List<byte[]>();
+            for (short i = 1; i <= 6; i++)
+            {
+                UMecksatz ecke = new UMecksatz();
+                ecke.ax.y = BitConverter.GetBytes(x[i - 1]);
+                ecke.ay.y = BitConverter.GetBytes(y[i - 1]);
+                ecke.anz.y = BitConverter.GetBytes((short)2);
+                ecke.zutr[0].kenn = (byte)'B';
+                ecke.zutr[0].nr.y = BitConverter.GetBytes(i <= 4 ? i : (short)(i == 5 ? 4 : 2));
+                ecke.zutr[0].vb = (byte)(i <= 4 ? 'A' : 'D');
+                ecke.zutr[1].kenn = (byte)(i <= 4 ? 'B' : 'P');
+                ecke.zutr[1].nr.y = BitConverter.GetBytes(i <= 4 ? (short)(i == 1 ? 4 : i - 1) : (short)1);
+                ecke.zutr[1].vb = (byte)(i == 5 ? 'A' : 'E');
+                ecken.Add(ecke.Serialize());
+            }
+            Block(kd, 5, ecken.ToArray());
+            Block(kd, 6, Mass(1000, 1, 3), Mass(1200, 1, 2));
+            // The mullion's place: an axis division of the width from the left side (side 1) over the mullion to the
+            // right side (side 3), half and half.
+            Block(kd, 8, Teilung('B', 1, 1, 'P', 1, 2), Teilung('P', 1, 2, 'B', 3, 3));
+            UMfeldupdate feld = new UMfeldupdate();
+            feld.ebene = (byte)'A';
+            feld.rang = (byte)'1';
+            Text(feld.flgsystem[0].y, "F70");
+            Text(feld.beschlag.y, "DK");
+            Block(kd, 22, feld.Serialize(), feld.Serialize());
+        }
+
+        private static byte[] Teilung(char typ1, short nr1, short koord1, char typ2, short nr2, short koord2)
+        {
+            UMprsutlg teilung = new UMprsutlg();
+            teilung.koord1.y = BitConverter.GetBytes(koord1);
+            teilung.koord2.y = BitConverter.GetBytes(koord2);
+            teilung.typ1 = (byte)typ1;
+            teilung.ken1 = (byte)typ1;
+            teilung.nr1.y = BitConverter.GetBytes(nr1);
+            teilung.typ2 = (byte)typ2;
+            teilung.ken2 = (byte)typ2;
+            teilung.nr2.y = BitConverter.GetBytes(nr2);
+            teilung.teilung = (byte)'1';
+            Text(teilung.eingabe.y, "1/2");
+            return teilung.Serialize();
+        }
+
         private static byte[] Seite(string ken, short ax, short ay, short ex, short ey)
         {
             UMrasterseite seite = new UMrasterseite();
@@ -127,12 +201,12 @@ namespace Telbetra.Examples.ConstructionDesign
             return seite.Serialize();
         }
 
-        private static byte[] Mass(float wert)
+        private static byte[] Mass(float wert, short koord1 = 1, short koord2 = 2)
         {
             UMutlg mass = new UMutlg();
             mass.wert.y = BitConverter.GetBytes(wert);
-            mass.koord1.y = BitConverter.GetBytes((short)1);
-            mass.koord2.y = BitConverter.GetBytes((short)2);
+            mass.koord1.y = BitConverter.GetBytes(koord1);
+            mass.koord2.y = BitConverter.GetBytes(koord2);
             return mass.Serialize();
         }
 
