@@ -166,6 +166,12 @@ namespace Telbetra.Examples.ConstructionDesign
             // The mullion's place: an axis division of the width from the left side (side 1) over the mullion to the
             // right side (side 3), half and half.
             Block(kd, 8, Teilung('B', 1, 1, 'P', 1, 2), Teilung('P', 1, 2, 'B', 3, 3));
+            // The add-on profile A30 (30 wide) on the bottom side (side 4).
+            UMaufdopplung anbau = new UMaufdopplung();
+            anbau.snr.y = BitConverter.GetBytes((short)4);
+            Text(anbau.profnr.y, "A30");
+            anbau.breite.y = BitConverter.GetBytes(30f);
+            Block(kd, 20, anbau.Serialize());
             UMfeldupdate feld = new UMfeldupdate();
             feld.ebene = (byte)'A';
             feld.rang = (byte)'1';

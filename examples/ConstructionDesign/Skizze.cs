@@ -22,8 +22,8 @@ namespace Telbetra.Examples.ConstructionDesign
         private const int s_Datei = 70;
 
         /// <summary>
-        /// Part 001's sketch of the computed position, run 1: frame outer and inner lines, mullions, each field's sash
-        /// outline, sash inner line, inserts and glazing bars, and the overall dimensions (line and value).
+        /// Part 001's sketch of the computed position, run 1: frame outer and inner lines, mullions, add-on profiles,
+        /// each field's sash outline, sash inner line, inserts and glazing bars, and the overall dimensions (line and value).
         /// </summary>
         public static List<object> Erstellen()
         {
@@ -53,6 +53,9 @@ namespace Telbetra.Examples.ConstructionDesign
                     erf166.SKO_pfosten(ref lauf, ref bldueb, ref gesamt, ref umdreh, ref kopf, ref Public50.BS1bldueb, ref Public50.BS1bld, ref zprs, ref Public50.BS1prs,
                         ref Public50.BS1iverb, ref Public50.BS1averb, ref Public50.BS1akverb, ref Public50.BS1felds);
                 }
+                short zaufdf = Public50.BS1z.aufdf, zaufd = Public50.BS1z.AUFD;
+                erf167.SKO_aufdopplung(ref lauf, ref gesamt, ref umdreh, ref kopf, ref Public50.BS1zwbld, ref zaufdf, ref Public50.BS1aufdf, ref zaufd, ref Public50.BS1aufd,
+                    ref Public50.BS1iverb, ref Public50.BS1zkverb);
                 for (short feld = 1; feld <= Public50.BSz.feldueb; feld++)
                 {
                     Tfeldueberblick ueb = Public50.BSfeldueb[feld];
