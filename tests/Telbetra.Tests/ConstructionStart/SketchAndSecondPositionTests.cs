@@ -12,7 +12,8 @@ using DesignPictureBox = Telbetra.Construction.Design.Controls.PictureBox;
 namespace Telbetra.Tests.ConstructionStart
 {
     /// <summary>
-    /// The construction example's canvases: part 001's sketch of the opened position drawn by the drawing slot.
+    /// The construction example's canvases: part 001's sketch of the opened position drawn by the drawing slot; the
+    /// second made-up position (Auftrag.ini Position=2) computed with its mullion and add-on profile.
     /// </summary>
     [Collection("ConstructionStart")]
     public class SketchAndSecondPositionTests
@@ -48,6 +49,31 @@ namespace Telbetra.Tests.ConstructionStart
             {
                 bild.DrawToBitmap(bitmap, new Rectangle(0, 0, 300, 300));
                 Assert.True(Enumerable.Range(0, 300).Count(x => bitmap.GetPixel(x, 150).R < 128) >= 4);
+            }
+        }
+
+        [Fact]
+        public void SecondPositionIsComputedWithItsMullionAndAddOnAndSketched()
+        {
+            Public50.CSaftmerk.posnr = "2";
+            try
+            {
+                Assert.Equal(0, Position.Oeffnen());
+                // The mullion (P82) parts the window into two fields; the add-on profile sits on the bottom side.
+                Assert.Equal(1, Public50.BS1z.PRS);
+                Assert.Equal(2, Public50.BSz.feldueb);
+                Assert.Equal(1, Public50.BS1z.AUFD);
+                List<object> saetze = Skizze.Erstellen();
+                // The mullion's sides (element 1101) at 500 -/+ 41; the add-on's lines (5001) 30 below the frame.
+                Assert.Equal(new[] { 459f, 541f }, saetze.OfType<SKOtyp1>().Where(s => s.element == 1101).Select(s => s.daten[0]).Distinct().OrderBy(x => x));
+                Assert.Equal(1230f, saetze.OfType<SKOtyp1>().Where(s => s.element == 5001).Max(s => Math.Max(s.daten[1], s.daten[3])));
+                // Each field has its sash (element 2001, four sides each).
+                Assert.Equal(8, saetze.OfType<SKOtyp1>().Count(s => s.element == 2001));
+            }
+            finally
+            {
+                Public50.CSaftmerk.posnr = "1";
+                Position.Oeffnen();
             }
         }
     }
