@@ -85,26 +85,27 @@ namespace Telbetra.Examples.ConstructionDesign
         }
 
         /// <summary>
-        /// The overall dimensions part 001 lists (SKO_vermassungGesamt), each as a dimension line beside its edge, one
-        /// level further out per earlier line on the same side, with its length as the text.
+        /// The overall dimensions part 001 lists (SKO_vermassungGesamt), each as a dimension line beside its edge on the
+        /// side away from the window's middle, one level further out per earlier line on that side, with its length as
+        /// the text.
         /// </summary>
         private static void Vermassen(echtkoord gesamt, float umdreh, pufferheader kopf)
         {
             short anzahl = 0, zzwbld = Public50.BS1z.zwbld;
             aussenmass[] masse = null;
             erf165.SKO_vermassungGesamt(ref gesamt, ref anzahl, ref masse, ref zzwbld, ref Public50.BS1zwbld);
-            Dictionary<char, int> ebenen = new Dictionary<char, int>();
+            Dictionary<int, int> ebenen = new Dictionary<int, int>();
             for (int i = 1; i <= anzahl; i++)
             {
                 echtkoord k = masse[i].koord;
-                char kurs = masse[i].kurs;
+                bool senkrecht = k.ax == k.ex;
+                int seite = senkrecht ? Math.Sign(k.ax + k.ex - gesamt.ax - gesamt.ex) : 2 * Math.Sign(k.ay + k.ey - gesamt.ay - gesamt.ey);
                 int ebene;
-                ebenen.TryGetValue(kurs, out ebene);
-                ebenen[kurs] = ++ebene;
-                float abstand = 120f * ebene;
-                float dx = kurs == '1' ? -abstand : kurs == '5' ? abstand : 0f;
-                float dy = kurs == '3' ? abstand : kurs == '7' ? -abstand : 0f;
-                int winkel = k.ax == k.ex ? 90 : 0;
+                ebenen.TryGetValue(seite, out ebene);
+                ebenen[seite] = ++ebene;
+                float abstand = 120f * ebene * (seite < 0 ? -1 : 1);
+                float dx = senkrecht ? abstand : 0f, dy = senkrecht ? 0f : abstand;
+                int winkel = senkrecht ? 90 : 0;
                 erf161.SKO_vermassung(gesamt, umdreh, 1, ebene, winkel, k.ax + dx, k.ex + dx, k.ay + dy, k.ey + dy, kopf);
                 short textEbene = (short)ebene;
                 double wert = Math.Sqrt((k.ex - k.ax) * (k.ex - k.ax) + (k.ey - k.ay) * (k.ey - k.ay));
