@@ -27,6 +27,11 @@ namespace Telbetra.Examples.ConstructionDesign
         /// </summary>
         public static List<object> Erstellen()
         {
+            // A position read but not computed (order locked) has no frame yet, and no sketch.
+            if (Public50.BS1z.zwbld == 0)
+            {
+                return new List<object>();
+            }
             short lauf = 1;
             echtkoord gesamt = new echtkoord();
             string kz = "A", auswert = " ";
