@@ -94,6 +94,9 @@ namespace Telbetra.Examples.ConstructionDesign
                 Publicg.gtSchalter.bProgrammAenderung = true;
             };
 
+            // The front end's sketch renderer (plain stand-in, Skizze): part 001's sketch of the position on the shown tab's canvas.
+            GuiCallbacks.Grafik_Paint = () => Skizze.Zeichnen(Telbetra.Construction.Design.Forms.Public60.gpicMassbild, Skizze.Erstellen());
+
             // The front end's drawing is not rebuilt; it leaves the run it drew last (1, the position's own material),
             // which the dialogs' pictures read to pick their side tables.
             GuiCallbacks.BILD_darstellen = (ref string was) =>

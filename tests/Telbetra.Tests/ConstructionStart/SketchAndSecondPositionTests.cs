@@ -1,0 +1,80 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using Telbetra.Construction;
+using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Types;
+using Telbetra.Examples.ConstructionDesign;
+using Xunit;
+using DesignPictureBox = Telbetra.Construction.Design.Controls.PictureBox;
+
+namespace Telbetra.Tests.ConstructionStart
+{
+    /// <summary>
+    /// The construction example's canvases: part 001's sketch of the opened position drawn by the drawing slot; the
+    /// second made-up position (Auftrag.ini Position=2) computed with its mullion and add-on profile.
+    /// </summary>
+    [Collection("ConstructionStart")]
+    public class SketchAndSecondPositionTests
+    {
+        public SketchAndSecondPositionTests(ConstructionStartFixture fixture)
+        {
+        }
+
+        [Fact]
+        public void CanvasPaintDrawsTheSketchOfTheComputedPosition()
+        {
+            List<object> saetze = Skizze.Erstellen();
+            // The frame's outer line (element 1001) spans the window, 1000 x 1200; the overall dimensions are its texts.
+            List<SKOtyp1> rahmen = saetze.OfType<SKOtyp1>().Where(s => s.element == 1001).ToList();
+            Assert.Equal(4, rahmen.Count);
+            Assert.Equal(1000f, rahmen.Max(s => Math.Max(s.daten[0], s.daten[2])) - rahmen.Min(s => Math.Min(s.daten[0], s.daten[2])));
+            Assert.Equal(1200f, rahmen.Max(s => Math.Max(s.daten[1], s.daten[3])) - rahmen.Min(s => Math.Min(s.daten[1], s.daten[3])));
+            Assert.Equal(new[] { "1000", "1200" }, saetze.OfType<SKOtyp2>().Select(Skizze.Text).Distinct().OrderBy(t => t));
+
+            // The canvas's paint hands its picture to the drawing slot, which draws the sketch on it.
+            DesignPictureBox bild = new DesignPictureBox { Size = new Size(300, 300), BackColor = Color.White };
+            DesignPictureBox alt = Public60.gpicMassbild;
+            Public60.gpicMassbild = bild;
+            try
+            {
+                GuiCallbacks.Grafik_Paint();
+            }
+            finally
+            {
+                Public60.gpicMassbild = alt;
+            }
+            using (Bitmap bitmap = new Bitmap(300, 300))
+            {
+                bild.DrawToBitmap(bitmap, new Rectangle(0, 0, 300, 300));
+                Assert.True(Enumerable.Range(0, 300).Count(x => bitmap.GetPixel(x, 150).R < 128) >= 4);
+            }
+        }
+
+        [Fact]
+        public void SecondPositionIsComputedWithItsMullionAndAddOnAndSketched()
+        {
+            Public50.CSaftmerk.posnr = "2";
+            try
+            {
+                Assert.Equal(0, Position.Oeffnen());
+                // The mullion (P82) parts the window into two fields; the add-on profile sits on the bottom side.
+                Assert.Equal(1, Public50.BS1z.PRS);
+                Assert.Equal(2, Public50.BSz.feldueb);
+                Assert.Equal(1, Public50.BS1z.AUFD);
+                List<object> saetze = Skizze.Erstellen();
+                // The mullion's sides (element 1101) at 500 -/+ 41; the add-on's lines (5001) 30 below the frame.
+                Assert.Equal(new[] { 459f, 541f }, saetze.OfType<SKOtyp1>().Where(s => s.element == 1101).Select(s => s.daten[0]).Distinct().OrderBy(x => x));
+                Assert.Equal(1230f, saetze.OfType<SKOtyp1>().Where(s => s.element == 5001).Max(s => Math.Max(s.daten[1], s.daten[3])));
+                // Each field has its sash (element 2001, four sides each).
+                Assert.Equal(8, saetze.OfType<SKOtyp1>().Count(s => s.element == 2001));
+            }
+            finally
+            {
+                Public50.CSaftmerk.posnr = "1";
+                Position.Oeffnen();
+            }
+        }
+    }
+}
