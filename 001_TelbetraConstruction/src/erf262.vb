@@ -1387,7 +1387,7 @@ Public Module erf262
     End Sub
 
     ''' <summary>
-    ''' Releases the records side k points to (remark, the three arc pointers, connections) by
+    ''' Releases the records side k points to (remark, the four arc pointers, connections) by
     ''' marking them "F" and zeroing the pointer. A remark or arc pointer past the end of its array
     ''' is left as it is. Connection pointers are always zeroed.
     ''' </summary>
@@ -1411,6 +1411,11 @@ Public Module erf262
         If BS0felds(k).iPtrI > 0 And UBound(BSbogen) >= BS0felds(k).iPtrI Then
             BSbogen(BS0felds(k).iPtrI).kz = "F"
             BS0felds(k).iPtrI = 0
+        End If
+
+        If BS0felds(k).iPtrL > 0 And UBound(BSbogen) >= BS0felds(k).iPtrL Then
+            BSbogen(BS0felds(k).iPtrL).kz = "F"
+            BS0felds(k).iPtrL = 0
         End If
 
         If BS0felds(k).gptr > 0 And UBound(BSbogen) >= BS0felds(k).gptr Then

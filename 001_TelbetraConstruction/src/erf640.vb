@@ -49,6 +49,7 @@ Public Module erf640
             ' after that these arcs could no longer be reached to free them. Minimum with UBound
             ' keeps the loop inside the array when the counter is larger than the array.
             If BSsprfeldseite(i).ptr > 0 Then BSbogen(BSsprfeldseite(i).ptr).kz = "F"
+            If BSsprfeldseite(i).iPtrL > 0 Then BSbogen(BSsprfeldseite(i).iPtrL).kz = "F"
         Next i
 
         'alle EinzelSprossen-Bögen löschen
