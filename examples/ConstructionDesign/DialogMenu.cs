@@ -83,9 +83,10 @@ namespace Telbetra.Examples.ConstructionDesign
             Add(menu, "Einzeltyp", () => new frmEinzelTyp().ShowDialog().ToString());
             Add(menu, "Eckig/rund einfügen", () =>
             {
-                // The capture marks the fields whose insert gets the round top: field 1 of the position.
+                // The capture marks the fields whose insert gets the round top: field 1 of the position; a field that
+                // already has a round insert hands its number, so the dialog edits that one.
                 Public50.BSeinlER[0].sFeld = StringTools.GetString((short)1);
-                bool ok = new frmEckigRund().EingabeEckigRundOk("E");
+                bool ok = new frmEckigRund().EingabeEckigRundOk("E", Public50.BSfeldupd[1].iNrER);
                 if (ok)
                 {
                     GuiCallbacks.SetzePgmAenderung();

@@ -44,6 +44,12 @@ namespace Telbetra.Tests.ConstructionStart
             Assert.StartsWith("Berechnet (F): Glas 732 x ", Status());
             Assert.NotEqual(vorher.Substring(vorher.IndexOf(':')), Status().Substring(Status().IndexOf(':')));
             Assert.Contains(Public50.BS1felds.Skip(1), seite => seite.sTypiER == 'i' && seite.eEinlbrER > 20);
+
+            // Computing again reuses the arcs the last computation released: the arc table does not grow.
+            short boegen = Public50.BSzbogen;
+            m_Host.SelectTab(4);
+            m_Host.SelectTab(0);
+            Assert.Equal(boegen, Public50.BSzbogen);
         }
 
         [Fact]
