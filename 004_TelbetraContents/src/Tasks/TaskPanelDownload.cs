@@ -70,16 +70,16 @@ namespace Telbetra.Contents.Tasks
 
             // On a fault, ContentDownloadCompleted still fires, with the args last stored for this
             // content; they stay null if no matching completion event arrived. A cancelled task
-            // raises nothing here; cancellation is reported only from the cancel button.
+            // raises nothing here; cancellation is reported only from the cancel button. Completion
+            // is raised on the thread that made the panel once it is free, so the task window has
+            // subscribed even when the download ended before.
+            SynchronizationContext context = SynchronizationContext.Current;
             Action<Task> botContinuation = (Task task) =>
             {
                 if (task.IsFaulted)
                 {
                     ApplicationProxy.Current.HandleException(task.Exception.Flatten());
-					if (ContentDownloadCompleted != null)
-					{
-                        ContentDownloadCompleted(this, m_ContentDownloadCompletedEventArgs);
-					}
+                    context.Post(state => ContentDownloadCompleted?.Invoke(this, m_ContentDownloadCompletedEventArgs), null);
 				}
                 else if (task.IsCompleted && !task.IsCanceled)
 				{
@@ -93,10 +93,7 @@ namespace Telbetra.Contents.Tasks
                         thread.Join();
                     }
 
-					if (ContentDownloadCompleted != null)
-					{
-                        ContentDownloadCompleted(this, m_ContentDownloadCompletedEventArgs);
-					}
+                    context.Post(state => ContentDownloadCompleted?.Invoke(this, m_ContentDownloadCompletedEventArgs), null);
 				}
 			};
 

@@ -68,19 +68,18 @@ namespace Telbetra.Contents.Tasks
             // A fault is reported and completion is raised without running the continuation. A
             // success runs the continuation with null, then raises completion. A cancelled task
             // raises nothing here, since the cancel button has already raised
-            // ContentImportCancelled.
+            // ContentImportCancelled. Completion is raised on the thread that made the panel once it
+            // is free, so the task window has subscribed even when the import ended before.
+            SynchronizationContext context = SynchronizationContext.Current;
             Action<Task> contImportCompleted = (task) =>
             {
                 if(task.IsFaulted)
                 {
                     ApplicationProxy.Current.HandleException(task.Exception.Flatten());
 
-                    if (ContentImportCompleted != null)
-                    {
-                        // The args may still be null if the endpoint never reported completion for
-                        // this content.
-                        ContentImportCompleted(this, m_ContentImportCompletedEventArgs);
-                    }
+                    // The args may still be null if the endpoint never reported completion for
+                    // this content.
+                    context.Post(state => ContentImportCompleted?.Invoke(this, m_ContentImportCompletedEventArgs), null);
                 }
                 else if(task.IsCompleted && task.IsCanceled == false)
                 {
@@ -95,10 +94,7 @@ namespace Telbetra.Contents.Tasks
                         ApplicationProxy.Current.HandleException(ex);
                     }
                     
-                    if (ContentImportCompleted != null)
-                    {
-                        ContentImportCompleted(this, m_ContentImportCompletedEventArgs);
-                    }
+                    context.Post(state => ContentImportCompleted?.Invoke(this, m_ContentImportCompletedEventArgs), null);
                 }
             };
 

@@ -95,6 +95,12 @@ namespace Telbetra.Tests.Notification
         {
             using (var service = new NotificationService())
             {
+                // A download first: the task window has been shown when the import's rows are added.
+                Task<ServiceResult> call = service.Call("show_contents");
+                NotificationService.Click(ContentDialog, 24, 183);      // Updates: 9.0.0.0
+                NotificationService.Click("^Herunterladen$");
+                NotificationService.Result(call);
+
                 string target = Path.Combine(service.Directory, "offline");
                 NotificationService.Result(service.Call("prepare_external_download", "target_directory=" + target));
 
@@ -116,7 +122,7 @@ namespace Telbetra.Tests.Notification
                 var manager = new ExternalDownloadManager();
                 manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
 
-                Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
+                call = service.Call("import_external_download", "target_directory=" + folder);
                 Assert.Equal("True", Value(NotificationService.Result(call), "has_update"));
                 NotificationService.Pump(() => File.Exists(Path.Combine(service.Downloaded, "Telbetra_Fix_1", "Files", "fix.txt")));
                 Assert.True(File.Exists(Path.Combine(service.Downloaded, "setup.txt")));
