@@ -26,7 +26,17 @@ namespace Telbetra.Examples.StsCall
 
             if (args[0] == "terminate")
             {
-                bool accepted = client.RequestTerminate(args.Length > 1 && args[1] == "--required");
+                bool accepted;
+                try
+                {
+                    accepted = client.RequestTerminate(args.Length > 1 && args[1] == "--required");
+                }
+                catch (Exception ex)
+                {
+                    Console.WriteLine("terminate: failed");
+                    Console.WriteLine(ex.ToString());
+                    return 1;
+                }
                 Console.WriteLine("terminate: " + (accepted ? "accepted" : "refused"));
                 return accepted ? 0 : 1;
             }

@@ -62,9 +62,13 @@ namespace Telbetra.Contents.Tasks
                 // termination is held back.
                 if (cancellationTokenSources.Length > 0)
                 {
-                    // A window shown modeless must be hidden before it can be shown modally.
-                    taskManager.Dialog.Hide();
-                    taskManager.Dialog.ShowDialog();
+                    // A window shown modeless must be hidden before it can be shown modally; one
+                    // already shown modally (an import) is left as it is.
+                    if (!taskManager.Dialog.Modal)
+                    {
+                        taskManager.Dialog.Hide();
+                        taskManager.Dialog.ShowDialog();
+                    }
 
                     return false;
                 }

@@ -161,6 +161,36 @@ namespace Telbetra.Tests.Notification
             }
         }
 
+        [Fact]
+        public void TerminateIsRefusedWhileTheImportWindowIsModal()
+        {
+            using (var service = new NotificationService())
+            {
+                string target = Path.Combine(service.Directory, "offline");
+                string folder = Path.Combine(target, "download_extern");
+                NotificationService.Result(service.Call("prepare_external_download", "target_directory=" + target));
+                var manager = new ExternalDownloadManager();
+                manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
+
+                // The hotfix's cabinet is missing: its import fails and is reported while the task window is modal.
+                File.Delete(Directory.GetFiles(folder, "Telbetra_Fix_1.content", SearchOption.AllDirectories)[0]);
+                Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
+                NotificationService.Window("^OK$");
+                Assert.False(service.Client.RequestTerminate(false));
+                NotificationService.Pump(() =>
+                {
+                    if (NotificationService.IsShown("^OK$"))
+                    {
+                        NotificationService.Click("^OK$");
+                    }
+                    return call.IsCompleted;
+                });
+                NotificationService.Result(call);
+                Assert.True(service.Client.RequestTerminate(false));
+                Assert.True(service.Ended());
+            }
+        }
+
         private static string Value(ServiceResult result, string name)
         {
             ExchangeItemValue value;
