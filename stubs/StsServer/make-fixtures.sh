@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Stands in for the content repository of the STS content server: builds a test repository of released
-# contents per schema (sts.md 6.5-6.8), signed with a self-made certificate (openssl), cabinets made with gcab,
+# contents per schema (a folder per content: its files, their .sig signatures, the certificate and release.xml with
+# language, status kind, status, tags and release time), signed with a self-made certificate (openssl), cabinets made with gcab,
 # hotfix cabs Authenticode-signed with osslsigncode. The Licenses schema gets nothing (the server always refuses it).
 # Usage: make-fixtures.sh <dir>   -> <dir>/repository (schema server + FTP root), <dir>/keys
 set -euo pipefail

@@ -1,5 +1,6 @@
 // Stands in for the STS schema server: the project's own WCF contract Telbetra.STS.Shared.Web.IServerSchemaWebEndpoint
-// answered from the repository folder (sts.md 6.3). The StsVer header the client means to send is not required.
+// answered from the repository folder (released contents newest first, newer than the client's status per language,
+// by tag; supported languages; content access and availability). The StsVer header the client means to send is not required.
 using System.Linq;
 using System.ServiceModel;
 using Telbetra.STS.Shared;
