@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
@@ -172,19 +173,13 @@ namespace Telbetra.Tests.Notification
                 var manager = new ExternalDownloadManager();
                 manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
 
-                // The hotfix's cabinet is missing: its import fails and is reported while the task window is modal.
-                File.Delete(Directory.GetFiles(folder, "Telbetra_Fix_1.content", SearchOption.AllDirectories)[0]);
+                // A pipe in the hotfix's folder holds its import (every file of the folder is copied) until it is written.
+                string pipe = Path.Combine(Path.GetDirectoryName(Directory.GetFiles(folder, "Telbetra_Fix_1.content", SearchOption.AllDirectories)[0]), "hold");
+                Process.Start("mkfifo", "\"" + pipe + "\"").WaitForExit();
                 Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
-                NotificationService.Window("^OK$");
+                NotificationService.Window("^Laufende Aufgaben$");
                 Assert.False(service.Client.RequestTerminate(false));
-                NotificationService.Pump(() =>
-                {
-                    if (NotificationService.IsShown("^OK$"))
-                    {
-                        NotificationService.Click("^OK$");
-                    }
-                    return call.IsCompleted;
-                });
+                File.WriteAllText(pipe, "held");
                 NotificationService.Result(call);
                 Assert.True(service.Client.RequestTerminate(false));
                 Assert.True(service.Ended());
