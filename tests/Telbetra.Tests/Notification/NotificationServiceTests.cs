@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
@@ -95,6 +96,12 @@ namespace Telbetra.Tests.Notification
         {
             using (var service = new NotificationService())
             {
+                // A download first: the task window has been shown when the import's rows are added.
+                Task<ServiceResult> call = service.Call("show_contents");
+                NotificationService.Click(ContentDialog, 24, 183);      // Updates: 9.0.0.0
+                NotificationService.Click("^Herunterladen$");
+                NotificationService.Result(call);
+
                 string target = Path.Combine(service.Directory, "offline");
                 NotificationService.Result(service.Call("prepare_external_download", "target_directory=" + target));
 
@@ -116,7 +123,7 @@ namespace Telbetra.Tests.Notification
                 var manager = new ExternalDownloadManager();
                 manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
 
-                Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
+                call = service.Call("import_external_download", "target_directory=" + folder);
                 Assert.Equal("True", Value(NotificationService.Result(call), "has_update"));
                 NotificationService.Pump(() => File.Exists(Path.Combine(service.Downloaded, "Telbetra_Fix_1", "Files", "fix.txt")));
                 Assert.True(File.Exists(Path.Combine(service.Downloaded, "setup.txt")));
@@ -150,6 +157,30 @@ namespace Telbetra.Tests.Notification
                 // Accepted once the download is over, also while a dialog is open.
                 service.Call("show_contents");
                 NotificationService.Window(ContentDialog);
+                Assert.True(service.Client.RequestTerminate(false));
+                Assert.True(service.Ended());
+            }
+        }
+
+        [Fact]
+        public void TerminateIsRefusedWhileTheImportWindowIsModal()
+        {
+            using (var service = new NotificationService())
+            {
+                string target = Path.Combine(service.Directory, "offline");
+                string folder = Path.Combine(target, "download_extern");
+                NotificationService.Result(service.Call("prepare_external_download", "target_directory=" + target));
+                var manager = new ExternalDownloadManager();
+                manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
+
+                // A pipe in the hotfix's folder holds its import (every file of the folder is copied) until it is written.
+                string pipe = Path.Combine(Path.GetDirectoryName(Directory.GetFiles(folder, "Telbetra_Fix_1.content", SearchOption.AllDirectories)[0]), "hold");
+                Process.Start("mkfifo", "\"" + pipe + "\"").WaitForExit();
+                Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
+                NotificationService.Window("^Laufende Aufgaben$");
+                Assert.False(service.Client.RequestTerminate(false));
+                File.WriteAllText(pipe, "held");
+                NotificationService.Result(call);
                 Assert.True(service.Client.RequestTerminate(false));
                 Assert.True(service.Ended());
             }
