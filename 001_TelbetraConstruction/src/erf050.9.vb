@@ -64,7 +64,8 @@ Partial Public Module erf050
                 Case "H"
                     PLSB_EINL_HDHZ()
                 Case "J"
-                    PLSB_ZulSTDK_Flg_SprU()
+                    ' Checks the bars' aluminium variants (SSHsprvar) in the alu shell's sash systems (fsys(2)): with that pass only.
+                    If iBis = 2 Then PLSB_ZulSTDK_Flg_SprU()
                     If CSaftmerk.material.IsWoodOrWoodAluminum Then PLSB_PruefeAufgeklebteSprossen(True)
                 Case "K"
                     For d = iVon To iBis
