@@ -299,7 +299,7 @@ Partial Public Module erf635
         Dim i, iForm, iFarbe, z As Short
         Dim peX, peY As Single
         Dim sx, ex, sy, ey As Single
-        Dim g_EchtP1 As echtkoord
+        Dim g_EchtP1 As New echtkoord
 
         iFarbe = 0
         iForm = 0
