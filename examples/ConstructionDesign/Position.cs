@@ -128,7 +128,7 @@ namespace Telbetra.Examples.ConstructionDesign
 
         /// <summary>
         /// Position 2 (Auftrag.ini Position=2): a two-field window, 1000 x 1200, split by a mullion at 500, each field
-        /// with the sash of position 1.
+        /// with the sash of position 1, a glazing bar in the first field and an add-on profile at the bottom.
         /// </summary>
         private static void Position2(List<byte> kd)
         {
@@ -182,6 +182,17 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(feld.flgsystem[0].y, "F70");
             Text(feld.beschlag.y, "DK");
             Block(kd, 22, feld.Serialize(), feld.Serialize());
+            // A vertical glazing bar (type 70, in the middle: its place left empty is 1/2) of bar variant 1 in the
+            // first field (the field of sash A1; its overview number leads the field key).
+            UMsprosse sprosse = new UMsprosse();
+            sprosse.typeingabe.y = BitConverter.GetBytes((short)70);
+            sprosse.anzahl[0].y = BitConverter.GetBytes((short)1);
+            // Its place (mass 1) is measured across the bar field itself (bits 0-1: 3) from its left (bits 2-3: 3).
+            sprosse.ezlage.bezug = 0x0F;
+            Text(sprosse.variante[0].y, "1");
+            Text(sprosse.flgid.y, "A1");
+            sprosse.feld.y[0] = 1;
+            Block(kd, 33, sprosse.Serialize());
         }
 
         private static byte[] Teilung(char typ1, short nr1, short koord1, char typ2, short nr2, short koord2)

@@ -13,7 +13,7 @@ namespace Telbetra.Tests.ConstructionStart
 {
     /// <summary>
     /// The construction example's canvases: part 001's sketch of the opened position drawn by the drawing slot; the
-    /// second made-up position (Auftrag.ini Position=2) computed with its mullion and add-on profile.
+    /// second made-up position (Auftrag.ini Position=2) computed with its mullion, add-on profile and glazing bar.
     /// </summary>
     [Collection("ConstructionStart")]
     public class SketchAndSecondPositionTests
@@ -53,7 +53,7 @@ namespace Telbetra.Tests.ConstructionStart
         }
 
         [Fact]
-        public void SecondPositionIsComputedWithItsMullionAndAddOnAndSketched()
+        public void SecondPositionIsComputedWithItsMullionAddOnAndBarAndSketched()
         {
             Public50.CSaftmerk.posnr = "2";
             try
@@ -63,12 +63,19 @@ namespace Telbetra.Tests.ConstructionStart
                 Assert.Equal(1, Public50.BS1z.PRS);
                 Assert.Equal(2, Public50.BSz.feldueb);
                 Assert.Equal(1, Public50.BS1z.AUFD);
+                // The glazing bar of the first field (bar variant 1, profile S26) is in part 001's bar table.
+                Assert.Equal(1, Public50.BSz.sprosse);
                 List<object> saetze = Skizze.Erstellen();
                 // The mullion's sides (element 1101) at 500 -/+ 41; the add-on's lines (5001) 30 below the frame.
                 Assert.Equal(new[] { 459f, 541f }, saetze.OfType<SKOtyp1>().Where(s => s.element == 1101).Select(s => s.daten[0]).Distinct().OrderBy(x => x));
                 Assert.Equal(1230f, saetze.OfType<SKOtyp1>().Where(s => s.element == 5001).Max(s => Math.Max(s.daten[1], s.daten[3])));
                 // Each field has its sash (element 2001, four sides each).
                 Assert.Equal(8, saetze.OfType<SKOtyp1>().Count(s => s.element == 2001));
+                // The bar's two sides (element 2201), 26 apart, upright in the middle of the first field's glass.
+                List<SKOtyp1> sprosse = saetze.OfType<SKOtyp1>().Where(s => s.element == 2201).ToList();
+                Assert.Equal(2, sprosse.Count);
+                Assert.All(sprosse, s => Assert.Equal(s.daten[0], s.daten[2]));
+                Assert.Equal(26f, sprosse.Max(s => s.daten[0]) - sprosse.Min(s => s.daten[0]), 3);
             }
             finally
             {
