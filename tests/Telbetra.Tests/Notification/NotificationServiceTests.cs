@@ -101,6 +101,7 @@ namespace Telbetra.Tests.Notification
                 NotificationService.Click(ContentDialog, 24, 183);      // Updates: 9.0.0.0
                 NotificationService.Click("^Herunterladen$");
                 NotificationService.Result(call);
+                NotificationService.Pump(() => !NotificationService.IsShown("^Laufende Aufgaben$"));
 
                 string target = Path.Combine(service.Directory, "offline");
                 NotificationService.Result(service.Call("prepare_external_download", "target_directory=" + target));
@@ -173,13 +174,13 @@ namespace Telbetra.Tests.Notification
                 var manager = new ExternalDownloadManager();
                 manager.ExecuteAsync(folder, manager.GetReleasedContents(folder)).Wait();
 
-                // A pipe in the hotfix's folder holds its import (every file of the folder is copied) until it is written.
+                // A pipe in the hotfix's folder holds its import (every file of the folder is copied) until it is opened for writing.
                 string pipe = Path.Combine(Path.GetDirectoryName(Directory.GetFiles(folder, "Telbetra_Fix_1.content", SearchOption.AllDirectories)[0]), "hold");
                 Process.Start("mkfifo", "\"" + pipe + "\"").WaitForExit();
                 Task<ServiceResult> call = service.Call("import_external_download", "target_directory=" + folder);
                 NotificationService.Window("^Laufende Aufgaben$");
                 Assert.False(service.Client.RequestTerminate(false));
-                File.WriteAllText(pipe, "held");
+                File.Open(pipe, FileMode.Open, FileAccess.Write).Dispose();
                 NotificationService.Result(call);
                 Assert.True(service.Client.RequestTerminate(false));
                 Assert.True(service.Ended());
