@@ -49,6 +49,13 @@ namespace Telbetra.Examples.ConstructionDesign
         {
             string datei = Erf005.PGM_Auftragsdateiname();
             Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(datei)));
+            // The order file of the position opened before is closed as part 001 closes its files, so that it is
+            // written anew with the base data of this position.
+            if (Public50.CSoffen[5])
+            {
+                int laengeClose = 0;
+                Dec60g.BTRCALL(1, Public50.gtCSblk[5].y, null, ref laengeClose, null, 0, 0);
+            }
             File.Delete(datei);
             short schluessel = (short)Erf005.PGM_BelegSchluessel("KD", true, 1).Length;
             BtrieveCreate layout = new BtrieveCreate();
