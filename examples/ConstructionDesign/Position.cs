@@ -78,6 +78,16 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(gd.sKunstFluegelsystem.y, "F70");
             Text(gd.sKunstVgTab.y, "VG24");
             Text(gd.sBeschlagsGruppe.y, "DK1");
+            if (Public50.CSaftmerk.posnr == "2")
+            {
+                // Position 2's insect screen system (J14): system FG-ALU, design SP (the tension frame), no operation,
+                // white fabric and rails.
+                Text(gd.sSystemF.y, "FG-ALU");
+                Text(gd.sSystemAusfF.y, "SP");
+                Text(gd.sBedienArtF.y, "OHNE");
+                Text(gd.sGewebeFarbe.y, "WEISS");
+                Text(gd.sSchienenFarbe.y, "WEISS");
+            }
             Satz("GD", false, 0, gd.Serialize());
             // The order's fitting data: the fitting group of the base data.
             Satz("BS", false, 0, System.Text.Encoding.Unicode.GetBytes("DK1"));
@@ -135,7 +145,8 @@ namespace Telbetra.Examples.ConstructionDesign
 
         /// <summary>
         /// Position 2 (Auftrag.ini Position=2): a two-field window, 1000 x 1200, split by a mullion at 500, each field
-        /// with the sash of position 1, a glazing bar in the first field and an add-on profile at the bottom.
+        /// with the sash of position 1, a glazing bar in the first field and an add-on profile at the bottom; an insect
+        /// screen on the first field.
         /// </summary>
         private static void Position2(List<byte> kd)
         {
@@ -200,6 +211,15 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(sprosse.flgid.y, "A1");
             sprosse.feld.y[0] = 1;
             Block(kd, 33, sprosse.Serialize());
+            // An insect screen (J14, block 59) of design SP, measured on its field (basis 1): the first field, which part 001
+            // numbers level 1, rank 1.
+            UManbauteJF gitter = new UManbauteJF();
+            gitter.iMassBasis.y = BitConverter.GetBytes((short)1);
+            gitter.iIdNr[0].y = BitConverter.GetBytes((short)1);
+            gitter.iIdNr[1].y = BitConverter.GetBytes((short)1);
+            Text(gitter.sSysAusf.y, "SP");
+            Text(gitter.sBedArt.y, "OHNE");
+            Block(kd, 59, gitter.Serialize());
         }
 
         private static byte[] Teilung(char typ1, short nr1, short koord1, char typ2, short nr2, short koord2)

@@ -13,7 +13,8 @@ namespace Telbetra.Tests.ConstructionStart
 {
     /// <summary>
     /// The construction example's canvases: part 001's sketch of the opened position drawn by the drawing slot; the
-    /// second made-up position (Auftrag.ini Position=2) computed with its mullion, add-on profile and glazing bar.
+    /// second made-up position (Auftrag.ini Position=2) computed with its mullion, add-on profile, glazing bar and
+    /// insect screen.
     /// </summary>
     [Collection("ConstructionStart")]
     public class SketchAndSecondPositionTests
@@ -65,6 +66,9 @@ namespace Telbetra.Tests.ConstructionStart
                 Assert.Equal(1, Public50.BS1z.AUFD);
                 // The glazing bar of the first field (bar variant 1, profile S26) is in part 001's bar table.
                 Assert.Equal(1, Public50.BSz.sprosse);
+                // The insect screen (J14) is one screen area, on the first field: up to the mullion's axis at 500.
+                Assert.Equal(1, Public50.BSallgF[0].iBer);
+                Assert.Equal(new[] { 0f, 500f }, new[] { Public50.BSbereichF[1].tUmriss.ax, Public50.BSbereichF[1].tUmriss.ex });
                 List<object> saetze = Skizze.Erstellen();
                 // The mullion's sides (element 1101) at 500 -/+ 41; the add-on's lines (5001) 30 below the frame.
                 Assert.Equal(new[] { 459f, 541f }, saetze.OfType<SKOtyp1>().Where(s => s.element == 1101).Select(s => s.daten[0]).Distinct().OrderBy(x => x));
