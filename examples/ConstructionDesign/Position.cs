@@ -176,12 +176,18 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(anbau.profnr.y, "A30");
             anbau.breite.y = BitConverter.GetBytes(30f);
             Block(kd, 20, anbau.Serialize());
+            // Each field's record under its layer and rank as part 001 numbers the fields (layer 1, ranks 1 and 2), so
+            // that its sash system and type are taken for that field.
             UMfeldupdate feld = new UMfeldupdate();
-            feld.ebene = (byte)'A';
-            feld.rang = (byte)'1';
+            feld.ebene = 1;
+            feld.rang = 1;
             Text(feld.flgsystem[0].y, "F70");
             Text(feld.beschlag.y, "DK");
-            Block(kd, 22, feld.Serialize(), feld.Serialize());
+            // Each field's single type: F1 (a single-sash turn-tilt window) of the type previews.
+            Text(feld.flgtyp.y, "F1");
+            byte[] feld1 = feld.Serialize();
+            feld.rang = 2;
+            Block(kd, 22, feld1, feld.Serialize());
             // A vertical glazing bar (type 70, in the middle: its place left empty is 1/2) of bar variant 1 in the
             // first field (the field of sash A1; its overview number leads the field key).
             UMsprosse sprosse = new UMsprosse();

@@ -49,6 +49,8 @@ namespace Telbetra.Examples.ConstructionDesign
             Public50.CSaftmerk.posnr = Lesen(auftrag, "Auftrag", "Position");
             Public50.CSaftmerk.bearbeiter = Lesen(auftrag, "Auftrag", "Bearbeiter");
             Public50.CSaftmerk.gstatus = (char)Kernel32.GetPrivateProfileInt("Auftrag", "Status", 0, auftrag);
+            // The order's program version (4: captured with single types, whose data part 001 takes from the type previews).
+            Public50.CSaftmerk.pgmversion = (char)('0' + Kernel32.GetPrivateProfileInt("Auftrag", "Programmversion", 0, auftrag));
 
             // The door-leaf configurators of the front end's settings, one entry per supplier (FLLG_IdxKonfigurator).
             string konfiguratoren = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tuerkonfiguratoren.ini");

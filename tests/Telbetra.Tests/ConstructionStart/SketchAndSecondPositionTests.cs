@@ -56,9 +56,15 @@ namespace Telbetra.Tests.ConstructionStart
         public void SecondPositionIsComputedWithItsMullionAddOnAndBarAndSketched()
         {
             Public50.CSaftmerk.posnr = "2";
+            Public50.CSaftmerk.pgmversion = '4';
             try
             {
                 Assert.Equal(0, Position.Oeffnen());
+                // Program version 4: each field's single type F1 with its description, element id and price table.
+                Thandeleinzeltyp typ = Public50.SSeinzeltyp[Public50.BSfeldupd[2].etptr];
+                Assert.Equal("Dreh-Kipp-Fenster einflügelig", typ.sBez.ToString().Trim());
+                Assert.Equal("E-F1", typ.sElementKennung.ToString().Trim());
+                Assert.Equal("PT-KUNSTSTOFF", Public50.SSpreistab[typ.ptrPrtab].kbez.ToString().Trim());
                 // The mullion (P82) parts the window into two fields; the add-on profile sits on the bottom side.
                 Assert.Equal(1, Public50.BS1z.PRS);
                 Assert.Equal(2, Public50.BSz.feldueb);
@@ -80,6 +86,7 @@ namespace Telbetra.Tests.ConstructionStart
             finally
             {
                 Public50.CSaftmerk.posnr = "1";
+                Public50.CSaftmerk.pgmversion = '0';
                 Position.Oeffnen();
             }
         }
