@@ -129,8 +129,7 @@ namespace Telbetra.Tests.ConstructionStart
         [Fact]
         public void DoorLeafConfiguratorFetchesTheConfigurationMadeAtThePartner()
         {
-            ToolStripItem entry = m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
-                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == "Türkonfigurator");
+            ToolStripItem entry = Entry(m_Host, "Türkonfigurator");
             List<string> messages = Answer(entry.PerformClick,
                 dialog => ((Button)dialog.Controls.Find("cmdKonfStart", true)[0]).PerformClick(),
                 dialog =>
@@ -152,6 +151,15 @@ namespace Telbetra.Tests.ConstructionStart
             // The dialog returns the fetched configuration on field 1 of the computed position; part 001 filled its items.
             Assert.Equal("Türkonfigurator: True, DORMENIA Feld 1 704 x 884 DM 5", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
             Assert.Contains(Public50.BSfuellitem, item => item.iId == 16 && item.sItem == "704\u0001884");
+        }
+
+        /// <summary>
+        /// The entry of the host's "Dialoge" menu with the given text.
+        /// </summary>
+        internal static ToolStripItem Entry(HostForm host, string text)
+        {
+            return host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
+                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
         }
 
         internal static void Ok(Form form, string field, string text)

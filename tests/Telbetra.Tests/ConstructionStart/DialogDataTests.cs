@@ -96,9 +96,7 @@ namespace Telbetra.Tests.ConstructionStart
 
         private string Open(string text, Action<Form> step)
         {
-            ToolStripItem entry = m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
-                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
-            Assert.Empty(ConstructionStartTests.Answer(entry.PerformClick, step));
+            Assert.Empty(ConstructionStartTests.Answer(ConstructionStartTests.Entry(m_Host, text).PerformClick, step));
             return m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text;
         }
 

@@ -55,7 +55,7 @@ namespace Telbetra.Tests.ConstructionStart
             CallbackSlots.Report = name => seen.Add(Public50.xiProgramm + " " + Application.OpenForms.OfType<frmAnalysis>().Count());
             try
             {
-                Entry("Dialoge", "Analyse").PerformClick();
+                ConstructionStartTests.Entry(m_Host, "Analyse").PerformClick();
             }
             finally
             {
@@ -75,12 +75,6 @@ namespace Telbetra.Tests.ConstructionStart
             GuiCallbacks.GetFittingTemplateInputService();
             Assert.Equal("Callback: GetFittingTemplateInputService: DK 860 x 1060, Griff 0", CallbackText());
             Assert.Equal(0, Public50.xiFehlanz);
-        }
-
-        private ToolStripItem Entry(string menu, string text)
-        {
-            return m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
-                .Single(m => m.Text == menu).DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
         }
 
         private void Click(string button)

@@ -36,7 +36,7 @@ namespace Telbetra.Tests.ConstructionStart
             string vorher = Status();
 
             // The round insert on field 1 with a rise of 5, then the user goes back to the overview.
-            Answer(Entry("Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "5"));
+            Answer(Entry(m_Host, "Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "5"));
             Assert.True(Publicg.gtSchalter.bProgrammAenderung);
             m_Host.SelectTab(0);
 
@@ -55,7 +55,7 @@ namespace Telbetra.Tests.ConstructionStart
         [Fact]
         public void ClosingTheEditedPositionAsksWhetherToSaveAndGoesThrough()
         {
-            Answer(Entry("Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "8"));
+            Answer(Entry(m_Host, "Eckig/rund einfügen").PerformClick, form => Ok(form, "ediEckigRundStich", "8"));
             // The window stays for the other tests: it is held after the position closed.
             bool durch = false;
             EventHandler<FormClosingEventArgs> halten = (sender, e) =>
@@ -95,12 +95,6 @@ namespace Telbetra.Tests.ConstructionStart
         private string Status()
         {
             return m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text;
-        }
-
-        private ToolStripItem Entry(string text)
-        {
-            return m_Host.Controls.OfType<ToolStrip>().SelectMany(strip => strip.Items.OfType<ToolStripDropDownButton>())
-                .Single(menu => menu.Text == "Dialoge").DropDownItems.Cast<ToolStripItem>().Single(item => item.Text == text);
         }
     }
 }
