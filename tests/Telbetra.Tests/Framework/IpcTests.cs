@@ -15,26 +15,31 @@ namespace Telbetra.Tests.Framework
         [Fact]
         public void AHostInAnotherProcessAnswersOnItsUiThreadAndTerminates()
         {
-            string name = "TbTest" + Process.GetCurrentProcess().Id;
+            string name = "TbTest" + Guid.NewGuid().ToString("N");
             string host = Path.Combine(Path.GetDirectoryName(new Uri(typeof(IpcTests).Assembly.CodeBase).LocalPath), "Telbetra.Tests.FrameworkHost.exe");
-            var startInfo = new ProcessStartInfo("mono", "\"" + host + "\" " + name) { UseShellExecute = false };
+            var startInfo = new ProcessStartInfo("mono", "\"" + host + "\" " + name) { UseShellExecute = false, RedirectStandardError = true };
+            var errors = new System.Text.StringBuilder();
             using (Process process = Process.Start(startInfo))
             {
                 try
                 {
                     // The host is asked until it listens, instead of reading its "ready" line: under Mono that read
-                    // now and then ended at once (null) while the other tests of this process ran.
+                    // now and then ended at once (null) while the other tests of this process ran, and once in CI
+                    // HasExited was true after 81 ms; so only the time ends the wait, and a host that did end
+                    // shows its exit code and error output.
+                    process.ErrorDataReceived += (sender, e) => errors.AppendLine(e.Data);
+                    process.BeginErrorReadLine();
                     var data = new ExchangeItemDictionary("service_data");
                     data.Add(new ExchangeItemValue("text", "Hallo"));
                     ServiceResult result;
                     DateTime end = DateTime.Now.AddSeconds(20);
                     while (!(result = ServiceClientRegistry.Instance[name].RequestService(new ServiceRequest("echo", data))).ServiceReturn
-                        && !process.HasExited && DateTime.Now < end)
+                        && DateTime.Now < end)
                     {
                         System.Threading.Thread.Sleep(100);
                     }
 
-                    Assert.True(result.ServiceReturn, Convert.ToString(result.Error));
+                    Assert.True(result.ServiceReturn, result.Error + (process.HasExited ? " host ended: " + process.ExitCode + " " + errors : string.Empty));
                     ExchangeItemValue text, thread;
                     result.Data.TryGetValue("text", out text);
                     result.Data.TryGetValue("thread", out thread);
@@ -72,7 +77,7 @@ namespace Telbetra.Tests.Framework
         [Fact]
         public void SeveralHostsInOneProcessEachAnswer()
         {
-            string prefix = "TbTestHost" + Process.GetCurrentProcess().Id;
+            string prefix = "TbTestHost" + Guid.NewGuid().ToString("N");
             using (var first = new NameHost(prefix + "A"))
             using (var second = new NameHost(prefix + "B"))
             {
