@@ -133,10 +133,10 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             Block(kd, 5, ecken.ToArray());
             Block(kd, 6, Mass(1000), Mass(1200));
-            // The field's sash: sash system F70 with the fitting group of the base data.
+            // The field's sash, under the field's layer and rank as part 001 numbers it (1/1): sash system F70 with the fitting group of the base data.
             UMfeldupdate feld = new UMfeldupdate();
-            feld.ebene = (byte)'A';
-            feld.rang = (byte)'1';
+            feld.ebene = 1;
+            feld.rang = 1;
             Text(feld.flgsystem[0].y, "F70");
             Text(feld.beschlag.y, "DK");
             Block(kd, 22, feld.Serialize());
