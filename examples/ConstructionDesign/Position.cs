@@ -133,7 +133,8 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             Block(kd, 5, ecken.ToArray());
             Block(kd, 6, Mass(1000), Mass(1200));
-            // The field's sash, under the field's layer and rank as part 001 numbers it (1/1): sash system F70 with the fitting group of the base data.
+            // The field's sash, under the field's layer and rank as part 001 numbers it (1/1): sash system F70 with the
+            // fitting group of the base data.
             UMfeldupdate feld = new UMfeldupdate();
             feld.ebene = 1;
             feld.rang = 1;
