@@ -67,6 +67,7 @@ namespace Telbetra.Contents.Tasks
                     if (!taskManager.Dialog.Modal)
                     {
                         taskManager.Dialog.Hide();
+                        taskManager.Dialog.Enabled = true;      // see Show(bool)
                         taskManager.Dialog.ShowDialog();
                     }
 
@@ -101,6 +102,7 @@ namespace Telbetra.Contents.Tasks
             if (cancellationTokenSources.Length > 0)
             {
                 Dialog.Hide();
+                Dialog.Enabled = true;                  // see Show(bool)
                 Dialog.ShowDialog();
             }
             else
@@ -127,7 +129,10 @@ namespace Telbetra.Contents.Tasks
             {
                 Dialog.TopMost = true;
 
+                // Under Mono a window shown modeless and then modally stays disabled after ShowDialog returns, and a
+                // disabled window can't be shown modally again: it is enabled each time it is shown modally.
                 Dialog.Hide();
+                Dialog.Enabled = true;
                 Dialog.ShowDialog();
             }
             else

@@ -129,6 +129,11 @@ namespace Telbetra.Tests.Notification
                 NotificationService.Pump(() => File.Exists(Path.Combine(service.Downloaded, "Telbetra_Fix_1", "Files", "fix.txt")));
                 Assert.True(File.Exists(Path.Combine(service.Downloaded, "setup.txt")));
                 Assert.True(File.Exists(Path.Combine(service.Downloaded, "prerequisites", "9.0.0.0", "prereq.txt")));
+
+                // The window shown modeless for the download is shown modally again: a second import, then a plain terminate.
+                NotificationService.Result(service.Call("import_external_download", "target_directory=" + folder));
+                Assert.True(service.Client.RequestTerminate(false));
+                Assert.True(service.Ended());
             }
         }
 
