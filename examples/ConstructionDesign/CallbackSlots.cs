@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
 using System.Reflection;
@@ -47,15 +48,16 @@ namespace Telbetra.Examples.ConstructionDesign
             GuiCallbacks.GLS_cmdF1 = index => F1Liste("GLS_cmdF1", 7);
             GuiCallbacks.PRS_F1 = () => F1Liste("PRS_F1", 8);
             // At the close: part 001's fitting analysis of the position's sashes (fitting rebates, the fitting service,
-            // each sash's fitting checked); the status bar shows each sash's fitting, rebate size and handle height.
+            // each sash's fitting checked); the status text shows each sash's fitting, rebate size and handle height.
             GuiCallbacks.GetFittingTemplateInputService = () =>
             {
                 bool holz = Public50.CSaftmerk.material.IsWoodOrWoodAluminum;
                 short klasse = 410;
                 erf031.MBBS_Beschlagsfalz(ref holz, ref klasse);
-                Reported("GetFittingTemplateInputService: " + string.Join(", ", Enumerable.Range(1, Public50.BSz.feldueb).Select(feld =>
+                MainWindowProxy.Instance.StatusBar.Labels[(int)Enu_Statuszeile.TEXT].Text = "Beschläge: " + string.Join(", ", Enumerable.Range(1, Public50.BSz.feldueb).Select(feld =>
                     Public50.BSbeschlag[Public50.BSfeldupd[feld].bptr].kbez.ToString().Trim() + " " + Public50.BSfeldueb[feld].eBeschlBr + " x "
-                    + Public50.BSfeldueb[feld].eBeschlHoe + ", Griff " + Public50.BSfeldupd[feld].eGriffsitz)));
+                    + Public50.BSfeldueb[feld].eBeschlHoe + ", Griff " + Public50.BSfeldupd[feld].eGriffsitz));
+                Reported("GetFittingTemplateInputService");
             };
 
             // The front end's check of a glazing-bar shape's name: a name that is not empty is accepted.
@@ -79,8 +81,8 @@ namespace Telbetra.Examples.ConstructionDesign
                     {
                         erfz04.ALLG_FEHL_auswerten(ref fehler);
                     }
-                    // The panel's status text shows the computed glass of the position's field (the extent of its corners).
-                    Tfeldseite[] seiten = Public50.BS1felds.Skip(1).Take(Public50.BS1fz.fseite).ToArray();
+                    // The panel's status text shows the computed glass of field 1 (the extent of its sides' corners).
+                    List<Tfeldseite> seiten = Feldseiten(1);
                     MainWindowProxy.Instance.StatusBar.Labels[(int)Enu_Statuszeile.TEXT].Text = "Berechnet (" + s_Einstiege[tab] + "): Glas "
                         + (seiten.Max(s => s.glasax) - seiten.Min(s => s.glasax)) + " x " + (seiten.Max(s => s.glasay) - seiten.Min(s => s.glasay));
                 }
@@ -134,6 +136,22 @@ namespace Telbetra.Examples.ConstructionDesign
         /// inserts, glass, bars and fittings); a tab's letters hold the parts that follow from its input.
         /// </summary>
         private static readonly string[] s_Einstiege = { "ULAZPBVTF", "ULAZPBVTF", "ULAZPBVTF", "F", "F", "LAZPBVTF", "F", "F", "LAZPBVTF" };
+
+        /// <summary>
+        /// The sides of field <paramref name="feld"/>: their ring in part 001's BS1felds, from the field's first side.
+        /// </summary>
+        internal static List<Tfeldseite> Feldseiten(short feld)
+        {
+            List<Tfeldseite> seiten = new List<Tfeldseite>();
+            short start = Public50.BSfeldueb[feld].fptr[1], seite = start;
+            do
+            {
+                seiten.Add(Public50.BS1felds[seite]);
+                seite = Public50.BS1felds[seite].wptr;
+            }
+            while (seite != start);
+            return seiten;
+        }
 
         private static void Reported(string name)
         {

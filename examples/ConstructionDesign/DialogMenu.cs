@@ -103,15 +103,8 @@ namespace Telbetra.Examples.ConstructionDesign
                 bearb[1].iFeldNr = feld;
                 bearb[1].bChecked = true;
                 bearb[1].bRechteck = erfz27.ALLG_Feld_Rechteck(ref feld, ref bedingung);
-                // The sash's outside and the glass: the extent of the field's sides (their ring in part 001's BS1felds).
-                List<Tfeldseite> seiten = new List<Tfeldseite>();
-                short start = Public50.BSfeldueb[feld].fptr[1], seite = start;
-                do
-                {
-                    seiten.Add(Public50.BS1felds[seite]);
-                    seite = Public50.BS1felds[seite].wptr;
-                }
-                while (seite != start);
+                // The sash's outside and the glass: the extent of the field's sides.
+                List<Tfeldseite> seiten = CallbackSlots.Feldseiten(feld);
                 bearb[1].eBreite = seiten.Max(s => s.aussen.ex) - seiten.Min(s => s.aussen.ex);
                 bearb[1].eHoehe = seiten.Max(s => s.aussen.ey) - seiten.Min(s => s.aussen.ey);
                 bearb[1].eGlasBreite = seiten.Max(s => s.glasax) - seiten.Min(s => s.glasax);

@@ -146,29 +146,54 @@ namespace Telbetra.Examples.ConstructionDesign
         }
 
         /// <summary>
-        /// Draws the records on the canvas, scaled to fit with y downwards as the records hold it: lines (action 1 and
-        /// its numbered forms 21-25), arcs (4, with aspect 44) as polylines, circles (3), triangles (16) and texts.
+        /// Draws the records on the canvas, scaled to fit the points drawn, with y downwards as the records hold it: lines
+        /// (action 1 and its numbered forms 21-25), arcs (4, with aspect 44) as polylines of one degree steps, circles (3), triangles (16) and texts.
         /// </summary>
         public static void Zeichnen(DesignPictureBox bild, List<object> saetze)
         {
             bild.Clear();
-            List<PointF> punkte = new List<PointF>();
+            List<PointF[]> linien = new List<PointF[]>();
+            List<SKOtyp2> texte = new List<SKOtyp2>();
             foreach (object satz in saetze)
             {
-                SKOtyp1 s1 = satz as SKOtyp1;
-                float[] d = s1 != null ? s1.daten : ((SKOtyp2)satz).daten;
-                int aktion = s1 == null ? 0 : s1.aktion >= 40 ? s1.aktion - 40 : s1.aktion;
-                punkte.Add(new PointF(d[0], d[1]));
-                if (aktion == 4)
+                SKOtyp2 s2 = satz as SKOtyp2;
+                if (s2 != null)
                 {
-                    punkte.Add(new PointF(d[3], d[4]));
-                    punkte.Add(new PointF(d[5], d[6]));
+                    if (s2.aktion != 13)
+                    {
+                        texte.Add(s2);
+                    }
+                    continue;
                 }
-                else if (s1 != null && aktion != 3)
+                SKOtyp1 s = (SKOtyp1)satz;
+                float[] d = s.daten;
+                int aktion = s.aktion >= 40 ? s.aktion - 40 : s.aktion;
+                if (aktion == 1 || (aktion >= 21 && aktion <= 25))
                 {
-                    punkte.Add(new PointF(d[2], d[3]));
+                    linien.Add(new[] { new PointF(d[0], d[1]), new PointF(d[2], d[3]) });
+                }
+                else if (aktion == 3 || aktion == 4)
+                {
+                    // Counter-clockwise (y upwards) from the record's first angle to its second, as part 001 writes them
+                    // (SKO_LinieBogenKreis); a circle goes all round.
+                    double von = aktion == 3 ? 0 : s.wink[0], bis = aktion == 3 ? 360 : s.wink[1];
+                    if (bis <= von)
+                    {
+                        bis += 360;
+                    }
+                    int schritte = (int)Math.Ceiling(bis - von);
+                    linien.Add(Enumerable.Range(0, schritte + 1).Select(i =>
+                    {
+                        double w = (von + (bis - von) * i / schritte) * Math.PI / 180;
+                        return new PointF(d[0] + d[2] * (float)Math.Cos(w), d[1] - d[2] * (float)Math.Sin(w));
+                    }).ToArray());
+                }
+                else if (aktion == 16)
+                {
+                    linien.Add(new[] { new PointF(d[0], d[1]), new PointF(d[2], d[3]), new PointF(d[4], d[5]), new PointF(d[0], d[1]) });
                 }
             }
+            List<PointF> punkte = linien.SelectMany(l => l).Concat(texte.Select(t => new PointF(t.daten[0], t.daten[1]))).ToList();
             if (punkte.Count == 0)
             {
                 return;
@@ -178,51 +203,19 @@ namespace Telbetra.Examples.ConstructionDesign
             float rand = 40f;
             float mst = Math.Min((bild.ClientSize.Width - 2 * rand) / breite, (bild.ClientSize.Height - 2 * rand) / hoehe);
             Func<float, float, PointF> px = (x, y) => new PointF(rand + (x - minX) * mst, rand + (y - minY) * mst);
-            Action<float, float, float, float> linie = (x1, y1, x2, y2) =>
+            foreach (PointF[] linie in linien)
             {
-                PointF a = px(x1, y1), b = px(x2, y2);
-                bild.Line(a.X, a.Y, b.X, b.Y, Color.Black);
-            };
-            foreach (object satz in saetze)
+                for (int i = 1; i < linie.Length; i++)
+                {
+                    PointF a = px(linie[i - 1].X, linie[i - 1].Y), b = px(linie[i].X, linie[i].Y);
+                    bild.Line(a.X, a.Y, b.X, b.Y, Color.Black);
+                }
+            }
+            foreach (SKOtyp2 s2 in texte)
             {
-                SKOtyp2 s2 = satz as SKOtyp2;
-                if (s2 != null)
-                {
-                    if (s2.aktion != 13)
-                    {
-                        string text = Text(s2);
-                        PointF p = px(s2.daten[0], s2.daten[1]);
-                        bild.Print(text, p.X - bild.TextWidth(text) / 2, p.Y - bild.Font.Height / 2);
-                    }
-                    continue;
-                }
-                SKOtyp1 s = (SKOtyp1)satz;
-                float[] d = s.daten;
-                int aktion = s.aktion >= 40 ? s.aktion - 40 : s.aktion;
-                if (aktion == 1 || (aktion >= 21 && aktion <= 25))
-                {
-                    linie(d[0], d[1], d[2], d[3]);
-                }
-                else if (aktion == 3 || aktion == 4)
-                {
-                    // The angles are those of the record (counter-clockwise with y upwards); a circle goes all round.
-                    double von = aktion == 3 ? 0 : s.wink[1], bis = aktion == 3 ? 360 : s.wink[0];
-                    if (bis <= von)
-                    {
-                        bis += 360;
-                    }
-                    for (double w = von; w < bis; w += 5)
-                    {
-                        double w2 = Math.Min(bis, w + 5) * Math.PI / 180, w1 = w * Math.PI / 180;
-                        linie(d[0] + d[2] * (float)Math.Cos(w1), d[1] - d[2] * (float)Math.Sin(w1), d[0] + d[2] * (float)Math.Cos(w2), d[1] - d[2] * (float)Math.Sin(w2));
-                    }
-                }
-                else if (aktion == 16)
-                {
-                    linie(d[0], d[1], d[2], d[3]);
-                    linie(d[2], d[3], d[4], d[5]);
-                    linie(d[4], d[5], d[0], d[1]);
-                }
+                string text = Text(s2);
+                PointF p = px(s2.daten[0], s2.daten[1]);
+                bild.Print(text, p.X - bild.TextWidth(text) / 2, p.Y - bild.Font.Height / 2);
             }
         }
     }

@@ -112,16 +112,19 @@ namespace Telbetra.Tests.ConstructionStart
         }
 
         [Fact]
-        public void RoundInsertRiseIsRefusedWithError470WhenTooHighAndTakenOtherwise()
+        public void RoundInsertRiseIsRefusedAsSemicircleOrWhenTooHighAndTakenOtherwise()
         {
             // The opened position's sash has one insert on top; the capture marks its field for the round insert.
             Public50.BSeinlER[0].sFeld = StringTools.GetString((short)1);
             bool ok = false;
             List<string> messages = Answer(() => ok = new frmEckigRund().EingabeEckigRundOk("E"),
+                form => Ok(form, "ediEckigRundStich", "1/2"),
                 form => Ok(form, "ediEckigRundStich", "50"),
                 form => Ok(form, "ediEckigRundStich", "10"));
-            // Part 001 finds no room for a rise of 50 above the insert (error 470); the dialog stays open for 10.
-            Assert.Single(messages);
+            // An insert takes no semicircle (error 476); part 001 finds no room for a rise of 50 above the insert (error 470);
+            // the dialog stays open for 10.
+            Assert.Equal(2, messages.Count);
+            Assert.Contains("Halbkreis", messages[0]);
             Assert.True(ok);
             Assert.Contains(Public50.BSeinlER.Skip(1), insert => insert.sStich == "10");
         }

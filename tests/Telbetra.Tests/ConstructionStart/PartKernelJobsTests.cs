@@ -73,7 +73,7 @@ namespace Telbetra.Tests.ConstructionStart
             // The close runs the slot: part 001 computes the fitting rebate (the frame opening, 1000 - 2 x 70) and calls the
             // fitting analysis; the sash has the fitting DK of the order's fitting group.
             GuiCallbacks.GetFittingTemplateInputService();
-            Assert.Equal("Callback: GetFittingTemplateInputService: DK 860 x 1060, Griff 0", CallbackText());
+            Assert.Equal("Beschläge: DK 860 x 1060, Griff 0", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
             Assert.Equal(0, Public50.xiFehlanz);
         }
 

@@ -4,6 +4,8 @@ using System.Drawing;
 using System.Linq;
 using Telbetra.Construction;
 using Telbetra.Construction.Design.Forms;
+using Telbetra.Construction.Design.Forms.Proxy;
+using Telbetra.Construction.Design.Shared.Enums;
 using Telbetra.Construction.Types;
 using Telbetra.Examples.ConstructionDesign;
 using Xunit;
@@ -61,6 +63,10 @@ namespace Telbetra.Tests.ConstructionStart
             try
             {
                 Assert.Equal(0, Position.Oeffnen());
+                // Leaving the overview computes the position; the status text shows the glass of field 1 (its sash is 389 wide).
+                short fehler = 0;
+                GuiCallbacks.Modul_Auswerten(ref fehler);
+                Assert.EndsWith("): Glas 261 x 908", MainWindowProxy.Instance.StatusBar.Labels[(int)Enu_Statuszeile.TEXT].Text);
                 // Program version 4: each field's single type F1 with its description, element id and price table.
                 Thandeleinzeltyp typ = Public50.SSeinzeltyp[Public50.BSfeldupd[2].etptr];
                 Assert.Equal("Dreh-Kipp-Fenster einflügelig", typ.sBez.ToString().Trim());
