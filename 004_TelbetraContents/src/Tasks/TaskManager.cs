@@ -62,13 +62,10 @@ namespace Telbetra.Contents.Tasks
                 // termination is held back.
                 if (cancellationTokenSources.Length > 0)
                 {
-                    // A window shown modeless must be hidden before it can be shown modally; one
-                    // already shown modally (an import) is left as it is.
+                    // One already shown modally (an import) is left as it is.
                     if (!taskManager.Dialog.Modal)
                     {
-                        taskManager.Dialog.Hide();
-                        taskManager.Dialog.Enabled = true;      // see Show(bool)
-                        taskManager.Dialog.ShowDialog();
+                        taskManager.ShowDialog();
                     }
 
                     return false;
@@ -101,9 +98,7 @@ namespace Telbetra.Contents.Tasks
 
             if (cancellationTokenSources.Length > 0)
             {
-                Dialog.Hide();
-                Dialog.Enabled = true;                  // see Show(bool)
-                Dialog.ShowDialog();
+                ShowDialog();
             }
             else
             {
@@ -129,11 +124,7 @@ namespace Telbetra.Contents.Tasks
             {
                 Dialog.TopMost = true;
 
-                // Under Mono a window shown modeless and then modally stays disabled after ShowDialog returns, and a
-                // disabled window can't be shown modally again: it is enabled each time it is shown modally.
-                Dialog.Hide();
-                Dialog.Enabled = true;
-                Dialog.ShowDialog();
+                ShowDialog();
             }
             else
             {
@@ -144,6 +135,18 @@ namespace Telbetra.Contents.Tasks
                 User32.SetForegroundWindow(Dialog.Handle);
                 User32.SetActiveWindow(Dialog.Handle);
             }
+        }
+
+        /// <summary>
+        /// Shows the dialog modally. A window shown modeless must be hidden before it can be shown modally; under Mono a
+        /// window shown modeless and then modally stays disabled after ShowDialog returns, and a disabled window can't be
+        /// shown modally again, so it is enabled each time.
+        /// </summary>
+        private void ShowDialog()
+        {
+            Dialog.Hide();
+            Dialog.Enabled = true;
+            Dialog.ShowDialog();
         }
 
         /// <summary>
