@@ -32,7 +32,8 @@ namespace Telbetra.Examples.ConstructionDesign
             erfz25.ALLG_TraceEinstellungen();
             erf000.LeseMandant();
             // The order's number (Auftrag.ini) is the process whose project folder part 001 asks for.
-            Publicg.gtDaten67.sVorgangNr = Lesen(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini"), "Auftrag", "Nummer");
+            string auftrag = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini");
+            Publicg.gtDaten67.sVorgangNr = Lesen(auftrag, "Auftrag", "Nummer");
             erf000.LeseProjektverzeichnis();
             try
             {
@@ -44,8 +45,7 @@ namespace Telbetra.Examples.ConstructionDesign
             }
             Lizenz = SingletonBase<LicenseData, Lazy<LicenseData>>.Instance.WindowShapeRound ? "Rundformen lizenziert" : "Lizenz verweigert";
 
-            string auftrag = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Auftrag.ini");
-            Public50.CSaftmerk.auftrnr = Lesen(auftrag, "Auftrag", "Nummer");
+            Public50.CSaftmerk.auftrnr = Publicg.gtDaten67.sVorgangNr;
             Public50.CSaftmerk.posnr = Lesen(auftrag, "Auftrag", "Position");
             Public50.CSaftmerk.bearbeiter = Lesen(auftrag, "Auftrag", "Bearbeiter");
             Public50.CSaftmerk.gstatus = (char)Kernel32.GetPrivateProfileInt("Auftrag", "Status", 0, auftrag);
