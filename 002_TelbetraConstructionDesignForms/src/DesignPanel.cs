@@ -3971,7 +3971,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				DelegateTextStyleDataToString DataToString = delegate (DarstParamK3TecTextStyle txtstyle)
 				{
-					return txtstyle.sFont + ";" + txtstyle.dHoeheOrig.ToString() + ";" + txtstyle.bHoeheIstFest.ToString();
+					return txtstyle.sFont + ";" + txtstyle.dHoeheOrig.ToString(System.Globalization.CultureInfo.InvariantCulture) + ";" + txtstyle.bHoeheIstFest.ToString();
 				};
 				string sPathFromUserData = Path.Combine(SystemSettings.Instance.DataPath, $"user_Erf_K3Tec_{(Public50.CSaftmerk.bearbeiter.ToString().Trim())}.ini");
 				Kernel32.WritePrivateProfileString("Textstyles", "Numbers", DataToString(Publicg.gtDarstPar.tTextStyleNummern), sPathFromUserData);
