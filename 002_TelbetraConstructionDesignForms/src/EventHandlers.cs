@@ -2841,6 +2841,9 @@ namespace Telbetra.Construction.Design.Forms
                 case 5:
                     xyPBox = DesignPanel.conRahmen.Canvas.DrawingArea;
                     break;
+                case 6:
+                    xyPBox = DesignPanel.conSprossen.Canvas.DrawingArea;
+                    break;
                 case 9:
                     xyPBox = DesignPanel.conHandelstyp.Canvas.DrawingArea;
                     break;
