@@ -79,22 +79,23 @@ namespace Telbetra.Construction.Design.Forms.K3Tec
 			{
 				uint dwChangeFlags = 0;
 				byte[] buffer = pCanvas.GetDrawingIfChangedByUser( ref dwChangeFlags );
+                bool bStored = false;
                 try
                 {
                     if (dwChangeFlags > 0 && buffer != null) // Skizzendaten im Canvas sind vorhanden & wurden geändert
                     {
                         Zeichnungsdaten ed = new Zeichnungsdaten(psKey, buffer);
                         Add(ed);
-                        // Clearing the reference marks the buffer as stored, so the check in
-                        // finally only runs for drawings that were not added.
-                        buffer = null;
+                        // Setting bStored marks the buffer as stored, so the check in
+                        // finally only runs for drawings that were added.
+                        bStored = true;
                         return true;
                     }
                     return false;
                 }
                 finally
                 {
-                    if( buffer != null) 
+                    if( bStored && buffer != null) 
                     { // Telbetra skizziert nun intern nie quordinatensystemabhängig, aber xnv-Skizzen sind veraltet
                         // xnv.Serialize runs on a stream over the buffer before iWindowMode_QAS is
                         // tested. The value 1 sets bNeedQUSUpdate; nothing here sets it back to
