@@ -103,7 +103,7 @@ namespace Telbetra.Construction.Design.Forms
             }
             else
             {
-                result = new System.Drawing.Point(0, 0);
+                result = this.DisplayRectangle.Location;
             }
             return result;
         }
