@@ -68,7 +68,7 @@ namespace Telbetra.Construction.Design.Forms
             if (this.ShouldScrollToControl(activeControl))
                 return base.ScrollToControl(activeControl);
 
-            return new Point(0, 0);      
+            return this.AutoScrollPosition;
         }
     }
 }
