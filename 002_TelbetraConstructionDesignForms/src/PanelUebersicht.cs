@@ -92,8 +92,8 @@ namespace Telbetra.Construction.Design.Forms
             }
             else
             {
-                // When scrolling is declined, the origin is returned as the scroll position.
-                return new Point(0, 0);
+                // When scrolling is declined, the current scroll position is kept.
+                return this.DisplayRectangle.Location;
             }
         }
 
