@@ -42,12 +42,17 @@ namespace Telbetra.Construction.Design.Forms.Proxy
         #endregion
 
         /// <summary>
-        /// The next key is the current Count, which can collide with an explicit key. After Add(1,
-        /// x), Count is 1, so Add(item) throws ArgumentException.
+        /// The next key is the current Count, or the first free position after it when an
+        /// explicit key already uses it.
         /// </summary>
         public void Add(MenuItemProxy item)
         {
-            m_Dict.Add(Count, item);
+            int key = Count;
+            while (m_Dict.ContainsKey(key))
+            {
+                key++;
+            }
+            m_Dict.Add(key, item);
         }
 
         public void Add(int index, MenuItemProxy item)
