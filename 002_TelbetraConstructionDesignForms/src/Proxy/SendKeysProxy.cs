@@ -21,7 +21,7 @@ namespace Telbetra.Construction.Design.Forms.Proxy
                     nWParam = 0x0D; //VK_ENTER
                     break;
                 case "{HOME}":
-                    nWParam = 0x0D; //VK_ENTER
+                    nWParam = 0x24; //VK_HOME
                     break;
                 case "{Down}":
                     nWParam = 0x28; //VK_DOWN
