@@ -77,6 +77,10 @@ namespace Telbetra.Construction.Design.Forms.Proxy
 
         public void Clear()
         {
+            for (int i = m_Items.Count - 1; i >= 0; i--)
+            {
+                RemoveAt(i);
+            }
             m_Items.Clear();
         }
 
