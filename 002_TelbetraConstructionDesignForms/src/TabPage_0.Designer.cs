@@ -157,7 +157,8 @@ namespace Telbetra.Construction.Design.Forms
             {
                 if (Callbacks.Modul_Initialisiert.Invoke(0))
                 {
-                    GuiCallbacks.UEB_Grafik_Drop.Invoke(e.X, e.Y);
+                    Point pt = picUebersicht.PointToClient(new Point(e.X, e.Y));
+                    GuiCallbacks.UEB_Grafik_Drop.Invoke(pt.X, pt.Y);
                 }
             }
             catch
@@ -172,7 +173,8 @@ namespace Telbetra.Construction.Design.Forms
             {
                 if (Callbacks.Modul_Initialisiert.Invoke(0))
                 {
-                    GuiCallbacks.UEB_Grafik_DragOver.Invoke(e.X, e.Y, e.KeyState);
+                    Point pt = picUebersicht.PointToClient(new Point(e.X, e.Y));
+                    GuiCallbacks.UEB_Grafik_DragOver.Invoke(pt.X, pt.Y, e.KeyState);
                 }
             }
             catch
@@ -313,7 +315,7 @@ namespace Telbetra.Construction.Design.Forms
                 System.Windows.Forms.ListViewItem ichItem = this.livUebLayer.Items[eventArgs.Index];
                 try
                 {
-                    GuiCallbacks.UEB_AnzeigeCheck.Invoke(ichItem.Checked, ichItem.Tag.ToString(), ichItem.Index);
+                    GuiCallbacks.UEB_AnzeigeCheck.Invoke(eventArgs.NewValue == CheckState.Checked, ichItem.Tag.ToString(), ichItem.Index);
                 }
                 catch
                 {
