@@ -123,6 +123,17 @@ namespace Telbetra.Construction.Design.Forms
 					{
 						this.components.Dispose();
 					}
+					this.livKonbez.Enter -= this.livKonbez_Enter;
+					this.livKonbez.KeyDown -= this.livKonbez_KeyDown;
+					this.livKonbez.KeyUp -= this.livKonbez_KeyUp;
+					this.livKonbez.MouseUp -= this.livKonbez_MouseUp;
+					this.livKonbezAuswahl.ColumnClick -= this.livKonbezAuswahl_ColumnClick;
+					this.livKonbezAuswahl.DoubleClick -= this.livKonbezAuswahl_DoubleClick;
+					this.livKonbezAuswahl.Enter -= this.livKonbezAuswahl_Enter;
+					this.livKonbezAuswahl.KeyDown -= this.livKonbezAuswahl_KeyDown;
+					this.livKonbezAuswahl.KeyUp -= this.livKonbezAuswahl_KeyUp;
+					this.livKonbezAuswahl.MouseUp -= this.livKonbezAuswahl_MouseUp;
+					this.lkKonbez.Click -= this.lkKonbez_Click;
 				}
 				catch
 				{
