@@ -152,6 +152,31 @@ namespace Telbetra.Construction.Design.Forms
 							components.Dispose();
 						}
 					}
+
+					// The shared panel controls outlive this page, so the handlers added on Load
+					// are removed here.
+					cmdBemAuswahl0.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl0.KeyDown -= cmdBemAuswahl_KeyDown;
+					cmdBemAuswahl1.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl1.KeyDown -= cmdBemAuswahl_KeyDown;
+					cmdBemAuswahl2.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl2.KeyDown -= cmdBemAuswahl_KeyDown;
+					cmdBemAuswahl3.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl3.KeyDown -= cmdBemAuswahl_KeyDown;
+					cmdBemAuswahl4.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl4.KeyDown -= cmdBemAuswahl_KeyDown;
+					cmdBemAuswahl5.Click -= cmdBemAuswahl_Click;
+					cmdBemAuswahl5.KeyDown -= cmdBemAuswahl_KeyDown;
+					chkBemAnzeige0.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					chkBemAnzeige1.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					chkBemAnzeige2.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					chkBemAnzeige3.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					chkBemAnzeige4.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					chkBemAnzeige5.CheckStateChanged -= chkBemAnzeige_CheckStateChanged;
+					cmdBemOk0.Click -= cmdBemOk0_Click;
+					cmdBemOk0.KeyDown -= cmdBemOk_KeyDown;
+					cmdBemOk1.Click -= cmdBemOk1_Click;
+					cmdBemOk1.KeyDown -= cmdBemOk_KeyDown;
 				}
 				catch { }
 				finally
@@ -446,8 +471,8 @@ namespace Telbetra.Construction.Design.Forms
 
 		/// <summary>
 		/// Handlers are attached on Load instead of in the constructor because the controls live in
-		/// the shared panel. They are never removed in Dispose, so loading a second page instance
-		/// adds a second set of subscriptions to the same controls.
+		/// the shared panel. They are removed again in Dispose, so a disposed page no longer
+		/// receives events from the same controls.
 		/// </summary>
 		private void TabPage_2_Load(object sender, EventArgs e)
 		{
