@@ -232,6 +232,38 @@ namespace Telbetra.Construction.Design.Forms
                     {
                         components.Dispose();
                     }
+                    //-----Shared panel
+                    this.UnprocessControls(DockablePanel.DockablePanelProxy.Instance.Sprossen.Controls);
+                    livSprossen.ColumnClick -= livSprossen_ColumnClick;
+                    livSprossen.DoubleClick -= livSprossen_DoubleClick;
+                    livSprossen.Enter -= livSprossen_Enter;
+                    livSprossen.KeyDown -= livSprossen_KeyDown;
+                    livSprossen.KeyUp -= livSprossen_KeyUp;
+                    livSprossen.Leave -= livSprossen_Leave;
+                    livSprossen.MouseUp -= livSprossen_MouseUp;
+                    livSprossen.Validating -= livSprossen_Validating;
+                    picSprossen.Paint -= picSprossen_Paint;
+                    cmdSprossenOk(0).Click -= cmdSprossenOk_Click;
+                    cmdSprossenOk(1).Click -= cmdSprossenOk_Click;
+                    cmdSprossenEcke(0).Click -= cmdSprossenEcke_Click;
+                    cmdSprossenEcke(1).Click -= cmdSprossenEcke_Click;
+                    cmdSprossenLage(0).Click -= cmdSprossenLage_Click;
+                    cmdSprossenLage(1).Click -= cmdSprossenLage_Click;
+                    optGebLinie.CheckedChanged -= optGebLinie_CheckedChanged;
+                    optGebBogen.CheckedChanged -= optGebBogen_CheckedChanged;
+                    optGebKorbbogen.CheckedChanged -= optGebKorbbogen_CheckedChanged;
+                    for (short i = 0; i <= 3; i++)
+                    {
+                        chkSprossen(i).CheckStateChanged -= this.chkSprossen_CheckStateChanged;
+                        optSprossenY(i).CheckedChanged -= optSprossenY_CheckedChanged;
+                        optSprossenY(i).Enter -= optSprossenY_Enter;
+                        optSprossenY(i).KeyDown -= optSprossenY_KeyDown;
+                    }
+                    for (short i = 0; i <= 7; i++)
+                    {
+                        this.optSprossenEinzel(i).CheckedChanged -= this.optSprossenEinzel_CheckedChanged;
+                    }
+                    lkSprossen.Click -= lkSprossen_Click;
                 }
                 catch
                 {
@@ -1063,10 +1095,9 @@ namespace Telbetra.Construction.Design.Forms
             {
                 // Debounce for the list header: a click is forwarded only if more than 0.5 seconds
                 // have passed since the last accepted one. DateAndTime.Timer counts seconds since
-                // midnight, so the first click after midnight compares a small value against a
-                // large stored one and is dropped once; after that the stored time resets to the
-                // new value.
-                if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) && DateAndTime.Timer - meKlickZeit > 0.5)
+                // midnight, so a stored time later than the current one means midnight has passed
+                // and the click is accepted.
+                if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) && (DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit))
                 {
                     short ListNr, p = 0;
                     // The time is stored before the callbacks run, so a second click arriving
@@ -1364,6 +1395,29 @@ namespace Telbetra.Construction.Design.Forms
                 }
 
                 ProcessControls(obj.Controls);
+            }
+        }
+
+        private void UnprocessControls(Control.ControlCollection ctrls)
+        {
+            foreach (Control obj in ctrls)
+            {
+                if (obj.GetType() == typeof(TextBox) && obj.Name.StartsWith("ediSprossen"))
+                {
+                    TextBox ctrl = (TextBox)obj;
+                    ctrl.Enter -= ediSprossen_Enter;
+                    ctrl.TextChanged -= ediSprossen_TextChanged;
+                    ctrl.KeyDown -= ediSprossen_KeyDown;
+                    ctrl.KeyUp -= ediSprossen_KeyUp;
+                    ctrl.KeyPress -= ediSprossen_KeyPress;
+                    ctrl.Validating -= ediSprossen_Validating;
+                }
+                else if (obj.GetType() == typeof(Button) && obj.Name.StartsWith("cmdF1"))
+                {
+                    ((Button)obj).Click -= cmdF1Sprossen_Click;
+                }
+
+                UnprocessControls(obj.Controls);
             }
         }
 
