@@ -431,6 +431,27 @@ namespace Telbetra.Construction.Design.Forms
                     MouseMove -= EventHandlers.EventPropertiesMouseMove;
                     if (disposing && components != null)
                         components.Dispose();
+                    if (!DesignMode)
+                    {
+                        livGlas.ColumnClick -= livGlas_ColumnClick;
+                        livGlas.DoubleClick -= livGlas_DoubleClick;
+                        livGlas.Enter -= livGlas_Enter;
+                        livGlas.KeyDown -= livGlas_KeyDown;
+                        livGlas.KeyUp -= livGlas_KeyUp;
+                        livGlas.Leave -= livGlas_Leave;
+                        livGlas.MouseUp -= livGlas_MouseUp;
+                        livGlas.Validating -= livGlas_Validating;
+                        optGlasEinfg(0).CheckedChanged -= optGlasEinfg_CheckedChanged;
+                        optGlasEinfg(1).CheckedChanged -= optGlasEinfg_CheckedChanged;
+                        optGlasPaket(0).CheckedChanged -= optGlasPaket_CheckedChanged;
+                        optGlasPaket(1).CheckedChanged -= optGlasPaket_CheckedChanged;
+                        optGlasPaket(2).CheckedChanged -= optGlasPaket_CheckedChanged;
+                        cmdGlasEinfg.Click -= cmdGlasEinfg_Click;
+                        lkGlas.Click -= lkGlas_Click;
+                        picGlasModell.Paint -= picGlasModell_Paint;
+                        picGlasDaten.Paint -= picGlasDaten_Paint;
+                        UnprocessControls(Singleton<DockablePanelProxy>.Instance.Fuellungen.Controls);
+                    }
                 }
                 catch
                 {
@@ -1163,6 +1184,28 @@ namespace Telbetra.Construction.Design.Forms
                         cmd.Click += cmdF1Glas_Click;
                 }
                 ProcessControls(ctrl.Controls);
+            }
+        }
+
+        private void UnprocessControls(Control.ControlCollection ctrls)
+        {
+            foreach (Control ctrl in ctrls)
+            {
+                if (ctrl.GetType() == typeof (TextBox))
+                {
+                    TextBox txt = (TextBox) ctrl;
+                    txt.Enter -= ediGlas_Enter;
+                    txt.TextChanged -= ediGlas_TextChanged;
+                    txt.KeyDown -= ediGlas_KeyDown;
+                    txt.KeyUp -= ediGlas_KeyUp;
+                    txt.KeyPress -= ediGlas_KeyPress;
+                    txt.Validating -= ediGlas_Validating;
+                }
+                else if (ctrl.GetType() == typeof (Button))
+                {
+                    ((Button) ctrl).Click -= cmdF1Glas_Click;
+                }
+                UnprocessControls(ctrl.Controls);
             }
         }
 
