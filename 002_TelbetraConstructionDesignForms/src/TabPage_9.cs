@@ -170,6 +170,20 @@ namespace Telbetra.Construction.Design.Forms
 							components.Dispose();
 						}
 					}
+					// The shared panel outlives this page, so the handlers wired on Load are
+					// detached here as well.
+					UnprocessControls(SingletonBase<DockablePanelProxy, Lazy<DockablePanelProxy>>.Instance.Handelstyp.Controls);
+					if (!this.DesignMode)
+					{
+						this.livHandel.ColumnClick -= livHandel_ColumnClick;
+						this.livHandel.Enter -= livHandel_Enter;
+						this.livHandel.KeyDown -= livHandel_KeyDown;
+						this.livHandel.KeyUp -= livHandel_KeyUp;
+						this.livHandel.Leave -= livHandel_Leave;
+						this.livHandel.MouseUp -= livHandel_MouseUp;
+						this.lkHandel.Click -= lkHandel_Click;
+						this.picHandel.Paint -= picHandel_Paint;
+					}
 				}
 				catch
 				{
@@ -600,6 +614,38 @@ namespace Telbetra.Construction.Design.Forms
 					}
 				}
 				ProcessControls(ctrl.Controls);
+			}
+		}
+
+		/// <summary>
+		/// Detaches the handlers that ProcessControls attached, at any depth.
+		/// </summary>
+		private void UnprocessControls(Control.ControlCollection ctrls)
+		{
+			foreach (Control ctrl in ctrls)
+			{
+				if (ctrl.GetType() == typeof(TextBox))
+				{
+					TextBox txt = (TextBox)ctrl;
+					if (txt.Name.StartsWith("ediHandel"))
+					{
+						txt.Enter -= ediHandel_Enter;
+						txt.TextChanged -= ediHandel_TextChanged;
+						txt.KeyDown -= ediHandel_KeyDown;
+						txt.KeyUp -= ediHandel_KeyUp;
+						txt.KeyPress -= ediHandel_KeyPress;
+						txt.Validating -= ediHandel_Validating;
+					}
+				}
+				else if (ctrl.GetType() == typeof(Button))
+				{
+					Button cmd = (Button)ctrl;
+					if (cmd.Name.StartsWith("cmdF1"))
+					{
+						cmd.Click -= cmdF1Handel_Click;
+					}
+				}
+				UnprocessControls(ctrl.Controls);
 			}
 		}
 
