@@ -141,7 +141,10 @@ namespace Telbetra.Construction.Design.Forms
                 this.comFarbLoad.Items.Add(name);
             }
             // Selecting the first entry previews record 1.
-            this.comFarbLoad.SelectedIndex = 0;
+            if (this.comFarbLoad.Items.Count > 0)
+            {
+                this.comFarbLoad.SelectedIndex = 0;
+            }
         }
 
         /// <summary>
