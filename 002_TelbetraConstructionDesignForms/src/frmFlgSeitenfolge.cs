@@ -310,7 +310,14 @@ namespace Telbetra.Construction.Design.Forms
                 // checked against miAnzMerk and not the current count. Val turns non-numeric text
                 // into 0. For example, "3/1" with numbers {1,2,3} and panels {10,20,30} gives
                 // BS0sa {30,10}.
-                BS0sa1[BS0a + 1] = Convert.ToInt16(StringTools.Val(BS0w[BS0a]));
+                try
+                {
+                    BS0sa1[BS0a + 1] = Convert.ToInt16(StringTools.Val(BS0w[BS0a]));
+                }
+                catch (OverflowException)
+                {
+                    return false;
+                }
                 BS0gefunden = false;
                 for (BS0e = 1; BS0e <= miAnzMerk; BS0e++)
                 {
