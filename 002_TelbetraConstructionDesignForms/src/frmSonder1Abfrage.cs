@@ -45,6 +45,8 @@ namespace Telbetra.Construction.Design.Forms
             // Neither radio button starts checked, so if the user picks none the choice stays 0
             // and deletion is reported.
             this.miAuswahl = 0;
+            this.m_SonderglasLoeschen.Checked = false;
+            this.m_ScheibeNichtBearbeiten.Checked = false;
             this.msGlasArt = psGlasArt;
 
             System.Windows.Forms.DialogResult eResponse = this.ShowDialog();
