@@ -161,6 +161,11 @@ namespace Telbetra.Construction.Design.Forms
             // The copy is handed back whatever mbOk is; callers must check the return value before
             // using ptBearb.
             ptBearb = erfz27.AllgClassCopy(mtBearb);
+            if (mbOk)
+            {
+                ptObj = mtObj;
+                piAnzBearb = miAnz;
+            }
             return mbOk;
 
         }
@@ -377,7 +382,8 @@ namespace Telbetra.Construction.Design.Forms
 
 
 
-                            // Exited is raised on a thread pool thread, not the UI thread.
+                            // Exited is marshalled to the UI thread through SynchronizingObject.
+                            mProcessWebBrowser.SynchronizingObject = this;
                             mProcessWebBrowser.Exited += new EventHandler(Closed_ExternWebBrowser);
 
                             // Prozess starten
@@ -476,8 +482,9 @@ namespace Telbetra.Construction.Design.Forms
                     Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, "", 8153, false);
                     erfz04.ALLG_FEHL_auswerten(ref iStat);
 
-                    // The reverting assignment raises ItemChecked again, but mbNachCheck is
-                    // already false, so it returns early.
+                    // The reverting assignment raises ItemChecked again, but mbCheckGesperrt
+                    // makes it return early.
+                    mbCheckGesperrt = true;
                     livFeldAuswahl.Items[itmX.Index].Checked = bChecked;
                     mtBearb[itmX.Index + 1].bChecked = !mtBearb[itmX.Index + 1].bChecked;
                     miAnzChecked += jAdd2AnzChecked;
@@ -491,7 +498,7 @@ namespace Telbetra.Construction.Design.Forms
                         {
                             // The flag is set per item because only one re-entrant call is
                             // consumed each time.
-                            mbCheckGesperrt = true;
+                            mbCheckGesperrt = livFeldAuswahl.Items[I - 1].Checked;
                             livFeldAuswahl.Items[I - 1].Checked = false;
                             mtBearb[I].bChecked = false;
                         }
@@ -625,7 +632,7 @@ namespace Telbetra.Construction.Design.Forms
         }
 
         /// <summary>
-        /// Runs on the thread that raised Exited, not necessarily the UI thread.
+        /// Runs on the UI thread, since the process uses this form as SynchronizingObject.
         /// </summary>
         private void Closed_ExternWebBrowser(object sender, EventArgs e)
         {
