@@ -157,14 +157,14 @@ namespace Telbetra.Framework.Data.Management
         }
 
         /// <summary>
-        /// Always 15000; it is not stored, copied or settable.
+        /// Always 15 (seconds); it is not stored, copied or settable.
         /// </summary>
         public Int32 ConnectionTimeout
         {
             get
             {
 
-                return 15000;
+                return 15;
             }
         }
 
