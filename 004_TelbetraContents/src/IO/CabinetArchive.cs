@@ -42,7 +42,7 @@ namespace Telbetra.Contents.IO
           string cabFileName = Path.GetFileName(archiveFileName).ToLowerInvariant();
           // The archive path is part of each item path; replacing it maps the item into the target
           // directory. Both sides are lowercased, so the target name is lowercase.
-          string newFileName = folderItem.Path.ToLowerInvariant().Replace(archiveFileName.ToLowerInvariant(), targetDirectory);
+          string newFileName = folderItem.Path.ToLowerInvariant().Replace(Path.GetFullPath(archiveFileName).ToLowerInvariant(), targetDirectory);
           string backupFileName = newFileName + extractedFileBackupExtension;
           string targetDirectoryName = Path.GetDirectoryName(newFileName);
 
