@@ -98,9 +98,9 @@ namespace Telbetra.Contents.Systems.Global.Services
 
             base.ExecuteServiceBegin();
 
-            // The dialog and message boxes get a null owner window; the caller's window is used
-            // only for its caption and, later, for attaching the dialog.
-            var parentWindow = new Win32Window(IntPtr.Zero);
+            // The dialog and message boxes are owned by the caller's window, which also supplies
+            // the caption and is used for attaching the dialog.
+            var parentWindow = new Win32Window(parentWindowHandle);
             var parentWindowCaption = GetWindowCaption(parentWindowHandle);
 
             try
@@ -232,8 +232,7 @@ namespace Telbetra.Contents.Systems.Global.Services
                     using (var contentDialog = new ContentDialog(parentWindow, updatesStatus, hotfixesStatus, econtrolsStatus, prerequisitesStatus, licensesStatus, updates, hotfixes, econtrols, prerequisites, latestlicenses))
                     using (var wrapper = new WindowOwner(contentDialog.Handle))
                     {
-                        // Makes the caller's window the owner of the dialog, since the Win32Window
-                        // passed to it wraps a null handle.
+                        // Makes the caller's window the owner of the dialog.
                         wrapper.Attach(parentWindow.Handle);
 
                         var dialogResult = contentDialog.ShowDialog();
