@@ -40,7 +40,7 @@ namespace Telbetra.Contents.Systems
 				throw new ArgumentNullException("contentReleaseInfo");
 			}
 
-			StringBuilder titleSB = new StringBuilder();
+			StringBuilder titleSB = new StringBuilder(100);
 			User32.GetWindowText(dialogOwner.Handle, titleSB, 100);
 			string title = titleSB.ToString();
 			string status = contentReleaseInfo.Status.Value.ToString();
@@ -80,7 +80,7 @@ namespace Telbetra.Contents.Systems
 
 		protected static string GetWindowCaption(IntPtr windowHandle)
 		{
-			var sb = new StringBuilder();
+			var sb = new StringBuilder(100);
 			User32.GetWindowText(windowHandle, sb, 100);
 			string caption = sb.ToString();
 
