@@ -226,6 +226,11 @@ namespace Telbetra.Contents.Tasks
                     m_Task.Dispose();
                 }
 			}
+			if (disposing && SchemaEndpoint != null)
+			{
+				SchemaEndpoint.ContentDownloadProgressChanged -= SchemaEndpoint_ContentDownloadProgressChanged;
+				SchemaEndpoint.ContentDownloadCompleted -= SchemaEndpoint_ContentDownloadCompleted;
+			}
 			base.Dispose(disposing);
 		}
 
