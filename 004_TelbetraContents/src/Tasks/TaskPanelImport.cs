@@ -66,9 +66,9 @@ namespace Telbetra.Contents.Tasks
             m_ButtonCancel.Enabled = true;
 
             // A fault is reported and completion is raised without running the continuation. A
-            // success runs the continuation with null, then raises completion. A cancelled task
-            // raises nothing here, since the cancel button has already raised
-            // ContentImportCancelled. Completion is raised on the thread that made the panel once it
+            // success runs the continuation with null, then raises completion. A cancelled task, or
+            // one that finishes after the cancel button was clicked, raises nothing here, since the
+            // cancel button has already raised ContentImportCancelled. Completion is raised on the thread that made the panel once it
             // is free, so the task window has subscribed even when the import ended before.
             SynchronizationContext context = SynchronizationContext.Current;
             Action<Task> contImportCompleted = (task) =>
@@ -81,7 +81,7 @@ namespace Telbetra.Contents.Tasks
                     // this content.
                     context.Post(state => ContentImportCompleted?.Invoke(this, m_ContentImportCompletedEventArgs), null);
                 }
-                else if(task.IsCompleted && task.IsCanceled == false)
+                else if(task.IsCompleted && task.IsCanceled == false && m_CancellationTokenSource.IsCancellationRequested == false)
                 {
                     try
                     {
