@@ -203,7 +203,7 @@ namespace Telbetra.STS.Client.Contents
                         Telbetra.Framework.Diagnostics.Trace.Write("STSClient", ex.ToString());
                         Telbetra.Framework.Diagnostics.Trace.Write("STSClient", "DownloadAsync RetryNr " + actualRetries.ToString());
 
-                        if (actualRetries >= maxRetries)
+                        if (actualRetries + 1 >= maxRetries)
                         {
                             Telbetra.Framework.Diagnostics.Trace.Write("STSClient", targetFileName + " download failed (>MaxRetries)");
                             throw;
