@@ -114,6 +114,7 @@ namespace Telbetra.STS.Client.Contents {
 					Directory.Delete(directory, true);
 				} catch {
 					Thread.Sleep(100);
+					Directory.Delete(directory, true);
 				}
 			}
 		}
