@@ -156,6 +156,7 @@ namespace Telbetra.STS.Client.Contents.Locking
         {
             try { File.Delete(FileName); }
             catch { }
+            LockType = ContentLockType.None;
         }
 
         /// <summary>
