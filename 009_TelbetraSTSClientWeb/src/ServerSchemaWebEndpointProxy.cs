@@ -32,29 +32,52 @@ namespace Telbetra.STS.Client.Web
             }
         }
 
+        private OperationContextScope CreateVersionScope()
+        {
+            OperationContextScope contextScope = new OperationContextScope(this.InnerChannel);
+            string stsVersion = "1";
+            OperationContext.Current.OutgoingMessageHeaders.Add(System.ServiceModel.Channels.MessageHeader.CreateHeader("StsVer", "http://telbetra.STS/", stsVersion));
+            return contextScope;
+        }
+
         public string Ping(string input)
         {
-            return Channel.Ping(input);
+            using (CreateVersionScope())
+            {
+                return Channel.Ping(input);
+            }
         }
 
         public ContentAccessInfoContract GetContentAccess(ClientHostInfoContract clientHostInfoContract, ContentIdContract contentIdContract)
         {
-            return Channel.GetContentAccess(clientHostInfoContract, contentIdContract);
+            using (CreateVersionScope())
+            {
+                return Channel.GetContentAccess(clientHostInfoContract, contentIdContract);
+            }
         }
 
         public ContentReleaseInfoContract[] GetReleasedContents(ClientHostInfoContract clientHostInfoContract)
         {
-            return Channel.GetReleasedContents(clientHostInfoContract);
+            using (CreateVersionScope())
+            {
+                return Channel.GetReleasedContents(clientHostInfoContract);
+            }
         }
 
         public ContentAvailabilityInfoContract CheckContentAvailability(ClientHostInfoContract clientHostInfoContract)
         {
-            return Channel.CheckContentAvailability(clientHostInfoContract);
+            using (CreateVersionScope())
+            {
+                return Channel.CheckContentAvailability(clientHostInfoContract);
+            }
         }
 
         public LanguageIdContract[] GetSupportedLanguages(ClientHostInfoContract clientHostInfoContract)
         {
-            return Channel.GetSupportedLanguages(clientHostInfoContract);
+            using (CreateVersionScope())
+            {
+                return Channel.GetSupportedLanguages(clientHostInfoContract);
+            }
         }
 
     }
