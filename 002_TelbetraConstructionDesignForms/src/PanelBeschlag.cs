@@ -112,8 +112,8 @@ namespace Telbetra.Construction.Design.Forms
         #region Protected Members
 
         /// <summary>
-        /// When ShouldScrollToControl declines, the origin is returned in place of the position the
-        /// base class would scroll to, so moving focus does not bring that control into view.
+        /// When ShouldScrollToControl declines, the current scroll position is returned in place of the
+        /// position the base class would scroll to, so moving focus does not bring that control into view.
         /// </summary>
         protected override Point ScrollToControl(Control activeControl)
         {
@@ -125,7 +125,7 @@ namespace Telbetra.Construction.Design.Forms
             }
             else
             {
-                point = new Point(0, 0);
+                point = this.DisplayRectangle.Location;
             }
 
             return point;

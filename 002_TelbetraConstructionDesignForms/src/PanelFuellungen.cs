@@ -73,8 +73,8 @@ namespace Telbetra.Construction.Design.Forms
         }
 
         /// <summary>
-        /// Returning (0, 0) scrolls the panel back to its origin instead of bringing the focused
-        /// control into view whenever ShouldScrollToControl declines.
+        /// Returning the current scroll position keeps the panel where it is instead of bringing the
+        /// focused control into view whenever ShouldScrollToControl declines.
         /// </summary>
         protected override Point ScrollToControl(Control activeControl)
         {
@@ -84,7 +84,7 @@ namespace Telbetra.Construction.Design.Forms
             }
             else
             {
-                return new Point(0, 0);
+                return this.DisplayRectangle.Location;
             }
         }
 

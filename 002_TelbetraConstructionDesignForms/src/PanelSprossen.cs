@@ -92,7 +92,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 return base.ScrollToControl(activeControl);
             }
-            return new System.Drawing.Point(0, 0);
+            return this.DisplayRectangle.Location;
         }
     }
 }
