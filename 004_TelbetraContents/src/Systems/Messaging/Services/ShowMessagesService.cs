@@ -69,9 +69,8 @@ namespace Telbetra.Contents.Systems.Messaging.Services
       bool showMsgBox = true;
       this.ExecuteServiceBegin();
 
-      // The wait indicator and the message dialog are attached to a zero handle rather than to the
-      // caller's parent window.
-      var msgWindow = new Win32Window(IntPtr.Zero);
+      // The wait indicator and the message dialog are attached to the caller's parent window.
+      var msgWindow = new Win32Window(parentWindowHandle);
       string msgBoxCaption = ServiceBase.GetWindowCaption(parentWindowHandle);
 
       try
