@@ -125,6 +125,25 @@ namespace Telbetra.Construction.Design.Forms
                     {
                         components.Dispose();
                     }
+                    if (!DesignMode)
+                    {
+                        picUebersicht.Paint -= picUebersicht_Paint;
+                        picUebersicht.DragDrop -= picUebersicht_DragDrop;
+                        picUebersicht.DragOver -= picUebersicht_DragOver;
+                        picUebersicht.Paint -= picUebersicht_Paint;
+                        picUebersicht.MouseDown -= picUebersicht_MouseDown;
+                        picUebersicht.MouseMove -= picUebersicht_MouseMove;
+                        picUebersicht.MouseUp -= picUebersicht_MouseUp;
+                        picUebersicht.MouseLeave -= picUebersicht_MouseLeave;
+                        livUebersicht.Enter -= livUebersicht_Enter;
+                        livUebersicht.KeyDown -= livUebersicht_KeyDown;
+                        livUebLayer.ItemCheck -= livUebLayer_ItemCheck;
+                        livUebLayer.Enter -= livUebLayer_Enter;
+                        livUebLayer.KeyDown -= livUebLayer_KeyDown;
+                        livUebLayer.KeyUp -= livUebLayer_KeyUp;
+                        livUebLayer.MouseUp -= livUebLayer_MouseUp;
+                        picUebersicht.KeyDown -= picUebersicht_KeyDown;
+                    }
                 }
                 catch
                 {

@@ -166,6 +166,25 @@ namespace Telbetra.Construction.Design.Forms
 					{
 						components.Dispose();
 					}
+					if (!this.DesignMode)
+					{
+						this.picEntwurf0.Paint -= this.picEntwurf_Paint;
+						this.picEntwurf1.Paint -= this.picEntwurf_Paint;
+						this.picEntwurf2.Paint -= this.picEntwurf_Paint;
+					}
+					this.UnprocessControls(DockablePanelProxy.Instance.Entwurf.Controls);
+					livEntwKoppeln.Enter -= this.livEntwKoppeln_Enter;
+					livEntwKoppeln.KeyUp -= this.livEntwKoppeln_KeyUp;
+					livEntwKoppeln.MouseUp -= this.livEntwKoppeln_MouseUp;
+					livEntwKoppeln.ItemCheck -= this.livEntwKoppeln_ItemCheck;
+					livEntwKoppeln.ItemChecked -= this.livEntwKoppeln_ItemChecked;
+					picEntwurf0.KeyDown -= this.picEntwurf_KeyDown;
+					cmdSitzEckeEcke0.Click -= this.cmdSitzEckeEcke_Click;
+					cmdSitzEckeEcke1.Click -= this.cmdSitzEckeEcke_Click;
+					cmdEntwurfOk0.Click -= this.cmdEntwurfOk_Click;
+					cmdEntwurfOk1.Click -= this.cmdEntwurfOk_Click;
+					livEntwKoppeln.MouseClick -= this.livEntwKoppeln_MouseClick;
+					lkKoppeln.Click -= this.lkKoppeln_Click;
 				}
 				catch
 				{
@@ -825,6 +844,37 @@ namespace Telbetra.Construction.Design.Forms
 
 				// Recurses so that controls nested in group boxes are reached too.
 				ProcessControls(ctrl.Controls);
+			}
+		}
+
+		private void UnprocessControls(ControlCollection ctrls)
+		{
+			foreach (Control ctrl in ctrls)
+			{
+				if (ctrl.GetType() == typeof(TextBox))
+				{
+					TextBox oEdit = (TextBox)ctrl;
+					if (oEdit.Name.StartsWith("ediEntwurf"))
+					{
+						oEdit.Enter -= this.ediEntwurf_Enter;
+						oEdit.KeyUp -= this.ediEntwurf_KeyUp;
+						oEdit.KeyPress -= this.ediEntwurf_KeyPress;
+					}
+				}
+				else if (ctrl.GetType() == typeof(Button))
+				{
+					Button btn = (Button)ctrl;
+					if (btn.Name.Substring(0, 5) == "cmdF1")
+					{
+						btn.Click -= this.cmdF1Entwurf_Click;
+					}
+					else if(btn.Name.Substring(0, btn.Name.Length - 1) == "cmdSitzEckeLage")
+					{
+						btn.Click -= this.cmdSitzEckeLage_Click;
+					}
+				}
+
+				UnprocessControls(ctrl.Controls);
 			}
 		}
 

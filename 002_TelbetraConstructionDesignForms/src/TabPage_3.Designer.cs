@@ -157,6 +157,40 @@ namespace Telbetra.Construction.Design.Forms
 							components.Dispose();
 						}
 					}
+					this.ediBeschlag0.Enter -= new System.EventHandler(this.ediBeschlag_Enter);
+					this.ediBeschlag1.Enter -= new System.EventHandler(this.ediBeschlag_Enter);
+					this.ediBeschlag2.Enter -= new System.EventHandler(this.ediBeschlag_Enter);
+					this.ediBeschlag3.Enter -= new System.EventHandler(this.ediBeschlag_Enter);
+					this.ediBeschlag0.TextChanged -= new System.EventHandler(this.ediBeschlag_TextChanged);
+					this.ediBeschlag1.TextChanged -= new System.EventHandler(this.ediBeschlag_TextChanged);
+					this.ediBeschlag2.TextChanged -= new System.EventHandler(this.ediBeschlag_TextChanged);
+					this.ediBeschlag3.TextChanged -= new System.EventHandler(this.ediBeschlag_TextChanged);
+					this.ediBeschlag0.KeyDown -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyDown);
+					this.ediBeschlag1.KeyDown -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyDown);
+					this.ediBeschlag2.KeyDown -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyDown);
+					this.ediBeschlag3.KeyDown -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyDown);
+					this.ediBeschlag0.KeyUp -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyUp);
+					this.ediBeschlag1.KeyUp -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyUp);
+					this.ediBeschlag2.KeyUp -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyUp);
+					this.ediBeschlag3.KeyUp -= new System.Windows.Forms.KeyEventHandler(this.ediBeschlag_KeyUp);
+					this.ediBeschlag0.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(this.ediBeschlag_KeyPress);
+					this.ediBeschlag1.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(this.ediBeschlag_KeyPress);
+					this.ediBeschlag2.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(this.ediBeschlag_KeyPress);
+					this.ediBeschlag3.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(this.ediBeschlag_KeyPress);
+					this.ediBeschlag0.Validating -= new System.ComponentModel.CancelEventHandler(this.ediBeschlag_Validating);
+					this.ediBeschlag1.Validating -= new System.ComponentModel.CancelEventHandler(this.ediBeschlag_Validating);
+					this.ediBeschlag2.Validating -= new System.ComponentModel.CancelEventHandler(this.ediBeschlag_Validating);
+					this.ediBeschlag3.Validating -= new System.ComponentModel.CancelEventHandler(this.ediBeschlag_Validating);
+					this.cmdF1Beschlag0.Click -= new System.EventHandler(this.cmdF1Beschlag_Click);
+					this.cmdF1Beschlag1.Click -= new System.EventHandler(this.cmdF1Beschlag_Click);
+					this.livBeschlag.ColumnClick -= new System.Windows.Forms.ColumnClickEventHandler(this.livBeschlag_ColumnClick);
+					this.livBeschlag.Enter -= new System.EventHandler(this.livBeschlag_Enter);
+					this.livBeschlag.KeyDown -= new System.Windows.Forms.KeyEventHandler(this.livBeschlag_KeyDown);
+					this.livBeschlag.KeyUp -= new System.Windows.Forms.KeyEventHandler(this.livBeschlag_KeyUp);
+					this.livBeschlag.Leave -= new System.EventHandler(this.livBeschlag_Leave);
+					this.livBeschlag.MouseUp -= new System.Windows.Forms.MouseEventHandler(this.livBeschlag_MouseUp);
+					this.livBeschlag.Validating -= new System.ComponentModel.CancelEventHandler(this.livBeschlag_Validating);
+					this.lkBeschlag.Click -= new System.EventHandler(this.lkBeschlag_Click);
 				}
 				catch
 				{}

@@ -262,6 +262,27 @@ namespace Telbetra.Construction.Design.Forms
 					{
 						components.Dispose();
 					}
+					UnprocessControls(DockablePanelProxy.Instance.Fluegel.Controls);
+					if (!this.DesignMode)
+					{
+						livFluegel.ColumnClick -= new ColumnClickEventHandler(livFluegel_ColumnClick);
+						livFluegel.DoubleClick -= new EventHandler(livFluegel_DoubleClick);
+						livFluegel.Enter -= new EventHandler(livFluegel_Enter);
+						livFluegel.KeyDown -= new KeyEventHandler(livFluegel_KeyDown);
+						livFluegel.KeyUp -= new KeyEventHandler(livFluegel_KeyUp);
+						livFluegel.Leave -= new EventHandler(livFluegel_Leave);
+						livFluegel.MouseUp -= new MouseEventHandler(livFluegel_MouseUp);
+						livFluegel.Validating -= new System.ComponentModel.CancelEventHandler(livFluegel_Validating);
+						this.cmdFluegelEinfg.Click -= new System.EventHandler(this.cmdFluegelEinfg_Click);
+						optFluegelEinfg(0).CheckedChanged -= new EventHandler(optFluegelEinfg_CheckedChanged);
+						optFluegelEinfg(1).CheckedChanged -= new EventHandler(optFluegelEinfg_CheckedChanged);
+						this.cmdFluegelKanteOk0.Click -= new System.EventHandler(this.cmdFluegelKanteOk_Click);
+						this.cmdFluegelKanteOk1.Click -= new System.EventHandler(this.cmdFluegelKanteOk_Click);
+						this.chkFluegel(0).CheckStateChanged -= new System.EventHandler(this.chkFluegel_CheckStateChanged);
+						this.chkFluegel(1).CheckStateChanged -= new System.EventHandler(this.chkFluegel_CheckStateChanged);
+						this.lkFluegel.Click -= new System.EventHandler(this.lkFluegel_Click);
+						this.picFluegelBldinnen.Paint -= new System.Windows.Forms.PaintEventHandler(this.picFluegelBldinnen_Paint);
+					}
 				}
 				catch
 				{
@@ -870,6 +891,36 @@ namespace Telbetra.Construction.Design.Forms
 				}
 
 				ProcessControls(ctrl.Controls);
+			}
+		}
+
+		private void UnprocessControls(Control.ControlCollection ctrls)
+		{
+			foreach (Control ctrl in ctrls)
+			{
+				if (ctrl.GetType() == typeof(TextBox))
+				{
+					TextBox ctrl1 = (TextBox)ctrl;
+					if (ctrl1.Name.StartsWith("ediFluegel"))
+					{
+						ctrl1.Enter -= ediFluegel_Enter;
+						ctrl1.TextChanged -= ediFluegel_TextChanged;
+						ctrl1.KeyDown -= ediFluegel_KeyDown;
+						ctrl1.KeyUp -= ediFluegel_KeyUp;
+						ctrl1.KeyPress -= ediFluegel_KeyPress;
+						ctrl1.Validating -= ediFluegel_Validating;
+					}
+				}
+				else if (ctrl.GetType() == typeof(Button))
+				{
+					Button ctrl1 = (Button)ctrl;
+					if (ctrl1.Name.StartsWith("cmdF1"))
+					{
+						ctrl1.Click -= cmdF1Fluegel_Click;
+					}
+				}
+
+				UnprocessControls(ctrl.Controls);
 			}
 		}
 

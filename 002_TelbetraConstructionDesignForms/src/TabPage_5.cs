@@ -179,6 +179,31 @@ namespace Telbetra.Construction.Design.Forms
             
             if (disposing && components != null)
                 components.Dispose();
+            UnprocessControls(DockablePanelProxy.Instance.Rahmen.Controls);
+            if (!DesignMode)
+            {
+                livRahmen.ColumnClick -= livRahmen_ColumnClick;
+                livRahmen.DoubleClick -= livRahmen_DoubleClick;
+                livRahmen.Enter -= livRahmen_Enter;
+                livRahmen.KeyDown -= livRahmen_KeyDown;
+                livRahmen.KeyUp -= livRahmen_KeyUp;
+                livRahmen.Leave -= livRahmen_Leave;
+                livRahmen.MouseUp -= livRahmen_MouseUp;
+                livRahmen.Validating -= livRahmen_Validating;
+            }
+            optRahmenF1Bld(0).CheckedChanged -= optRahmenF1Bld_CheckedChanged;
+            optRahmenF1Bld(1).CheckedChanged -= optRahmenF1Bld_CheckedChanged;
+            optRahmenF1Pf(0).CheckedChanged -= optRahmenF1Pf_CheckedChanged;
+            optRahmenF1Pf(1).CheckedChanged -= optRahmenF1Pf_CheckedChanged;
+            optRahmenEinfg(0).CheckedChanged -= optRahmenEinfg_CheckedChanged;
+            optRahmenEinfg(1).CheckedChanged -= optRahmenEinfg_CheckedChanged;
+            cmdRahmenEinfg.Click -= cmdRahmenEinfg_Click;
+            chkRahmen(0).CheckStateChanged -= chkRahmen_CheckStateChanged;
+            chkRahmen(1).CheckStateChanged -= chkRahmen_CheckStateChanged;
+            chkRahmen(2).CheckStateChanged -= chkRahmen_CheckStateChanged;
+            chkRahmen(3).CheckStateChanged -= chkRahmen_CheckStateChanged;
+            lkRahmen.Click -= lkRahmen_Click;
+            picRahmenAussen.Paint -= picRahmenAussen_Paint;
         }
         catch { }
         finally
@@ -836,6 +861,35 @@ namespace Telbetra.Construction.Design.Forms
             
             // rekursiv
             ProcessControls(ctrl.Controls);
+        }
+    }
+
+    private void UnprocessControls(Control.ControlCollection ctrls)
+    {
+        foreach (Control ctrl in ctrls)
+        {
+            if (ctrl.GetType() == typeof(TextBox))
+            {
+                TextBox pCtrl = (TextBox)ctrl;
+                if (pCtrl.Name.StartsWith("ediRahmen"))
+                {
+                    pCtrl.Enter -= ediRahmen_Enter;
+                    pCtrl.TextChanged -= ediRahmen_TextChanged;
+                    pCtrl.KeyDown -= ediRahmen_KeyDown;
+                    pCtrl.KeyUp -= ediRahmen_KeyUp;
+                    pCtrl.KeyPress -= ediRahmen_KeyPress;
+                    pCtrl.Validating -= ediRahmen_Validating;
+                }
+            }
+            else if (ctrl.GetType() == typeof(Button))
+            {
+                Button pCtrl = (Button)ctrl;
+                if (pCtrl.Name.Substring(0, 5) == "cmdF1")
+                {
+                    pCtrl.Click -= cmdF1Rahmen_Click;
+                }
+            }
+            UnprocessControls(ctrl.Controls);
         }
     }
 

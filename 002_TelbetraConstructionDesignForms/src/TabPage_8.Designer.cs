@@ -315,6 +315,23 @@ namespace Telbetra.Construction.Design.Forms
         {
           this.components.Dispose();
         }
+        UnprocessControls(DockablePanelProxy.Instance.Anbaute.Controls);
+        if (!this.DesignMode)
+        {
+          this.livRolladen.ColumnClick -= this.livRolladen_ColumnClick;
+          this.livRolladen.DoubleClick -= this.livRolladen_DoubleClick;
+          this.livRolladen.Enter -= this.livRolladen_Enter;
+          this.livRolladen.KeyDown -= this.livRolladen_KeyDown;
+          this.livRolladen.KeyUp -= this.livRolladen_KeyUp;
+          this.livRolladen.Leave -= this.livRolladen_Leave;
+          this.livRolladen.MouseUp -= this.livRolladen_MouseUp;
+          this.livRolladen.Validating -= this.livRolladen_Validating;
+          this.picRolladen.Paint -= this.picRolladen_Paint;
+          this.optRolladenBezug(0).CheckedChanged -= this.optRolladenBezug_CheckedChanged;
+          this.optRolladenBezug(1).CheckedChanged -= this.optRolladenBezug_CheckedChanged;
+          this.chkRolladen(0).CheckStateChanged -= this.chkRolladen_CheckStateChanged;
+          this.lkRolladen.Click -= this.lkRolladen_Click;
+        }
       }
       catch
       {
@@ -873,6 +890,34 @@ namespace Telbetra.Construction.Design.Forms
           }
         }
         ProcessControls(ctrl.Controls);
+      }
+    }
+    private void UnprocessControls(Control.ControlCollection ctrls)
+    {
+      foreach (Control ctrl in ctrls)
+      {
+        if (ctrl.GetType() == typeof(TextBox))
+        {
+          TextBox tb = (TextBox)ctrl;
+          if (tb.Name.StartsWith("ediRolladen"))
+          {
+            tb.Enter -= this.ediRolladen_Enter;
+            tb.TextChanged -= this.ediRolladen_TextChanged;
+            tb.KeyDown -= this.ediRolladen_KeyDown;
+            tb.KeyUp -= this.ediRolladen_KeyUp;
+            tb.KeyPress -= this.ediRolladen_KeyPress;
+            tb.Validating -= this.ediRolladen_Validating;
+          }
+        }
+        else if (ctrl.GetType() == typeof(Button))
+        {
+          Button button = (Button)ctrl;
+          if (button.Name.Substring(0, 5) == "cmdF1")
+          {
+            button.Click -= this.cmdF1Rolladen_Click;
+          }
+        }
+        UnprocessControls(ctrl.Controls);
       }
     }
     protected override Boolean ProcessTabKey(Boolean forward)
