@@ -102,9 +102,10 @@ namespace Telbetra.Tests.ConstructionStart
             bool ok = false;
             List<string> messages = Answer(() => ok = new frmFlgSeitenfolge().FLG_Seitenfolge(ref rechteck, ref element, ref feld, ref anzahl, ref snr, ref lfdNr, ref folge),
                 form => Ok(form, "ediFlgSeitenfolge", "1/7"),
+                form => Ok(form, "ediFlgSeitenfolge", "99999"),
                 form => Ok(form, "ediFlgSeitenfolge", "2/1"));
-            // The invalid order is reported and the dialog stays open for the valid one.
-            Assert.Single(messages);
+            // The invalid orders (also a number past the 16-bit range) are reported and the dialog stays open for the valid one.
+            Assert.Equal(2, messages.Count);
             Assert.True(ok);
             Assert.Equal(2, anzahl);
             Assert.Equal(new short[] { 0, 2, 1 }, snr);
@@ -134,7 +135,12 @@ namespace Telbetra.Tests.ConstructionStart
         {
             ToolStripItem entry = Entry(m_Host, "Türkonfigurator");
             List<string> messages = Answer(entry.PerformClick,
-                dialog => ((Button)dialog.Controls.Find("cmdKonfStart", true)[0]).PerformClick(),
+                dialog =>
+                {
+                    // Unchecking the only field is refused, and the field stays chosen.
+                    ((ListView)dialog.Controls.Find("livFeldAuswahl", true)[0]).Items[0].Checked = false;
+                    ((Button)dialog.Controls.Find("cmdKonfStart", true)[0]).PerformClick();
+                },
                 dialog =>
                 {
                     // The user configures a door on the partner's page (blank under Mono) for the page's transaction
@@ -150,7 +156,7 @@ namespace Telbetra.Tests.ConstructionStart
                     }
                     Application.OpenForms.OfType<frmWebBrowser>().Single().Close();
                 });
-            Assert.Empty(messages);
+            Assert.Contains("Feld", Assert.Single(messages));
             // The dialog returns the fetched configuration on field 1 of the computed position; part 001 filled its items.
             Assert.Equal("Türkonfigurator: True, DORMENIA Feld 1 704 x 884 DM 5", m_Host.Controls.OfType<StatusStrip>().Single().Items[0].Text);
             Assert.Contains(Public50.BSfuellitem, item => item.iId == 16 && item.sItem == "704\u0001884");
@@ -183,15 +189,19 @@ namespace Telbetra.Tests.ConstructionStart
             {
                 timer.Tick += (sender, e) =>
                 {
-                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && !(f is HostForm)).ToArray())
+                    Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible && !(f is HostForm)).ToArray();
+                    // While a message box is open, the window below it waits for its step until the box is closed.
+                    bool box = forms.Any(f => f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic) != null);
+                    foreach (Form form in forms)
                     {
                         FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic);
                         if (text != null)
                         {
                             messages.Add((string)text.GetValue(form));
-                            form.Close();
+                            // A box with an OK button only answers OK, however it is closed.
+                            form.DialogResult = form.Controls.OfType<Button>().Count() == 1 ? DialogResult.OK : DialogResult.Cancel;
                         }
-                        else if (form.Modal && todo.Count > 0)
+                        else if (form.Modal && todo.Count > 0 && !box)
                         {
                             // After this tick: a message box the step raises needs the timer again.
                             form.BeginInvoke(todo.Dequeue(), form);

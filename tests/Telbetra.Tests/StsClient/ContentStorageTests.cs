@@ -57,6 +57,7 @@ namespace Telbetra.Tests.StsClient
         {
             var contentId = new ContentId("locked-" + Guid.NewGuid().ToString("N"));
             var other = new ContentLock(SchemaId.Hotfixes, contentId, ContentLockType.Write, "other-machine", "other", "", "user", "mandator", DateTime.Now);
+            string lockFile;
 
             using (var first = new ContentReaderWriterLock(SchemaId.Hotfixes, contentId))
             {
@@ -64,7 +65,8 @@ namespace Telbetra.Tests.StsClient
                 first.EnterWriteLock();
                 first.EnterWriteLock();
                 first.ExitWriteLock();
-                File.WriteAllText(first.FileName, other.ToString() + Environment.NewLine);
+                lockFile = first.FileName;
+                File.WriteAllText(lockFile, other.ToString() + Environment.NewLine);
 
                 using (var second = new ContentReaderWriterLock(SchemaId.Hotfixes, contentId))
                 {
@@ -72,6 +74,9 @@ namespace Telbetra.Tests.StsClient
                 }
                 Assert.True(File.Exists(first.FileName));
             }
+            // The first holder released its lock before, so its disposal leaves the other writer's lock alone.
+            Assert.True(File.Exists(lockFile));
+            File.Delete(lockFile);
         }
     }
 }
