@@ -1130,7 +1130,7 @@ namespace Telbetra.Construction.Design.Forms
             ProcessControls(Singleton<DockablePanelProxy>.Instance.Fuellungen.Controls);
             if (!DesignMode)
             {
-                ((System.Windows.Forms.ListView) livGlas).ColumnClick += livGlas_ColumnClick;
+                livGlas.ColumnClick += livGlas_ColumnClick;
                 livGlas.DoubleClick += livGlas_DoubleClick;
                 livGlas.Enter += livGlas_Enter;
                 livGlas.KeyDown += livGlas_KeyDown;
@@ -1138,7 +1138,7 @@ namespace Telbetra.Construction.Design.Forms
                 livGlas.Leave += livGlas_Leave;
                 livGlas.MouseUp += livGlas_MouseUp;
                 livGlas.Validating += livGlas_Validating;
-                ((System.Windows.Forms.ListView) livGlas).SmallImageList = DesignPanel.imlProg;
+                livGlas.SmallImageList = DesignPanel.imlProg;
                 // Indices 0..1 and 0..2 must resolve to real buttons here, because a null from the
                 // accessor would throw on subscription.
                 optGlasEinfg(0).CheckedChanged += optGlasEinfg_CheckedChanged;
