@@ -579,7 +579,7 @@ namespace Telbetra.Construction.Design.Forms
 				if (Callbacks.Modul_Initialisiert.Invoke(ModulConstants.PGNV_Kuerzung))
 				{
 					// Kann auch durch Tastatur angesprungen werden
-					if (Microsoft.VisualBasic.DateAndTime.Timer - meKlickZeit > 0.5 || Microsoft.VisualBasic.DateAndTime.Timer < meKlickZeit)
+					if (KlickPauseVorbei(meKlickZeit))
 					{
 						 meKlickZeit = Convert.ToSingle(Microsoft.VisualBasic.DateAndTime.Timer);
 						GuiCallbacks.KOPP_F1.Invoke(2);
@@ -587,7 +587,7 @@ namespace Telbetra.Construction.Design.Forms
 				}
 				else if (Callbacks.Modul_Initialisiert.Invoke(ModulConstants.FP4U_Prufsystem))
 				{
-					if (Microsoft.VisualBasic.DateAndTime.Timer - meKlickZeit > 0.5 || Microsoft.VisualBasic.DateAndTime.Timer < meKlickZeit)
+					if (KlickPauseVorbei(meKlickZeit))
 					{
 						meKlickZeit = Convert.ToSingle(Microsoft.VisualBasic.DateAndTime.Timer);
 						GuiCallbacks.PRS_F1.Invoke();

@@ -151,7 +151,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				// A click is ignored unless more than half a second has passed since the last
 				// accepted one, and only once module 1000 is initialized.
-				if (Callbacks.Modul_Initialisiert(1000) && (DateAndTime.Timer - this.meKlickZeit > 0.5 || DateAndTime.Timer < this.meKlickZeit))
+				if (Callbacks.Modul_Initialisiert(1000) && KlickPauseVorbei(this.meKlickZeit))
 				{
 					// The timestamp is stored as seconds since midnight; a stored time later than
 					// the current one means midnight has passed and the click is accepted.

@@ -286,7 +286,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				if (Callbacks.Modul_Initialisiert(300))
 				{
-					if (DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit)
+					if (KlickPauseVorbei(meKlickZeit))
 					{
 						meKlickZeit = System.Convert.ToSingle(DateAndTime.Timer);
 						

@@ -672,7 +672,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				if (Callbacks.Modul_Initialisiert(400))
 				{
-					if (DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit)
+					if (KlickPauseVorbei(meKlickZeit))
 					{
 						meKlickZeit = Convert.ToSingle(DateAndTime.Timer);
 						short Index;

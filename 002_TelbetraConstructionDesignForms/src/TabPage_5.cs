@@ -619,7 +619,7 @@ namespace Telbetra.Construction.Design.Forms
                 // DateAndTime.Timer counts seconds since midnight. Clicks that come within half a
                 // second of the last accepted one are dropped, so a double click selects only
                 // once.
-                if( DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit )
+                if( KlickPauseVorbei(meKlickZeit) )
                 {
                     // The time is stored only when a click is accepted. A run of rapid clicks is
                     // therefore measured from the first one, not the latest.

@@ -1097,7 +1097,7 @@ namespace Telbetra.Construction.Design.Forms
                 // have passed since the last accepted one. DateAndTime.Timer counts seconds since
                 // midnight, so a stored time later than the current one means midnight has passed
                 // and the click is accepted.
-                if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) && (DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit))
+                if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) && KlickPauseVorbei(meKlickZeit))
                 {
                     short ListNr, p = 0;
                     // The time is stored before the callbacks run, so a second click arriving

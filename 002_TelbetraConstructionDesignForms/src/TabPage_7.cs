@@ -710,7 +710,7 @@ namespace Telbetra.Construction.Design.Forms
         {
             try
             {
-                if (Callbacks.Modul_Initialisiert(700) && (DateAndTime.Timer - meKlickZeit > 0.5 || DateAndTime.Timer < meKlickZeit))
+                if (Callbacks.Modul_Initialisiert(700) && KlickPauseVorbei(meKlickZeit))
                 {
                     // The time is stored only for accepted clicks, so a burst of rapid clicks does
                     // not keep pushing the window forward.

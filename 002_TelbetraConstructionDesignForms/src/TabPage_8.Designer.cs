@@ -505,7 +505,7 @@ namespace Telbetra.Construction.Design.Forms
       try
       {
         Int16 z;
-        if (Callbacks.Modul_Initialisiert((short)800) && ((DateAndTime.Timer - this.meKlickZeit) > 0.5 || DateAndTime.Timer < this.meKlickZeit))
+        if (Callbacks.Modul_Initialisiert((short)800) && KlickPauseVorbei(this.meKlickZeit))
         {
           this.meKlickZeit = (Single)DateAndTime.Timer;
           const Int16 k = 10;

@@ -294,7 +294,7 @@ namespace Telbetra.Construction.Design.Forms
 			{
 				// The 0.5 check suppresses a double click that fires Click twice. Example: clicks
 				// at Timer 10.2 and 10.5 differ by 0.3, so the second is ignored.
-				if (Modul_Initialisiert(900) && (DateAndTime.Timer - this.meKlickZeit > 0.5f || DateAndTime.Timer < this.meKlickZeit))
+				if (Modul_Initialisiert(900) && KlickPauseVorbei(this.meKlickZeit))
 				{
 					this.meKlickZeit = Convert.ToSingle(DateAndTime.Timer);
 					HDL_cmdF1(0);

@@ -61,6 +61,16 @@ namespace Telbetra.Construction.Design.Forms
 
 
         /// <summary>
+        /// True when more than half a second has passed since <paramref name="klickZeit"/>, the DateAndTime.Timer of
+        /// the last accepted list-header click, or when midnight lies between (the timer starts again at 0).
+        /// </summary>
+        protected static bool KlickPauseVorbei(float klickZeit)
+        {
+            double jetzt = Microsoft.VisualBasic.DateAndTime.Timer;
+            return jetzt - klickZeit > 0.5 || jetzt < klickZeit;
+        }
+
+        /// <summary>
         /// Set only by the constructor; it cannot change afterwards.
         /// </summary>
         public int Index { get; private set; }
