@@ -6,7 +6,7 @@ namespace Telbetra.STS.Client.Web
 {
     /// <summary>
     /// Thin WCF client over BasicHttpBinding. Each operation forwards directly to the channel with
-    /// no changes, and every instance adds the protocol version header.
+    /// no changes, and every call sends the protocol version header.
     /// </summary>
     public class ServerSchemaWebEndpointProxy : System.ServiceModel.ClientBase<Shared.Web.IServerSchemaWebEndpoint>, Shared.Web.IServerSchemaWebEndpoint
     {
@@ -22,18 +22,16 @@ namespace Telbetra.STS.Client.Web
         private ServerSchemaWebEndpointProxy(string remoteAddress, System.ServiceModel.Channels.Binding binding)
             : base(binding, new System.ServiceModel.EndpointAddress(remoteAddress))
         {
+        }
+
+        /// <summary>
+        /// The scope that each call runs in: the protocol version header goes with the calls made while it is open.
+        /// </summary>
+        private OperationContextScope CreateVersionScope()
+        {
             // OperationContextScope makes OperationContext.Current refer to a context bound to
             // InnerChannel. Without it, Current would be null here and adding the header would
             // throw.
-            using (System.ServiceModel.OperationContextScope contextScope = new OperationContextScope(this.InnerChannel))
-            {
-                string stsVersion = "1";
-                OperationContext.Current.OutgoingMessageHeaders.Add(System.ServiceModel.Channels.MessageHeader.CreateHeader("StsVer", "http://telbetra.STS/", stsVersion));
-            }
-        }
-
-        private OperationContextScope CreateVersionScope()
-        {
             OperationContextScope contextScope = new OperationContextScope(this.InnerChannel);
             string stsVersion = "1";
             OperationContext.Current.OutgoingMessageHeaders.Add(System.ServiceModel.Channels.MessageHeader.CreateHeader("StsVer", "http://telbetra.STS/", stsVersion));
