@@ -98,7 +98,7 @@ Public NotInheritable Class ByteBuffer
     ''' CopyTo.
     ''' </summary>
     Private Shared Function ConvertFrom(Of T As Structure)(ByVal value As T, ByVal length As Integer) As Byte()
-        Dim result(length) As Byte
+        Dim result(length - 1) As Byte
         System.Buffer.BlockCopy(New T() {value}, 0, result, 0, length)
         Return result
     End Function
