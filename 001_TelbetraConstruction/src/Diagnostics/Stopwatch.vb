@@ -28,6 +28,7 @@ Namespace Diagnostics
             lMessage.Append(Me.Elapsed.ToString())
             lMessage.Append(" ")
             lMessage.Append(message)
+            System.Diagnostics.Debug.WriteLine(lMessage.ToString())
 
             ' Restarts only a watch that was running before the call.
             If lIsRunning Then Me.Start()
