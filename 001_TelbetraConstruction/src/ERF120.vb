@@ -117,7 +117,7 @@ Module Erf120
 			SSHblds(SSHz.iRsys).eckptr(piIdx) = 0
 			ALLG_FEHL_aufnehmen(2, 4004, 5, csanzeige & "/PfRi", iFehler + 100)
 			If xiProgramm = 1 And (xbLesenPos Or csanzeige > vbNullString) Then
-				ALLG_FEHL_aufnehmen(2, 4004, 5, csanzeige & "/PfRi", iFehler + 100)
+				ALLG_FEHL_aufnehmen(4, 4004, 5, csanzeige & "/PfRi", iFehler + 100)
 			End If
 		End If
 		
