@@ -29,7 +29,7 @@ Module erfz02
         ilAlterFehler = csFehlerzeile
         csFehlerzeile = klModulID + 2
 
-        ' Any failure other than ExchangeException is swallowed here, which leaves glCacheNrEzTyp
+        ' Any failure other than ExchangeException is logged here, which leaves glCacheNrEzTyp
         ' unchanged.
         Try
 
@@ -46,7 +46,8 @@ Module erfz02
                 ALLG_FEHL_auswerten(alterWks)
             End Try
 
-        Catch
+        Catch ex As Exception
+            Loggen("Exception in EZT_CacheHolen : " & ex.ToString)
         End Try
 
         csFehlerzeile = ilAlterFehler
