@@ -269,11 +269,11 @@ Partial Public Module erfz27
         End If
         z = InStr(psKette, psSuch)
         ' Each pass searches again from the start, so text produced by a replacement is matched
-        ' again. For example, "aaa" with "aa" replaced by "a" becomes "aa" and then "a". psErsetz
-        ' must not contain psSuch, or the loop never ends.
+        ' again. For example, "aaa" with "aa" replaced by "a" becomes "aa" and then "a". When
+        ' psErsetz contains psSuch, the search continues after the inserted text instead.
         Do While z > 0
             psKette = Left(psKette, z - 1) & psErsetz & Mid(psKette, z + y)
-            z = InStr(psKette, psSuch)
+            z = If(InStr(psErsetz, psSuch) > 0, InStr(z + Len(psErsetz), psKette, psSuch), InStr(psKette, psSuch))
         Loop
         csFehlerzeile = iAlt
     End Sub ' Austausch
