@@ -40,6 +40,7 @@ Partial Public Module Erf102
         For zlauf = 1 To ptDkopf.anzahl
 
             ReDim zbzprof(0)
+            sProfilVariante = String.Empty
 
             Initialize(zbzprof)
 
