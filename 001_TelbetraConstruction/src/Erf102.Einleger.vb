@@ -349,6 +349,7 @@ Partial Public Module Erf102
             ALLG_ByteInString(True, True, sfzubprf, 0, 0, utFZprof(0).sProfilErw.y)
 
             If CSaftmerk.material.IsAluPlus Then
+                sProfilVariante = String.Empty
                 If BS0fzprof(BS0fzfzprof).sProfArt = "H" Then
                     ALLG_ByteInString(True, False, sProfilVariante, 0, 0, utFZprof(0).sProfilVariante.y)
                 End If
