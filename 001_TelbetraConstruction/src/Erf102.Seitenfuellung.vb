@@ -583,7 +583,7 @@ Partial Public Module Erf102
                     iSeite = BS0aufd(BS0aufdf(i)).snr
                     '** BUG-Nr. 25514 **
                     If iMaxSeite < iSeite Then
-                        ReDim AufdStep(iSeite)
+                        ReDim Preserve AufdStep(iSeite)
                         iMaxSeite = iSeite
                     End If
                     AufdStep(iSeite) += 1S
