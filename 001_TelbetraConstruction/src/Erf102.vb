@@ -414,6 +414,7 @@ L_Err_EndeKopfdaten:
         Dim exc = TryCast(Err.GetException(), ExchangeException)
 
         If exc IsNot Nothing AndAlso exc.IsTransferException Then
+            csFehlerzeile = iZeilenmerker
             Throw exc
         End If
 
