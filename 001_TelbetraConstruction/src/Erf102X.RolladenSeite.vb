@@ -237,6 +237,7 @@ Partial Public Module Erf102X
                 '       (a)     (b)
                 '
                 art = (Asc_C(BSrollsonst(BSrollz(1).iAnzSonst).sKz) And 7)
+                oberartis = String.Empty
                 Select Case art
                     Case 1
                         oberartis = "2"       'Leistenprofil unten Stulpart 2
