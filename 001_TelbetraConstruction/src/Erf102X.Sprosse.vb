@@ -231,7 +231,7 @@ Partial Public Module Erf102X
 											End If
 										Else
 											sEck = sTemp
-											If (iKomp <> 0) And (CLng(2 ^ (x - 1)) > 0) Then sEck = sEck & "V"
+											If (iKomp <> 0) And ((iKomp And CLng(2 ^ (x - 1))) > 0) Then sEck = sEck & "V"
 										End If
 										BSsprbenutzer(BSz.sprben).daten.yEckPtr(i, iZaehler, x) = STDK_Eckverb(False, sEck & "/--")
 									Next x
