@@ -241,6 +241,7 @@ Public Module Erf104
                                     tUmFF.Initialize()
                                     Dim tMsgByte(tUmFF(1).SizeOf) As Byte
                                     System.Buffer.BlockCopy(ibyNxtBelegTyp, iNextIdx - 1, tMsgByte, 0, o)
+                                    tUmFF(1).Deserialize(tMsgByte)
                                     KDIP_UmUmsetzenFertigFuellung(tUmFF, tFF)
                                     n = 32
                             End Select
