@@ -1291,7 +1291,7 @@ Public Module Erf10c
                 BSsprbenutzer(BSz.sprben).tWiener(piLage).sSystemFarbeKey = Trim$(varr(0))
                 If UBound(varr) > 0 Then
                     BSsprbenutzer(BSz.sprben).tWiener(piLage).sSystemFarbeAussenKey = Trim$(varr(1))
-                    BSsprbenutzer(BSz.sprben).tWiener(piLage).sSystemFarbeInnenKey = Trim$(varr(2))
+                    If UBound(varr) > 1 Then BSsprbenutzer(BSz.sprben).tWiener(piLage).sSystemFarbeInnenKey = Trim$(varr(2))
                 End If
             End If
         End If
