@@ -100,6 +100,7 @@ Module Erf121
             ' The open routine reports through TPoffen, so the flag is checked again. If the file
             ' is still closed, the routine leaves without recording an error.
             If TPoffen(1) = False Then
+                piStatus = -1
                 csFehlerzeile = lngFehlstAlt
                 Exit Sub
             End If
@@ -114,6 +115,7 @@ Module Erf121
 
         ' Btrieve operation 5 (Get Equal) on key 1.
         iStatus = CShort(Dec60g.BTRCALL(5, gtTPblk(1).y, pyDaten, iAnzLeseLen, Key.y, iObjLen, iKeyNum))
+        piStatus = iStatus
 
         '   Einlesen i.O.
         If iStatus = 0 Then
@@ -1354,6 +1356,7 @@ Module Erf121
                         If (Trim(sZusProfil) <> Trim(psSystem)) Then
                             Exit Do
                         End If
+                        iRSatzart = ALLG_ByteInInteger(14, pyDaten)
                     Case Else
                         '   Fehlermeldung für diesen Residentsatz
                         If xiProgramm = 1 Then
@@ -1517,11 +1520,11 @@ Module Erf121
         ' The sketch data is a 144-byte header followed by 14-byte entries. Each entry holds seven
         ' 16-bit values: kind, start x/y, end x/y and middle x/y. The point count is (Length -
         ' 144) \ 14, so 186 bytes give 3 entries, and trailing bytes that don't fill an entry are
-        ' ignored. With fewer than 144 bytes the count is negative, no line is collected, and the
+        ' ignored. With fewer than 144 bytes the count is 0, no line is collected, and the
         ' corner test below fails.
         If bFehler = False Then
             '   Anzahl Punkte
-            iPoints = CShort((data.Length - 144) \ 14)
+            iPoints = CShort(Math.Max(0, (data.Length - 144) \ 14))
             '   Maximalmaße
             tEckverb.ax = 100000.0!
             tEckverb.ay = 100000.0!
@@ -1826,8 +1829,8 @@ Module Erf121
             Try
                 ' The file is read as Windows-1252 text.
                 Dim lines() As String = System.IO.File.ReadAllLines(System.IO.Path.Combine(SystemSettings.Instance.StdPath, sDatei), enc_1252)
-                ' The entry is appended before parsing. An exception in the loop leaves a partly
-                ' filled entry that is still returned and cached.
+                ' The entry is appended before parsing. An exception in the loop removes it again
+                ' and 0 is returned.
                 SSzvent += 1
                 ReDim Preserve SSvent(SSzvent)
                 Utility.Initialize(SSvent)
@@ -1874,9 +1877,13 @@ Module Erf121
                             SSvent(SSzvent).sArtikel = sText
                     End Select
                 Next
+                STD_Vent = SSzvent
             Catch
+                If SSzvent > 0 AndAlso SSvent(SSzvent).sName = psVent Then
+                    SSzvent -= 1
+                    ReDim Preserve SSvent(SSzvent)
+                End If
             End Try
-            STD_Vent = SSzvent
         End If
 
         '   zurücksetzen
