@@ -126,7 +126,7 @@ Partial Public Module Erf122
             STDH_Glasleiste = gtZaeAuswTab(1).iGlasl
 
             ' Bytes ab 17 lesen
-            ALLG_ByteInString(xSprNR, 17, 110, intBuf)
+            ALLG_ByteInString(xSprNR, 17, 114, intBuf)
             gtGlasLeiste(gtZaeAuswTab(1).iGlasl).sBez = Mid(xSprNR, 1, 30)
             gtGlasLeiste(gtZaeAuswTab(1).iGlasl).eBreiteFertig = Val(Mid(xSprNR, 55, 5))
             gtGlasLeiste(gtZaeAuswTab(1).iGlasl).eBreiteHobel = Val(Mid(xSprNR, 60, 5))
