@@ -512,7 +512,7 @@ Partial Public Module Erf122
                                 SSHgdt(SSHz.iGdT).eZugabeEndprofil = StringTools.Val(s_Korrektur)
                             Next s_Index
                         End If
-                        Call ALLG_ByteInString(False, False, s_Korrektur, 2203, 5, s_Byte5000)
+                        Call ALLG_ByteInString(False, False, s_Korrektur, 2204, 5, s_Byte5000)
                         s_Korrektur = Replace(s_Korrektur, ",", ".")
                         SSHflgi(SSHz.flgi).eKorrALu = StringTools.Val(s_Korrektur)
                         STDH_Laengsprofil = SSHz.flgi
