@@ -454,7 +454,7 @@ Partial Public Module Erf122
         iSchl = 0
         iMen = 255
         iAnz = UBound(yPuffBlk)
-        Call AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 202, False, 0, 0, False, "", 0, bAllgBtr.y)
+        Call AufbauBtrKeyAllg("  " & sProfil, 0, True, 1, 202, False, 0, 0, False, "", 0, bAllgBtr.y)
         Call MkiInByte(0, 14, bAllgBtr.y) 'Prognr =0(a40) setzen
 
         'Satz lesen 
