@@ -365,6 +365,7 @@ Partial Public Module Erf122
             gtVerglDaten(gtZaeAuswTab(1).iVglDat).eDicke = eNeueVglDicke
 
             ALLG_ByteInString(sTemp, 1, 5, ptPuffer.sFalzTiefe.y)
+            sTemp = Replace(sTemp, ",", ".")
             gtVerglDaten(gtZaeAuswTab(1).iVglDat).eFalzTiefe = Val(sTemp)
 
             ' Two sides are filled: the record arrays are 0-based (iGl - 1), the cache arrays
