@@ -75,9 +75,9 @@ Partial Public Module Erf122
         liBtrCall = BTRCALL(5, gtTPblk(7).y, lyDatenP, liDSlen, ltKey0lokal.Serialize(), lbyVerarbStatus, lbyFileStatus)
         If liBtrCall = 0 Then
             Call ALLG_ByteInString(False, False, liNeueMZ, 47, 5, lyDatenP)
-            ' Returns True only when the record is found and its five-character value at position
-            ' 47 is greater than zero. Val gives 0 for blank or non-numeric text.
-            If Val(liNeueMZ) > 0 Then
+            ' Returns True when the record is found and its five-character value at position
+            ' 47 is zero or greater. Val gives 0 for blank or non-numeric text.
+            If Val(liNeueMZ) >= 0 Then
                 STDH_AluSchieneDa = True
             End If
         Else
@@ -560,6 +560,7 @@ Partial Public Module Erf122
         Else
             ' With this switch set, key not found (status 4) returns 0 without logging.
             If gtSchalter.bKeinFehlerBeiStatus4 And (liBtrCall = 4) Then
+                csanzeige = String.Empty
                 csFehlerzeile = liOldFehlZeile
                 Exit Function
             End If
