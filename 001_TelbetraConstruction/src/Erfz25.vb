@@ -930,6 +930,10 @@ Public Module erfz25
                             End If
 
                             liStelle = InStr(lsTextZeile, "K3TEC_UEBERSICHTSZEICHNUNGSFENSTER")
+                            liFensterAuswerten = 0
+                            If InStr(lsTextZeile, "=") > 0 Then
+                                liFensterAuswerten = CShort(StringTools.Val(Mid$(lsTextZeile, InStr(lsTextZeile, "=") + 1)))
+                            End If
                             If InStr(lsTextZeile, "K3TEC_UEBERSICHTSZEICHNUNGSFENSTER") > 0 Then
                                 If liFensterAuswerten > 0 Then
                                     gtSchalter.bK3Tec_Uebersichtszeichnungsfenster = True
