@@ -88,6 +88,7 @@ Public Module Erfz28
         lsSuchbegriff = Trim(psSuchbegriff)
         For liIndex = 1 To xiFehlges
             lbExisting = False
+            lbUebernehmen = False
             ' When coming from capture, obsolete 'X' entries also count as candidates for
             ' duplicates.
             If gbKommeAusErfassung = True Then
