@@ -371,6 +371,7 @@ Partial Public Module erf635
 
         lSchnittGefunden = False
         For m = 1 To lAnz
+            n = 0
             ' Blocking happens only while m is 1, so it can only skip slots 2 and 3 later in the
             ' same loop.
             If Not lSperreAW(m) Then
