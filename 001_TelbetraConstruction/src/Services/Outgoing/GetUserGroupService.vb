@@ -24,10 +24,9 @@ Public NotInheritable Class GetUserGroupService
         Select Case result.UserGroup
             Case 2
                 userType = UserGroup.Typist
-            ' VB cases do not fall through, so group 3 keeps Unknown and is not treated as
+            ' VB cases do not fall through, so groups 3 and 4 share one case and both become
             ' Administrator. Groups 0, 1 and 5 and above become Guest.
-            Case 3
-            Case 4
+            Case 3, 4
                 userType = UserGroup.Administrator
             Case Else
                 userType = UserGroup.Guest
