@@ -33,9 +33,8 @@ Namespace Services.Outgoing
 
             Dim voErrorLogEntries As New List(Of [Global].GlasErrorLogEntryIn)
             Dim voGlasErrorItems As New List(Of [Global].GlasErrorItemIn)
-            ' oGlasError is declared outside the loop and is only reassigned when an entry has
-            ' error items. An entry without items therefore carries the previous entry's
-            ' GlasErrorIn, or Nothing when it is the first.
+            ' oGlasError is declared outside the loop and is reset for every entry. An entry
+            ' without error items therefore carries Nothing.
             Dim oGlasError As [Global].GlasErrorIn = Nothing
             ' A Nothing input sends a request with an empty entry array.
             If ptErrorLogEntries Is Nothing = False Then
@@ -43,6 +42,7 @@ Namespace Services.Outgoing
                     ' The item list is reused for every entry. ToArray copies its content, so
                     ' entries already built keep their own items.
                     voGlasErrorItems.Clear()
+                    oGlasError = Nothing
 
                     Dim values As [Global].GlasErrorItemOut() = oError.Fehler.GetErrorItems
                     If values Is Nothing = False Then
