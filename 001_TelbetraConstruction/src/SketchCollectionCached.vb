@@ -173,8 +173,8 @@ Public NotInheritable Class SketchCollectionCached
 
         If Not mrReadActive Then
             mrReadActive = True
-            ' Any failure is swallowed and PreCache is left untouched, so the same keys are
-            ' fetched again on the next read.
+            ' Any failure is passed on to the caller and PreCache is left untouched, so the same
+            ' keys are fetched again on the next read.
             Try
                 If (Me.PreCache.Count > 0) Then
                     For Each Sk As SketchOut In Telbetra.Construction.Services.Outgoing.GetSketchService.Execute(Me.SketchType, Nothing, Me.PreCache).GetSketches
@@ -184,9 +184,9 @@ Public NotInheritable Class SketchCollectionCached
                     ' service did not return are dropped here and read as missing afterwards.
                     Me.PreCache.Clear()
                 End If
-            Catch ex As Exception
+            Finally
+                mrReadActive = False
             End Try
-            mrReadActive = False
         End If
     End Sub
     ''' <summary>
