@@ -206,7 +206,7 @@ Namespace Text
       Return Me.Value.GetEnumerator()
     End Function
     Public Overrides Function GetHashCode() As Integer
-      Return Me.Value.GetHashCode()
+      Return StringComparer.CurrentCulture.GetHashCode(Me.Value)
     End Function
     Public Function Insert(startIndex As Integer, value As String) As FixedString
       ' The length grows to fit the inserted text, so Insert never truncates. Example: "ab  " with
