@@ -64,7 +64,7 @@ Namespace Text
       Throw New NotSupportedException
     End Sub
     Public Function IndexOf(item As FixedString) As Integer Implements IList(Of FixedString).IndexOf
-      Dim result As Integer = 0
+      Dim result As Integer = -1
       For i = 0 To Me.Count - 1
         ' Matches by reference, not by value.
         If (Object.ReferenceEquals(Me(i), item)) Then
@@ -121,7 +121,7 @@ Namespace Text
     End Property
     Public ReadOnly Property UpperBound As Integer
       Get
-        Return Me.Strings.Length
+        Return Me.Strings.Length - 1
       End Get
     End Property
     Public ReadOnly Property IsReadOnly As Boolean Implements ICollection(Of FixedString).IsReadOnly
