@@ -649,7 +649,7 @@ Namespace Text
                 ' Rounds to 1/64 inch. The 64 here must equal 2 ^ nkStellenInch below. Example:
                 ' 100 mm is 3.937 in; times 64 is 251.97; plus 0.5 truncates to 252; and 252 / 64
                 ' = 3.9375.
-                lngMass = Conversion.Fix(lngMass * 64 + 0.5)
+                lngMass = Math.Sign(lngMass) * Conversion.Fix(Math.Abs(lngMass) * 64 + 0.5)
                 lngMass = lngMass / 64
 
                 Dim VZl As Integer
@@ -966,9 +966,9 @@ Namespace Text
 
                     If Not String.IsNullOrWhiteSpace(szWert1002) Then
 
-                        ' A decimal point, or no slash at all, means the rest is a single number,
-                        ' which is added as inches.
-                        If (IntAnzahlPunkt > 0) Or (IntAnzahlTeiler = 0) Then
+                        ' A decimal point, or no slash at all, with no space left means the rest
+                        ' is a single number, which is added as inches.
+                        If ((IntAnzahlPunkt > 0) Or (IntAnzahlTeiler = 0)) And szWert1002.IndexOf(" ") < 0 Then
                             'nur ganze Zahl oder eine gleitkommmazahl
                             If szWert1002.IndexOf(" ") < 0 Then
                                 lngNachkomma = lngNachkomma + Double.Parse(szWert1002, CultureInfo.InvariantCulture)
