@@ -2647,6 +2647,7 @@ Public NotInheritable Class auftragsmerkmale
         s.posken = Me.posken
         s.posind = Me.posind
         s.iPosfolgeIndex = Me.iPosfolgeIndex
+        s.iNumPos = Me.iNumPos
         s.stck = Me.stck
         s.matpreis = Me.matpreis.Clone
         s.glas = Me.glas.Clone
