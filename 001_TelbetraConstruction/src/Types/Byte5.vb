@@ -23,6 +23,8 @@ Namespace Types
                 ' Compares by content through Equals(Byte5). A non-Nothing left with a Nothing
                 ' right gives False.
                 result = left.Equals(right)
+            Else
+                result = ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -34,6 +36,8 @@ Namespace Types
             If Not ReferenceEquals(left, Nothing) Then
                 ' A non-Nothing left with a Nothing right gives True.
                 result = Not left.Equals(right)
+            Else
+                result = Not ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -133,6 +137,16 @@ Namespace Types
             If Not ReferenceEquals(obj, Nothing) AndAlso Me.GetType.Equals(obj.GetType) Then
                 result = Me.Equals(CType(obj, Byte5))
             End If
+
+            Return result
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Dim result As Integer = 17
+
+            For Each value As Byte In Me.m_y
+                result = ((result * 31) + value) And &HFFFFFF
+            Next
 
             Return result
         End Function
