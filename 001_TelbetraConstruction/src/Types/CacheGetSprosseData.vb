@@ -391,18 +391,18 @@ Namespace Types
             ' Fills the clone's own buffer; the numeric arrays are never shared between original
             ' and clone.
             System.Array.Copy(Me.eSzr, result.eSzr, Me.eSzr.Length)
-            ' Strings are assigned through the setters, which reject Nothing. Each string property
-            ' must therefore hold a value at this point, including those that start as Nothing.
+            ' Most strings are assigned through the setters, which reject Nothing. Those that start
+            ' as Nothing are copied through their fields, so they may still be Nothing here.
             result.sLieferant = Me.sLieferant
             result.sSystemSprKey = Me.sSystemSprKey
             result.sSystemFarbKey = Me.sSystemFarbKey
-            result.sSystemFarbInnenKey = Me.sSystemFarbInnenKey
-            result.sSystemFarbAussenKey = Me.sSystemFarbAussenKey
+            result.m_sSystemFarbInnenKey = Me.m_sSystemFarbInnenKey
+            result.m_sSystemFarbAussenKey = Me.m_sSystemFarbAussenKey
             result.sSystemLageKey = Me.sSystemLageKey
             result.bNehmeAbstHalterFarbe = Me.bNehmeAbstHalterFarbe
-            result.sAbstHalterKey = Me.sAbstHalterKey
-            result.sAbstFarbeKey = Me.sAbstFarbeKey
-            result.sSystemAbstFarbeKey = Me.sSystemAbstFarbeKey
+            result.m_sAbstHalterKey = Me.m_sAbstHalterKey
+            result.m_sAbstFarbeKey = Me.m_sAbstFarbeKey
+            result.m_sSystemAbstFarbeKey = Me.m_sSystemAbstFarbeKey
             result.iFarbeChanged = Me.iFarbeChanged
             result.bFehlerVorhanden = Me.bFehlerVorhanden
             result.bFehlerAusgegeben = Me.bFehlerAusgegeben
@@ -419,7 +419,7 @@ Namespace Types
             result.sFarbeBez = Me.sFarbeBez
             result.sFarbePreisGrp = Me.sFarbePreisGrp
             Utility.Clone(Me.sFarbeDruckText, result.sFarbeDruckText)
-            result.sLageBez = Me.sLageBez
+            result.m_sLageBez = Me.m_sLageBez
             Utility.Clone(Me.sLageDruckText, result.sLageDruckText)
             Utility.Clone(Me.sBestellKode, result.sBestellKode)
             result.iFarbKz = Me.iFarbKz
