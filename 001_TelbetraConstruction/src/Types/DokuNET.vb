@@ -965,11 +965,16 @@ Namespace Types
                 Dim archive As ArchiveStream
 
                 archive = New ArchiveStream(blob)
-                ' A fresh list replaces the previous one before loading. If LoadFromArchiveStream
-                ' throws, tBedingungen holds this partly loaded list while tVariablen keeps its
-                ' earlier value, and the blob stored above stays in place.
-                m_tBedingungen = New K2DQueryItemListe
-                m_tBedingungen.LoadFromArchiveStream(archive)
+                Try
+                    ' A fresh list replaces the previous one before loading. If LoadFromArchiveStream
+                    ' throws, tBedingungen holds this partly loaded list while tVariablen keeps its
+                    ' earlier value, and the blob stored above stays in place.
+                    m_tBedingungen = New K2DQueryItemListe
+                    m_tBedingungen.LoadFromArchiveStream(archive)
+                Finally
+                    archive.Flush()
+                    archive.Close()
+                End Try
 
                 m_tVariables = m_tBedingungen.GetVariables
             Catch ex As Exception
