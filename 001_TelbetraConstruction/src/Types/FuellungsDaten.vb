@@ -82,11 +82,11 @@ Namespace Types
 #Region " Serialisierung "
 
         ''' <summary>
-        ''' This constructor does not chain to New(), so the Initialize calls there never run on
-        ''' this path. The arrays keep only what their declarations give them until Deserialize
-        ''' fills them.
+        ''' This constructor chains to New(), so the Initialize calls there run on this path too.
+        ''' The arrays hold those initial values until Deserialize fills them.
         ''' </summary>
         Public Sub New(ByVal transformation() As Byte)
+            Me.New()
             Deserialize(transformation)
         End Sub
 
