@@ -15,6 +15,7 @@ Namespace Types
         End Sub
 
         Public Sub New(ByVal transformation() As Byte)
+            Utility.Initialize(sText)
             Deserialize(transformation)
         End Sub
 
