@@ -257,8 +257,8 @@ Namespace Types
 #Region "ICloneable"
 
         ''' <summary>
-        ''' Precondition: sProfNr must have been assigned. A fresh instance holds Nothing there, and
-        ''' passing that through the setter throws ArgumentNullException.
+        ''' sProfNr is copied through its field, so a fresh instance that still holds Nothing there
+        ''' is cloned as it is.
         ''' </summary>
         Public Function Clone() As Kastenprofile Implements ISimpleCloneable(Of Kastenprofile).Clone
             ' Strings are immutable, so sProfNr and sBez can share their references. The fixed
@@ -266,7 +266,7 @@ Namespace Types
             ' Short, Single and Boolean members copy by value.
             Return New Kastenprofile() With {
                 .sProfArt = Me.sProfArt,
-                .sProfNr = Me.sProfNr,
+                .m_sProfNr = Me.m_sProfNr,
                 .iStdPtr = Me.iStdPtr,
                 .iStck = Me.iStck,
                 .iMenge = Me.iMenge,
