@@ -1200,10 +1200,10 @@ Namespace Types
         <SuppressMessage("Microsoft.Design", "CA1006:DoNotNestGenericTypesInMemberSignatures")>
         Public Property KantenTyp As ConstructionElement()
             Get
-                ' Reading creates an empty list as a side effect. From then on
-                ' bHasConstructionElement returns True, even though no element was ever added.
+                ' Reading does not create the list. When no list exists, an empty array is
+                ' returned and bHasConstructionElement stays False.
                 If (m_KantenTyp Is Nothing) Then
-                    m_KantenTyp = New List(Of ConstructionElement)()
+                    Return New ConstructionElement() {}
                 End If
                 ' ToArray builds a fresh array on every read, so writing into its slots does not
                 ' change the record. To change the elements, assign a whole array to KantenTyp.
@@ -1233,9 +1233,9 @@ Namespace Types
 
         Public ReadOnly Property bHasConstructionElement As Boolean
             Get
-                ' True whenever the list object exists, even when it holds no elements. Any read
-                ' or write of KantenTyp creates the list, so this turns True after a plain read
-                ' and never goes back to False within this class.
+                ' True whenever the list object exists, even when it holds no elements. Any write
+                ' of KantenTyp creates the list, so this turns True after a write and never goes
+                ' back to False within this class.
                 Return If(m_KantenTyp Is Nothing, False, True)
             End Get
         End Property
