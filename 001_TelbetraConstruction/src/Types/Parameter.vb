@@ -783,6 +783,8 @@ Namespace Types
          tClone.iTextHoehe = Me.iTextHoehe
          tClone.iVermBreite = Me.iVermBreite
          tClone.iVermHoehe = Me.iVermHoehe
+         tClone.K3TecVermBreite = Me.K3TecVermBreite
+         tClone.K3TecVermHoehe = Me.K3TecVermHoehe
          tClone.iModuloHilfe = Me.iModuloHilfe
          tClone.iScrollHilfe = Me.iScrollHilfe
          tClone.iGruppe = Me.iGruppe
