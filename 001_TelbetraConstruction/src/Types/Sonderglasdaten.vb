@@ -21,6 +21,8 @@ Namespace Types
 			Dim result As Boolean = False
 			If Not ReferenceEquals(left, Nothing) Then
 				result = left.Equals(right)
+			Else
+				result = ReferenceEquals(right, Nothing)
 			End If
 
 			Return result
@@ -34,6 +36,8 @@ Namespace Types
 			Dim result As Boolean = False
 			If Not ReferenceEquals(left, Nothing) Then
 				result = Not left.Equals(right)
+			Else
+				result = Not ReferenceEquals(right, Nothing)
 			End If
 			Return result
 		End Operator
