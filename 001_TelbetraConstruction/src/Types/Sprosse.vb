@@ -343,28 +343,31 @@ Public NotInheritable Class Tsprossebenutzer
 
 
 	''' <summary>
-	''' Returns False whenever left is Nothing, even when right is Nothing as well, so Nothing =
-	''' Nothing gives False. Otherwise the result is that of Equals.
+	''' Returns True when both sides are Nothing and False when only one is. Otherwise the result
+	''' is that of Equals.
 	''' </summary>
 	Public Shared Operator =(ByVal left As Tsprossebenutzer, ByVal right As Tsprossebenutzer) As Boolean
 		Dim bRetVal As Boolean = False
 
 		If Not (Object.ReferenceEquals(left, Nothing)) Then
 			bRetVal = left.Equals(right)
+		Else
+			bRetVal = Object.ReferenceEquals(right, Nothing)
 		End If
 
 		Return bRetVal
 	End Operator
 
 	''' <summary>
-	''' Also returns False whenever left is Nothing, so with Nothing on the left neither = nor
-	''' &lt;&gt; is ever True.
+	''' Always gives the opposite of =, including when either side is Nothing.
 	''' </summary>
 	Public Shared Operator <>(ByVal left As Tsprossebenutzer, ByVal right As Tsprossebenutzer) As Boolean
 		Dim bRetVal As Boolean = False
 
 		If Not (Object.ReferenceEquals(left, Nothing)) Then
 			bRetVal = Not left.Equals(right)
+		Else
+			bRetVal = Not Object.ReferenceEquals(right, Nothing)
 		End If
 
 		Return bRetVal
