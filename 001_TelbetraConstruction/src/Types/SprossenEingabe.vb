@@ -399,13 +399,13 @@ Namespace Types
 
             If Not ReferenceEquals(other, Nothing) Then
                 ' The same instance is equal without comparing fields. Otherwise the terms below
-                ' are joined with And, which evaluates every term. bTeilVerbinden is not among
-                ' them and takes no part in equality.
+                ' are joined with And, which evaluates every term.
                 If (ReferenceEquals(other, Me)) Then
                     result = True
                 ElseIf ((other.jz = Me.jz) And
                         (other.kz = Me.kz) And
                         (other.bUeberlappend = Me.bUeberlappend) And
+                        (other.bTeilVerbinden = Me.bTeilVerbinden) And
                         (other.typeingabe = Me.typeingabe) And
                         (other.mitfeld = Me.mitfeld) And
                         (other.segmanz = Me.segmanz) And
