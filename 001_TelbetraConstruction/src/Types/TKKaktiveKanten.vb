@@ -140,7 +140,8 @@ Namespace Types
                 .iPtrKT = Me.iPtrKT, _
                 .iLage = Me.iLage, _
                 .iWptr = Me.iWptr, _
-                .iZptr = Me.iZptr _
+                .iZptr = Me.iZptr, _
+                .bGedreht = Me.bGedreht _
             }
         End Function
 
