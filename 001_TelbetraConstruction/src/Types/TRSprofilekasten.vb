@@ -105,14 +105,14 @@ Namespace Types
         End Property
 
         ''' <summary>
-        ''' The With initializer calls the sProfNr setter. Cloning an instance whose sProfNr was
-        ''' never assigned therefore throws ArgumentNullException. Every other member is a Char,
+        ''' The With initializer copies the m_sProfNr field directly, so an sProfNr that was never
+        ''' assigned is copied as Nothing. Every other member is a Char,
         ''' Int16 or Single, copied by value.
         ''' </summary>
         Public Function Clone() As TRSprofilekasten Implements ISimpleCloneable(Of TRSprofilekasten).Clone
             Return New TRSprofilekasten With { _
                 .sProfArt = sProfArt, _
-                .sProfNr = sProfNr, _
+                .m_sProfNr = m_sProfNr, _
                 .iStdPtr = iStdPtr, _
                 .iMenge = iMenge, _
                 .eLgKorr = eLgKorr, _
