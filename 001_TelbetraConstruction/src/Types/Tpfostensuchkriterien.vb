@@ -34,8 +34,9 @@ Namespace Types
       ''' </summary>
       ''' <param name="transformation">[in] Datenreihe, die den Datensatz enthält.</param>
       Public Sub New(transformation As Byte())
-         ' Fields keep their initializers here, and then Deserialize reads kz, pnr and such in
-         ' that order.
+         ' Fields keep their initializers here, the slots are filled by Utility.Initialize, and
+         ' then Deserialize reads kz, pnr and such in that order.
+         Utility.Initialize(such)
          Deserialize(transformation)
       End Sub
 
