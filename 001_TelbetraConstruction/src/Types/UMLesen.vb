@@ -337,8 +337,8 @@ Namespace Types
             c.iKenn = iKenn.Clone
             c.sKurzBez = sKurzBez.Clone
             c.iLfdNr = iLfdNr.Clone
-            c.sKz = sKz
-            c.sGruppe = sGruppe
+            c.sKz = sKz.Clone
+            c.sGruppe = sGruppe.Clone
             c.sProfil = sProfil.Clone
             c.sBez = sBez.Clone
             c.sFormel = sFormel.Clone
