@@ -40,6 +40,7 @@ Public NotInheritable Class UMTMKzusatzlicht
     ''' Deserialize runs.
     ''' </summary>
     Public Sub New(ByVal transformation() As Byte)
+        Me.New()
         Deserialize(transformation)
     End Sub
     Private Const s_Version As Integer = 1
