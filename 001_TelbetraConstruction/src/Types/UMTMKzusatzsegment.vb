@@ -286,7 +286,7 @@ Public NotInheritable Class UMTMKzusatzsegment
         result.eAussenRadius = eAussenRadius.Clone()
         result.eInnenRadius = eInnenRadius.Clone()
         result.iDrehRichtung = iDrehRichtung.Clone()
-        result.sBogenGedreht = sBogenGedreht
+        result.sBogenGedreht = sBogenGedreht.Clone()
 
         Return result
     End Function
