@@ -13,7 +13,7 @@ Public NotInheritable Class UMTpfostensuchkriterienX
     Private m_kz As Byte
     Private m_pnr As Byte2 = New Byte2()
     ''' <summary>
-    ''' Upper bound 3, so four entries, each Nothing until the default constructor runs. Casting
+    ''' Upper bound 3, so four entries, each Nothing until a constructor runs. Casting
     ''' this array to ITransformable() relies on array covariance and keeps the same array. Storing
     ''' anything other than an UMTpfostenanschlussX through the cast throws
     ''' ArrayTypeMismatchException.
@@ -27,6 +27,7 @@ Public NotInheritable Class UMTpfostensuchkriterienX
     End Sub
 
     Public Sub New(ByVal transformation() As Byte)
+        Utility.Initialize(such)
         Deserialize(transformation)
     End Sub
     Private Const s_Version As Integer = 1
