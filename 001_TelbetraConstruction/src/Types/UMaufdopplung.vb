@@ -274,6 +274,7 @@ Public NotInheritable Class UMaufdopplung
   End Sub
 
   Public Sub New(ByVal transformation As Byte())
+    Me.New()
     Deserialize(transformation)
   End Sub
 
