@@ -73,7 +73,7 @@ Public NotInheritable Class UMausgabeNF
 #Region " ISimpleCloneable<UMausgabeNF> Members "
 
   Public Function Clone() As UMausgabeNF Implements ISimpleCloneable(Of UMausgabeNF).Clone
-    Return New UMausgabeNF With {.sKz = sKz, .tNF = tNF.Clone}
+    Return New UMausgabeNF With {.sKz = sKz.Clone, .tNF = tNF.Clone}
   End Function
 
 #End Region
