@@ -35,7 +35,9 @@ Namespace Types
         ''' Initializes a new instance of the <see cref="UMbogeneingabe" /> class.
         ''' </summary>
         Public Sub New(transformation As Byte())
-            ' Field initializers have created the nested objects before Deserialize fills them.
+            ' Field initializers have created the nested objects, and the two k3p slots are
+            ' initialized here, before Deserialize fills them.
+            Utility.Initialize(Of Byte5)(k3p)
             Deserialize(transformation)
         End Sub
 #End Region
