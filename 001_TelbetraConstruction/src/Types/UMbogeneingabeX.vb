@@ -26,11 +26,13 @@ Namespace Types
             Utility.Initialize(Me.k3p)
         End Sub
         ''' <summary>
-        ''' Builds the record straight from bytes. k3p is not passed through Utility.Initialize
-        ''' first, so Deserialize alone is left to fill it.
+        ''' Builds the record straight from bytes. k3p is passed through Utility.Initialize
+        ''' first, so Deserialize can fill its entries in place.
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
             MyBase.New()
+            'Initialize Arrays
+            Utility.Initialize(Me.k3p)
             Me.Deserialize(transformation)
         End Sub
 
