@@ -178,10 +178,10 @@ Namespace Types
 #Region " ISimpleCloneable "
         Public Function Clone() As UMbtrglassatz1 Implements ISimpleCloneable(Of UMbtrglassatz1).Clone
             ' The parameterless constructor gives the clone arrays of the right lengths, so
-            ' Array.Copy can fill them directly. sKennung and the Byte1 arrays are copied as they
+            ' Array.Copy can fill them directly. The Byte1 arrays are copied as they
             ' are, without a Clone call on each entry.
             Dim _clone As New UMbtrglassatz1
-            _clone.sKennung = Me.sKennung
+            _clone.sKennung = If(Me.sKennung Is Nothing, Nothing, Me.sKennung.Clone())
             _clone.iLaufNr = Me.iLaufNr.Clone()
             _clone.sKurzBez = Me.sKurzBez.Clone()
             Array.Copy(Me.sText, _clone.sText, Me.sText.Length)
