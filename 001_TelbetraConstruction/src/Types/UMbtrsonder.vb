@@ -68,6 +68,7 @@ Namespace Types
 		End Sub
 
 		Public Sub New(transformation As Byte())
+			Me.New()
 			Deserialize(transformation)
 		End Sub
 #End Region
