@@ -65,6 +65,7 @@ Public NotInheritable Class UMfuellungsEingabe
     Public Sub New(ByVal transformation() As Byte)
         MyBase.New
         ' Reads into the existing sub-objects and into the sText array this record holds.
+        Utility.Initialize(sText)
         Deserialize(transformation)
     End Sub
 
