@@ -80,7 +80,8 @@ Public NotInheritable Class UMfuellungsEingabeGlasProdukt
     Public Sub New(ByVal transformation() As Byte)
         MyBase.New
         ' Reads into the sub-objects created by the field initializers and into the existing sText
-        ' array.
+        ' array, whose three slots are prepared first.
+        Utility.Initialize(sText)
         Deserialize(transformation)
     End Sub
 
