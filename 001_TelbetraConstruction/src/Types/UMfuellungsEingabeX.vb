@@ -63,6 +63,7 @@ Public NotInheritable Class UMfuellungsEingabeX
     ''' <param name="transformation"><see cref='Byte'/>() to deserialize <see cref='UMfuellungsEingabeX'/> from</param>
     Public Sub New(ByVal transformation() As Byte)
         MyBase.New
+        Utility.Initialize(sText)
         ' Reads into the sub-objects created by the field initializers and into the existing sText
         ' array.
         Deserialize(transformation)
