@@ -17,8 +17,8 @@ Namespace Types
 		''' Initialisiert eine neue Instanz der <see cref="UMrabatt"/>-Klasse.
 		''' </summary>
 		Public Sub New()
-			' Only this constructor prepares sFrei with Utility.Initialize. The byte-array
-			' constructor leaves its contents to Deserialize.
+			' Both constructors prepare sFrei with Utility.Initialize. The byte-array
+			' constructor then leaves its contents to Deserialize.
 			Utility.Initialize(sFrei)
 		End Sub
 
@@ -29,6 +29,7 @@ Namespace Types
 		''' Die übergebene Transformation wird in dieser Instanz "ausgerollt".
 		''' </remarks>
 		Public Sub New(transformation As Byte())
+			Utility.Initialize(sFrei)
 			Deserialize(transformation)
 		End Sub
 
@@ -197,14 +198,13 @@ Namespace Types
 		Public Function Clone() As UMrabatt Implements ISimpleCloneable(Of UMrabatt).Clone
 			Dim c As New UMrabatt()
 
-			c.sKenn = sKenn
+			c.sKenn = sKenn.Clone
 			c.iLaufNr = iLaufNr.Clone
 			c.sKurzBez = sKurzBez.Clone
 			c.sBez = sBez.Clone
 			c.eRab = eRab.Clone
-			' Array.Copy copies the elements as they are, without cloning each one, over the array
-			' the new instance initialized.
-			Array.Copy(sFrei, c.sFrei, sFrei.Length)
+			' Each element is cloned into the array the new instance initialized.
+			Utility.Clone(sFrei, c.sFrei)
 
 			Return c
 		End Function
