@@ -13,7 +13,7 @@ Namespace Types
         ''' </summary>
         Public Sub New()
             ' m_eMasse is an array of a class type, so its elements start as Nothing; Initialize
-            ' is called on it here for that reason. The byte-array constructor does not make this
+            ' is called on it here for that reason. The byte-array constructor makes the same
             ' call.
             Utility.Initialize(Me.eMasse)
         End Sub
@@ -23,6 +23,7 @@ Namespace Types
         Public Sub New(ByVal transformation As Byte())
             ' Field initializers run before this, so every object field and the eMasse array exist
             ' when Deserialize starts.
+            Utility.Initialize(Me.eMasse)
             Me.Deserialize(transformation)
         End Sub
 #End Region
