@@ -69,7 +69,7 @@ Namespace Types
         ''' Takes its state entirely from bytes written in the order used by Serialize.
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
-            MyBase.New()
+            Me.New()
             Me.Deserialize(transformation)
         End Sub
 
