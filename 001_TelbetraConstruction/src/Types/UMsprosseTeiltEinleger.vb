@@ -23,7 +23,8 @@ Namespace Types
         ''' Creates a new instance of this class getting the transformation from a byte array.
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
-            ' Unlike New(), this path does not call Utility.Initialize before Deserialize.
+            ' Like New(), this path calls Utility.Initialize before Deserialize.
+            Utility.Initialize(Of Byte2)(iId)
             Deserialize(transformation)
         End Sub
 
