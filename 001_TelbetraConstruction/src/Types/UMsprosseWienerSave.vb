@@ -26,7 +26,8 @@ Namespace Types
     ''' Creates a new instance of this class getting the transformation from a byte array.
     ''' </summary>
     Public Sub New(ByVal transformation As Byte())
-      ' Unlike New(), this path makes no Initialize call before Deserialize.
+      Me.New()
+      ' Through New(), this path initializes both arrays before Deserialize.
       Deserialize(transformation)
     End Sub
 
