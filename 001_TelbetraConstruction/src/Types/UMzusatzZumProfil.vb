@@ -112,7 +112,7 @@ Namespace Types
       End Sub
 
       Public Sub New(transformation As Byte())
-
+         Utility.Initialize(iId)
          Deserialize(transformation)
       End Sub
 
