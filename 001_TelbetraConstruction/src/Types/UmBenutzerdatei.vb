@@ -71,7 +71,7 @@ Public NotInheritable Class UmBenutzerdatei
   Private m_sDaten2 As Byte3 = New Byte3
 
   ''' <summary>immer 4 , benötigt von AV2 !!</summary>
-  Public Property sCursor() As Byte1
+  Public Property sCursor() As Byte1 = New Byte1
 
   Public Property sDaten3() As Byte16
     Get
