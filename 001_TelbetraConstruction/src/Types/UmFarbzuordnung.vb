@@ -266,7 +266,7 @@ Namespace Types
             newEntity.sAusfGrp = sAusfGrp.Clone()
             newEntity.sPalettenNrZusatzprof = sPalettenNrZusatzprof.Clone()
             newEntity.sAusfTextZusatzprofil = sAusfTextZusatzprofil.Clone()
-            Array.Copy(sFrei, newEntity.sFrei, sFrei.Length)
+            Utility.Clone(sFrei, newEntity.sFrei)
             Return newEntity
 
         End Function
