@@ -70,6 +70,7 @@ Namespace Types
             m_sWelleAbzugBedienSeite = New Byte5
             m_sWelleAbzugMitte = New Byte5
             m_sWelleAbzugEndSeite = New Byte5
+            Utility.Initialize(tArtikel)
             m_sFrei = New Byte11
             Deserialize(transformation)
         End Sub
