@@ -91,7 +91,7 @@ Namespace Types
             result.sSkizzenbreite = sSkizzenbreite.Clone
             result.sSkizzenhoehe = sSkizzenhoehe.Clone
             result.sVerstaerkungskuerzung = sVerstaerkungskuerzung.Clone
-            result.sBeidseitigeKuerzung = sBeidseitigeKuerzung
+            result.sBeidseitigeKuerzung = sBeidseitigeKuerzung.Clone
             ' This copies into the array the new instance already owns. Both arrays were allocated
             ' with the same bound, so the lengths always match.
             Array.Copy(Me.sFrei1, result.sFrei1, Me.sFrei1.Length)
