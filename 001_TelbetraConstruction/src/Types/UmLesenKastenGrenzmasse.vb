@@ -93,7 +93,7 @@ Namespace Types
             Utility.Clone(Me.sZulHoehe, result.sZulHoehe)
             ' Both sFrei arrays were allocated with upper bound 5, so the 6-element copy always
             ' fits.
-            Array.Copy(Me.sFrei, result.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, result.sFrei)
 
             Return result
         End Function
