@@ -69,6 +69,7 @@ Public NotInheritable Class UmLesenKastenPanzerProfil
     ''' when Deserialize reads into it.
     ''' </summary>
     Public Sub New(ByVal transformation As Byte())
+        Me.New()
         Deserialize(transformation)
     End Sub ' New
 
