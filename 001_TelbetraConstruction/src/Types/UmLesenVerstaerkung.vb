@@ -131,9 +131,9 @@ Public NotInheritable Class UmLesenVerstaerkungKasten
         result.sSchluessel = sSchluessel.Clone()
         Utility.Clone(sLaengeBis, result.sLaengeBis)
         Utility.Clone(sProfNr, result.sProfNr)
-        ' Array.Copy copies the Byte1 references, so the clone and this record share the same
-        ' sFrei elements. The grids above go through Utility.Clone instead.
-        Array.Copy(sFrei, result.sFrei, sFrei.Length)
+        ' The sFrei elements go through Utility.Clone like the grids above, so the clone does not
+        ' share them with this record.
+        Utility.Clone(sFrei, result.sFrei)
 
         Return result
     End Function
@@ -701,9 +701,9 @@ Public NotInheritable Class UmLesenZusatzProfil
         Utility.Clone(sZeitFormel, result.sZeitFormel)
         Utility.Clone(sZeit, result.sZeit)
         Utility.Clone(sPlatz, result.sPlatz)
-        ' The Byte1 references are copied, so the clone shares its sFrei elements with this
-        ' record, unlike the three arrays cloned above.
-        Array.Copy(sFrei, result.sFrei, sFrei.Length)
+        ' The sFrei elements are cloned like the three arrays above, so the clone does not share
+        ' them with this record.
+        Utility.Clone(sFrei, result.sFrei)
 
         Return result
     End Function
