@@ -162,9 +162,8 @@ Namespace Types
 			iClone.eGlas = Me.eGlas.Clone()
 			iClone.eSandwich = Me.eSandwich.Clone()
 			iClone.eSprosse = Me.eSprosse.Clone()
-			' Unlike the single fields, the sFrei elements are copied with Array.Copy and are not
-			' cloned one by one.
-			System.Array.Copy(Me.sFrei, iClone.sFrei, Me.sFrei.Length)
+			' Like the single fields, the sFrei elements are cloned one by one.
+			Utility.Clone(Me.sFrei, iClone.sFrei)
 			Return iClone
 		End Function
 
