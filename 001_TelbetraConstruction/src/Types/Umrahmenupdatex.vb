@@ -54,10 +54,11 @@ Namespace Types
 			Utility.Initialize(tNF)
 		End Sub
 		''' <summary>
-		''' Unlike New(), this constructor does not call Utility.Initialize. The record is built
-		''' only from the bytes read.
+		''' Like New(), this constructor runs Utility.Initialize over both arrays, then fills the
+		''' record from the bytes read.
 		''' </summary>
 		Public Sub New(ByVal transformation As Byte())
+			Me.New()
 			Deserialize(transformation)
 		End Sub
 
