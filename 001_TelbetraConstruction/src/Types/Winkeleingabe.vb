@@ -12,7 +12,7 @@ Namespace Types
 
 #Region "Public-Properties"
         Public Overloads Shared Operator =(ByVal left As winkeleingabe, ByVal right As winkeleingabe) As Boolean
-            Dim result As Boolean = False
+            Dim result As Boolean = ReferenceEquals(right, Nothing)
             If Not ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
             End If
@@ -20,7 +20,7 @@ Namespace Types
         End Operator
 
         Public Overloads Shared Operator <>(ByVal left As winkeleingabe, ByVal right As winkeleingabe) As Boolean
-            Dim result As Boolean = False
+            Dim result As Boolean = Not ReferenceEquals(right, Nothing)
             If Not ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
             End If
