@@ -16,6 +16,12 @@ Namespace Types
 	Public NotInheritable Class TMKzusatz2punkte
 		Implements ISimpleCloneable(Of TMKzusatz2punkte)
 
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eX = New Single(4 - 1) {}
+			Me.m_eVs = New Single(4 - 1) {}
+		End Sub
+
 		''' <summary>
 		''' Runs after the field initializers, so the arrays passed here already exist at their
 		''' fixed sizes.
@@ -118,6 +124,12 @@ Namespace Types
 	<DataContract()>
 	Public NotInheritable Class TMKlaengsKontur
 		Implements ISimpleCloneable(Of TMKlaengsKontur)
+
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eX = New Single(4 - 1) {}
+			Me.m_eVs = New Single(4 - 1) {}
+		End Sub
 
 		Public Sub New()
 			Utility.Initialize(Me.eX, 0!)
@@ -224,6 +236,12 @@ Namespace Types
 	Public NotInheritable Class TMKzusatzhobel
 		Implements ISimpleCloneable(Of TMKzusatzhobel)
 
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eX = New Single(4 - 1) {}
+			Me.m_eVs = New Single(4 - 1) {}
+		End Sub
+
 		Public Sub New()
 			Utility.Initialize(Me.eX, 0!)
 			Utility.Initialize(Me.eVs, 0!)
@@ -306,6 +324,13 @@ Namespace Types
 	<DataContract()>
 	Public NotInheritable Class TMKzusatzindex
 		Implements ISimpleCloneable(Of TMKzusatzindex)
+
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eOffsetKetteX = New Single(2 - 1) {}
+			Me.m_eOffsetKetteY = New Single(2 - 1) {}
+			Me.m_eOfw = New Single(2 - 1, 2 - 1) {}
+		End Sub
 
 		''' <summary>
 		''' eOfw is two-dimensional; the other two arrays are one-dimensional with two values each.
@@ -450,6 +475,12 @@ Namespace Types
 	Public NotInheritable Class TMKzusatzlicht
 		Implements ISimpleCloneable(Of TMKzusatzlicht)
 
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eX = New Single(4 - 1) {}
+			Me.m_eVs = New Single(4 - 1) {}
+		End Sub
+
 		Public Sub New()
 			Utility.Initialize(Me.eX, 0!)
 			Utility.Initialize(Me.eVs, 0!)
@@ -537,6 +568,14 @@ Namespace Types
 	<DataContract()>
 	Public NotInheritable Class TMKzusatzsegment
 		Implements ISimpleCloneable(Of TMKzusatzsegment)
+
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eX = New Single(2 - 1, 2 - 1) {}
+			Me.m_eVs = New Single(2 - 1, 2 - 1) {}
+			Me.m_iNr = New Int16(2 - 1, 2 - 1) {}
+			Me.m_eRadius = New Single(2 - 1) {}
+		End Sub
 
 		''' <summary>
 		''' The segment record keeps three 2x2 arrays (eX, eVs, iNr) and the two-element eRadius.
@@ -783,6 +822,13 @@ Namespace Types
 	Public NotInheritable Class TMPanstrich
 		Implements ISimpleCloneable(Of TMPanstrich)
 
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eWert = New Single(68 - 1) {}
+			Me.m_eFarbMenge = New Single(2 - 1) {}
+			Me.m_bMitArtikel = New Boolean(2 - 1) {}
+		End Sub
+
 		''' <summary>
 		''' Three arrays of different lengths (68, 2 and 2) are set up here. Their sizes are set by
 		''' the field declarations below.
@@ -1014,6 +1060,11 @@ Namespace Types
 	<DataContract()>
 	Public NotInheritable Class TMPdetail
 		Implements ISimpleCloneable(Of TMPdetail)
+
+		<OnDeserializing()>
+		Private Sub InitializeArrays(ByVal context As StreamingContext)
+			Me.m_eWert = New Single(9 - 1) {}
+		End Sub
 
 		''' <summary>
 		''' Only eWert is an array in this record and needs setting up here.
