@@ -54,7 +54,7 @@ Public NotInheritable Class bogeneingabe
     End Operator
 
     Public Shared Operator <>(left As bogeneingabe, right As bogeneingabe) As Boolean
-        Dim isNotEqual As Boolean = False
+        Dim isNotEqual As Boolean = Not Object.ReferenceEquals(right, Nothing)
         If Not Object.ReferenceEquals(left, Nothing) Then
             isNotEqual = Not (left.Equals(right))
         End If
