@@ -59,10 +59,11 @@ Public NotInheritable Class lsgProdukt
 	End Sub
 
 	''' <summary>
-	''' Builds the record only from the bytes. The arrays are not initialized first, as the
+	''' Builds the record only from the bytes. The arrays are initialized first, as the
 	''' parameterless constructor does.
 	''' </summary>
 	Public Sub New(ByVal transformation() As Byte)
+		Me.New()
 		' Deserialize all transform relevant fields from a given array
 		Deserialize(transformation)
 	End Sub
