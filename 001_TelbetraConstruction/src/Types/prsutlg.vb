@@ -19,22 +19,22 @@ Namespace Types
 #Region "Constructors"
 
 		''' <summary>
-		''' A Nothing left side yields False, so Nothing = Nothing is False. A Nothing right side
-		''' reaches Equals, which also returns False.
+		''' A Nothing left side yields True only when the right side is also Nothing. A Nothing
+		''' right side otherwise reaches Equals, which returns False.
 		''' </summary>
 		Public Shared Operator =(ByVal left As prsutlg, ByVal right As prsutlg) As Boolean
 			Dim bResult As Boolean = False
-			If Not Object.ReferenceEquals(left, Nothing) Then bResult = left.Equals(right)
+			If Object.ReferenceEquals(left, Nothing) Then bResult = Object.ReferenceEquals(right, Nothing) Else bResult = left.Equals(right)
 			Return bResult
 		End Operator
 
 		''' <summary>
-		''' With a Nothing left side this also returns False, so = and &lt;&gt; both return False
-		''' there and are not exact opposites.
+		''' With a Nothing left side this returns True unless the right side is also Nothing, so
+		''' = and &lt;&gt; are exact opposites.
 		''' </summary>
 		Public Shared Operator <>(ByVal left As prsutlg, ByVal right As prsutlg) As Boolean
 			Dim bResult As Boolean = False
-			If Not Object.ReferenceEquals(left, Nothing) Then bResult = Not left.Equals(right)
+			If Object.ReferenceEquals(left, Nothing) Then bResult = Not Object.ReferenceEquals(right, Nothing) Else bResult = Not left.Equals(right)
 			Return bResult
 		End Operator
 
