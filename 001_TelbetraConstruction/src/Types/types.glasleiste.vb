@@ -62,7 +62,7 @@ Namespace Types
 
 		Private m_yVerw As Byte
 
-		Private m_sFormelKz As String
+		Private m_sFormelKz As String = String.Empty
 
 		''' <summary>
 		''' Fixed length 3. The setter keeps this length for every later value.
