@@ -265,6 +265,8 @@ Namespace Types
             If Not ReferenceEquals(left, Nothing) Then
                 ' Delegates to the typed Equals, which returns False when right is Nothing.
                 result = left.Equals(right)
+            Else
+                result = ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
@@ -276,6 +278,8 @@ Namespace Types
             Dim result As Boolean = False
             If Not ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
