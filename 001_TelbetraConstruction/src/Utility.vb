@@ -732,6 +732,7 @@ Public NotInheritable Class Utility
         Catch
             value.Flush()
             value.Close()
+            Throw
         End Try
     End Sub
     ''' <summary>Deserialisiert ein 2D-Array.</summary>
@@ -746,7 +747,8 @@ Public NotInheritable Class Utility
             ' One element size, taken from result(0, 0), is used for every cell. All elements must
             ' therefore report the same SizeOf, or the stream position drifts from the element
             ' boundaries.
-            Dim size As Integer = SizeOf(result(0, 0))
+            Dim size As Integer = 0
+            If result.Length > 0 Then size = SizeOf(result(0, 0))
             For j As Integer = 0 To upperBoundDim1 Step 1
                 For i As Integer = 0 To upperBoundDim0 Step 1
                     result(i, j).Deserialize(value.ReadBytes(size))
@@ -755,6 +757,7 @@ Public NotInheritable Class Utility
         Catch
             value.Flush()
             value.Close()
+            Throw
         End Try
     End Sub
     ''' <summary>Deserialisiert ein 3D-Array.</summary>
@@ -769,7 +772,8 @@ Public NotInheritable Class Utility
             Dim upperBoundDim2 As Integer = result.GetUpperBound(2)
             ' As in the 2D case, the size of result(0, 0, 0) is applied to every element, so all
             ' elements must share one size.
-            Dim size As Integer = SizeOf(result(0, 0, 0))
+            Dim size As Integer = 0
+            If result.Length > 0 Then size = SizeOf(result(0, 0, 0))
             For k As Integer = 0 To upperBoundDim2 Step 1
                 For j As Integer = 0 To upperBoundDim1 Step 1
                     For i As Integer = 0 To upperBoundDim0 Step 1
@@ -780,6 +784,7 @@ Public NotInheritable Class Utility
         Catch
             value.Flush()
             value.Close()
+            Throw
         End Try
     End Sub
     ''' <summary>Deserialisiert einen 1D-Wert.</summary>
@@ -828,7 +833,7 @@ Public NotInheritable Class Utility
         If result Is Nothing Then Throw New ArgumentNullException("result")
         ' Each element uses a fixed 2-byte window, so value must hold at least result.Length * 2
         ' bytes.
-        Dim size As Integer = SizeOf(result(0))
+        Dim size As Integer = SizeOf(GetType(Boolean))
         Dim temp(size - 1) As Byte
         For i As Integer = 0 To result.Length - 1
             Buffer.BlockCopy(value, i * size, temp, 0, size)
