@@ -128,6 +128,7 @@ Public Module WebDormenia
                         FileClose(88)
                     End If
 
+                    ilast = 0
                     DORMENIA_ParsenResult(sResult, ilast, scVLastWe, scVLastSc)
                     For iP = 1 To ilast
                         Select Case scVLastWe(iP)
@@ -139,7 +140,6 @@ Public Module WebDormenia
                                         retval = False
                                         GoTo PrgEnd
                                     End If
-                                End If
                                 'GlasFlaggIPU updaten
                                 BSglasupd(BSfeldueb(ptBearb(iIDX).iFeldNr).gptr(1)).bHatTuerFuellung = True
                                 'Tuerfuellflag updaten
@@ -158,6 +158,7 @@ Public Module WebDormenia
 
                                 FLLG_TuerFuellungsItemHinzu(1, 0, BSfuellflg(iFeldIdxFF).sFeldID)
                                 FLLG_TuerFuellungsItemHinzu(18, 0, gtTuerKonfiguratorInfo(iTuKoIdx).sSortKz)
+                                End If
 
                             Case "Kurztext" ' Leistungsverzeichnis
                                 ' Alle eindeutigen Text ... werden der Einfachheit halber 
