@@ -35,7 +35,6 @@ Public Module WebDpi
 
         'Daten ermitteln - check state
         Initialize(lsTempArray, String.Empty)
-        lWebClient = New WebClient()
 
         ' Only a completed session is read, and any other status returns False.
         Select Case WS.SessionStatus(ptObj.sToken, ptObj.sSessionKey)
@@ -101,6 +100,7 @@ Public Module WebDpi
             ' The configured path gets the file name appended with no separator, so it has to end
             ' with a backslash.
             lsLPath = Trim(gtTuerKonfiguratorInfo(liPosObjIDx).sAusgabePfad)
+            If lsLPath <> "" AndAlso Not lsLPath.EndsWith("\") Then lsLPath = lsLPath & "\"
 
             If lsLPath = "" Then
                 lbNoAusgId = True
@@ -126,8 +126,9 @@ Public Module WebDpi
         ' as in the edit branch above.
         liPositionenAnzahlMitFF = 0
 
-        ' Any exception outside the download block ends the function here, returning False with no
-        ' message, and the remaining configurations are not processed.
+        ' Any exception outside the download block is logged and ends the function here, returning
+        ' False, and the remaining configurations are not processed.
+        lWebClient = New WebClient()
         For Each _bs In alleKonfigurationen
             Try
                 cConfig = _bs.konfiguration
@@ -261,10 +262,13 @@ Public Module WebDpi
                     End If
                 End If
             Catch ex As Exception
+                Loggen("web: DPI_HoleDaten " & ex.ToString())
+                lWebClient.Dispose()
                 csFehlerzeile = llFehlerZeileOld
                 Exit Function
             End Try
         Next
+        lWebClient.Dispose()
 
 
         ' True is set only after all configurations have been processed, and every earlier exit
