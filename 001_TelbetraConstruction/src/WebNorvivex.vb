@@ -39,7 +39,7 @@ Public Module WebNorvivex
         Dim tempStr(2) As String
         Utility.Initialize(Of String)(tempStr, String.Empty)
 
-        Dim clnt As New System.Net.WebClient()
+        Using clnt As New System.Net.WebClient()
         Dim jpgRaw As Byte()
 
         ' Only the status "completed" lets the import go on; otherwise no table is touched.
@@ -310,6 +310,7 @@ Public Module WebNorvivex
             End If
             csFehlerzeile = iFehlerzeileAlt
         End If
+        End Using
     End Function
 
 
