@@ -52,6 +52,7 @@ Public Module WebTorvavik
         Dim fFUPauschal As Double
 
         Dim iCnt As Int16
+        Dim iCntSkizze As Int16 = 0
         Dim sSatz As String
         Dim sStatus As String
 
@@ -150,6 +151,7 @@ Public Module WebTorvavik
                     iCnt = TORVAVIK_HoleDaten_Idx(objKonfiguration.informationen.positions_id, piAnz, ptBearb)
 
                     If iCnt > 0 Then
+                        iCntSkizze = iCnt
                         ' Only a positive slot index is filled; otherwise this configuration is
                         ' skipped.
                         iFF = FLLG_HoleFuellFeldPtr()
@@ -271,6 +273,7 @@ Public Module WebTorvavik
                     End If
 
                 Catch ex As Exception
+                    Loggen("web: TORVAVIK_HoleDaten: " & ex.ToString)
                     csFehlerzeile = lFehlerzeile
                     Exit Function
                 End Try
@@ -291,16 +294,18 @@ Public Module WebTorvavik
                 End If
                 sStatus = WS.SkizzenStatus(ptObj.sToken, ptObj.sSessionKey, 1)
                 If sStatus = "Completed" Then
-                    lstSkizzen = WS.GetSkizzenDownloadUrls(ptObj.sToken, ptObj.sTransKey, 1)
-                    i = 0
-                    For Each sSatz In lstSkizzen
-                        i = i + 1
-                        ' Sketch files use the order document name with _T1, _T2 … appended, one
-                        ' per returned URL.
-                        sPDF = gtDaten67.sBelegArt & "_" & gtDaten67.sBelegNr & "_" & CSaftmerk.posnr & "_" & ptBearb(iCnt).iFeldNr.ToString & "_T" & i.ToString
-                        sPDF = sSaveOrderPath & sPDF & ".pdf"
-                        MyWebClient.DownloadFile(New Uri(sSatz), sPDF)
-                    Next
+                    If gtTuerKonfiguratorInfo(iIdxKonfigurator).bBestellInfoSpeichern = True Then
+                        lstSkizzen = WS.GetSkizzenDownloadUrls(ptObj.sToken, ptObj.sTransKey, 1)
+                        i = 0
+                        For Each sSatz In lstSkizzen
+                            i = i + 1
+                            ' Sketch files use the order document name with _T1, _T2 … appended, one
+                            ' per returned URL.
+                            sPDF = gtDaten67.sBelegArt & "_" & gtDaten67.sBelegNr & "_" & CSaftmerk.posnr & "_" & ptBearb(iCntSkizze).iFeldNr.ToString & "_T" & i.ToString
+                            sPDF = sSaveOrderPath & sPDF & ".pdf"
+                            MyWebClient.DownloadFile(New Uri(sSatz), sPDF)
+                        Next
+                    End If
                     Exit Do
                 Else
                     If sStatus = "Canceled" Then
