@@ -845,10 +845,11 @@ der: 'lösche rekursiv alle Sprossen weg
             Loop While i <> -1
         End If
         If bFlagL Then
-            AEIR_PruefeSprossenAusLichterKante_Loesche(iSprbUI)
             ' Bars with kz bit 4 also take every bar sharing their field prefix.
             If (Asc_C(BSsprbenutzer(iSprbUI).daten.kz) And 4) > 0 Then
                 AEIR_PruefeSprossenAusLichterKante_PruefeAbhaengige(iSprbUI)
+            Else
+                AEIR_PruefeSprossenAusLichterKante_Loesche(iSprbUI)
             End If
             GoTo der
         End If
@@ -948,8 +949,8 @@ der: 'lösche rekursiv alle verwandten sprossen weg
                 i = BSsprbenutzer(i).wptr
             Loop While i <> -1
         End If
-        ' The bar in piIdx is already unlinked, so only other bars with the prefix are removed,
-        ' one per pass.
+        ' The bar in piIdx shares the prefix, so it is removed along with the other bars with the
+        ' prefix, one per pass.
         If bFlag Then
             AEIR_PruefeSprossenAusLichterKante_Loesche(iSprbUI)
             GoTo der
