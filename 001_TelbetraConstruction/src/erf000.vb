@@ -109,9 +109,14 @@ Public Module erf000
             End If
             oServiceRequest.Data.Add(New ExchangeItemValue("options", psOptionen))
 
-            oServiceResult = SingletonBase(Of ServiceClientRegistry, Lazy(Of ServiceClientRegistry)).Instance.Item(psServer).RequestService(oServiceRequest)
-
-            gbServiceAktiv(piServKenn) = False
+            Try
+                oServiceResult = SingletonBase(Of ServiceClientRegistry, Lazy(Of ServiceClientRegistry)).Instance.Item(psServer).RequestService(oServiceRequest)
+            Catch
+                csFehlerzeile = iFunktion
+                Throw
+            Finally
+                gbServiceAktiv(piServKenn) = False
+            End Try
 
             If oServiceResult.ServiceReturn = False Then
                 piFehler = 95
