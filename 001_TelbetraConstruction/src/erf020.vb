@@ -1003,6 +1003,7 @@ Public Module erf020
         Dim piGlasTyp As Short
         Dim piGlasTypG As Short
 
+        Dim sSGlas As String = String.Empty
         Dim sGlas As String = String.Empty
         Dim sOrgText As String = String.Empty
         Dim ptPruefKritSonder(1) As Types.Tsonderkriterien
@@ -1038,11 +1039,12 @@ Public Module erf020
 
             'Testen auf Folgeglasart
             pbFolgeGlas = True
-            ' Unlike PRUEFE_STD_Glas, sGlas is overwritten before the empty test. With no
-            ' follow-up, psFolgeGlasArt ends up empty here.
-            sGlas = Trim(ptPruefKritSonder(1).sFolgeGlas.Value)
+            ' As in PRUEFE_STD_Glas, the follow-up goes into sSGlas first, so an empty
+            ' follow-up leaves sGlas naming the last glass checked.
+            sSGlas = Trim(ptPruefKritSonder(1).sFolgeGlas.Value)
 
-            If Trim(sGlas) = String.Empty Then Exit Do
+            If Trim(sSGlas) = String.Empty Then Exit Do
+            sGlas = sSGlas
 
             'Sitzt dieses Glas bereits in der Glas#Kette? Moeglicherweise handelt es sich
             'um eine Endlosschleife
