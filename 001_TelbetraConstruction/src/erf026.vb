@@ -516,7 +516,7 @@ Public Module erf026
                 ' meets side 5's start y within 0.01 and the next check passes. Otherwise
                 ' pbGefunden stays False from above.
                 If Math.Abs(ptMS(piIndex(2)).ey - ptMS(piIndex(5)).ay) < 0.01 Then
-                    If Math.Abs(ptMS(piIndex(2)).ax - ptMS(piIndex(2)).ex) - Math.Abs(ptMS(piIndex(5)).ax - ptMS(piIndex(5)).ex) < 0.01 Then
+                    If Math.Abs(Math.Abs(ptMS(piIndex(2)).ax - ptMS(piIndex(2)).ex) - Math.Abs(ptMS(piIndex(5)).ax - ptMS(piIndex(5)).ex)) < 0.01 Then
                         pbGefunden = True
                         psMuster = psMuster & "1"
                     End If
@@ -550,7 +550,7 @@ Public Module erf026
                     GLAS_MODELL_Drehen(piIndex(1), piAnzSeiten, ptMS, ptModell(1).tOnline.eDrehwinkel)
 
                     If Math.Abs(ptMS(piIndex(2)).ey - ptMS(piIndex(5)).ay) < 0.01 Then
-                        If Math.Abs(ptMS(piIndex(2)).ax - ptMS(piIndex(2)).ex) - Math.Abs(ptMS(piIndex(5)).ax - ptMS(piIndex(5)).ex) < 0.01 Then
+                        If Math.Abs(Math.Abs(ptMS(piIndex(2)).ax - ptMS(piIndex(2)).ex) - Math.Abs(ptMS(piIndex(5)).ax - ptMS(piIndex(5)).ex)) < 0.01 Then
                             pbGefunden = True
                             psMuster = psMuster & "1"
                             Exit For
