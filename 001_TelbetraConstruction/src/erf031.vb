@@ -1586,7 +1586,7 @@ Public Module erf031
                 End Using
             Catch ex As Telbetra.Framework.Exchange.ExchangeException
                 ALLG_FEHL_aufnehmen(2, 550, 0, ex.Message, 95, False)
-                If ex.InnerException IsNot Nothing Then
+                If TypeOf ex.InnerException Is ServiceException Then
                     Dim serviceErrors = TryCast(ex.InnerException, ServiceException).GetErrors()
                     If serviceErrors IsNot Nothing Then
                         For Each serviceError In serviceErrors
@@ -1903,8 +1903,8 @@ Public Module erf031
         Else
             If BSurfelds(BS1felds(piSnr).snr).snr > 1000 Then   'Prüfen ob Profil ueber feldgr. ev ueber bnbld suchen
                 iRue = BSurfelds(BS1felds(piSnr).snr).snr - 1000
+                t1 = ALLG_LinksOben(CStr(BS1felds(piSnr).kurs), BS1felds(piSnr).aussen, 0, False)
                 If BS1prs(iRue).stdptr > 5000 Then
-                    t1 = ALLG_LinksOben(CStr(BS1felds(piSnr).kurs), BS1felds(piSnr).aussen, 0, False)
                     ALLG_PRS_KUNST_SystemStdPtrLR(iRue, BS1z, BS1pfueb, BS1pfteil, iIndex, 0, 0, 0)
                     If t1 Then
                         sfalzwert = SSKhpfakz(SSKhp(SSKhpv(iIndex(1)).iPtrHP).iPtrFalzKz(1)).eBiFalz
