@@ -460,6 +460,8 @@ Partial Public Module erf050
         Next iLief
 
         'Sprossen
+        bVerbPruefen = False
+        bGleicheVerb = False
         For iBld = 1 To BSz.sprosse
             If BSspr(iBld).kz <> "F" Then
                 i = ALLG_SprossenTyp(iBld)
@@ -599,9 +601,10 @@ Partial Public Module erf050
                 iBldTeil = BS0zkverb(iVerbPtr).tnr(1)
                 psVerb = STDK_Eckverb_Get(BS0zkverb(iVerbPtr).ptr, 1)
         End Select
+        pbVerbPruefen = False
+        pbGleicheVerbindung = False
         If psVerb = "GS" Or psVerb = "GK" Then
-            ' The flags are only ever set to True here, never cleared, so the caller keeps
-            ' whatever earlier calls left in them.
+            ' The flags are cleared above and set to True only for these connections.
             pbVerbPruefen = True
             pbGleicheVerbindung = True
             ' The "F" suffix is driven by kz bit 2 for end 1 and bit 4 for end 2, since piLage * 2
