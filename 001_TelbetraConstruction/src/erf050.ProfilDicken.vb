@@ -182,7 +182,7 @@ Public Module erf050
 		Dim lBearbeitenBldEinleger_alt As Boolean = gtSchalter.bBearbeitenBldEinleger
 		' The previous value is written back after the profile lookup, and there is no exit
 		' between here and that restore.
-		gtSchalter.bBearbeitenBldEinleger = True
+		gtSchalter.bBearbeitenBldEinleger = False
 
 		'Eck-Kennung bestimmen
 		psVerb = VERB_Getauscht(STDK_Eckverb_Get(ieck, 1))
@@ -631,7 +631,7 @@ Public Module erf050
 					' LageSonder returns 0, 1 or 2, so bh becomes 3, 2 or 1. With bh 3 the test
 					' below reads end 2. ipr is set only when a pair was found.
 					bh = 3 - ip4
-					ipr2 = BS0prs(ipr).stdptr
+					If ip4 > 0 Then ipr2 = BS0prs(ipr).stdptr
 				End If
 
 				If (bh = 2 And lpr) Or (bh = 1 And Not lpr) Then
