@@ -38,12 +38,12 @@ Partial Public Module erf050
 
         '--- Zulässigkeitsprüfung außerh Pruefausdehn -------------------------------------------------
 
-        SSKz.iZultestWas = 0
-        ' The Was list is cleared once before the loop, not per field. WasHinzu skips repeats, so
-        ' a system used in several fields is listed once.
-        ReDim SSKzultestWas(1)
-        Initialize(SSKzultestWas)
         For i = 1 To BSz.feldueb
+            ' The Was list is cleared per field, so each check sees only the frame system of this
+            ' field against the room system of its blade.
+            SSKz.iZultestWas = 0
+            ReDim SSKzultestWas(1)
+            Initialize(SSKzultestWas)
             ' The blade index is stored as a character in bldueb and turned back into a number
             ' here.
             iFld = erfz25.Asc_C(BSfeldueb(i).bldueb(piDurchlauf))
@@ -186,7 +186,7 @@ Partial Public Module erf050
                         ' Position j of sMuster is "1" when the part occurs in a field whose frame
                         ' system has general index j.
                         If Mid(ptBesSpr(i).sMuster, j, 1) = "1" Then
-                            PLSB_ZulSTDK_WoHinzu(2, j, SSKfsysa(SSKfsysv(j).iPtrAllg).sKbez)
+                            PLSB_ZulSTDK_WoHinzu(2, j, SSKfsysa(j).sKbez)
                         End If
                     Next j
 
@@ -218,7 +218,7 @@ Partial Public Module erf050
                                     ' the refused frame system, so each field can be found. k is
                                     ' reused here after the grouping loop has finished.
                                     For k = 1 To BSz.feldupd
-                                        If BSfeldupd(k).bptr = SSKzul(j).iPtrWas And BSfeldueb(k).fsys(1) = SSKzul(j).iPtrWo Then
+                                        If BSfeldupd(k).bptr = SSKzul(j).iPtrWas And SSKfsysv(BSfeldueb(k).fsys(1)).iPtrAllg = SSKzul(j).iPtrWo Then
                                             sTmp = RTrim(BSbeschlag(SSKzul(j).iPtrWas).kbez.ToString) & " | " & SSKfsysa(SSKzul(j).iPtrWo).sKbez
                                             ALLG_FEHL_aufnehmen(1, iKlassNr, k, sTmp, 5103, False)
                                         End If
@@ -457,7 +457,7 @@ Partial Public Module erf050
 
         bGefunden = False
         For i = 1 To SSKz.iZultestWas
-            If SSKzultestWas(i).yWas = pyWas And SSKzultestWas(i).iPtrWas = piPtrWas And SSKzultestWas(i).sPruef = psWas Then
+            If SSKzultestWas(i).yWas = pyWas And SSKzultestWas(i).iPtrWas = piPtrWas And SSKzultestWas(i).sPruef = RTrim(psWas) Then
                 bGefunden = True
                 Exit For
             End If
