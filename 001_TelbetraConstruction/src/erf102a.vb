@@ -388,7 +388,7 @@ Module erf102a
                                        liFehler, liPufflg, lyBuff, True)
 
         If (liFehler = 0) Then
-            Dim lyJpg(liPufflg - 24) As Byte
+            Dim lyJpg(liPufflg - 25) As Byte
             ' Drops the 24-byte header. Example: liPufflg 1024 copies 1000 bytes of picture data.
             Buffer.BlockCopy(lyBuff, 24, lyJpg, 0, liPufflg - 24)
             Public50.BSjpg(piLfdNr) = lyJpg
