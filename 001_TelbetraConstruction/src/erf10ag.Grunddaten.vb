@@ -1259,10 +1259,10 @@ Partial Public Module erf10ag
             Callbacks.AUFT_Berechtigungen.Invoke(lrPosDaten)
         End If
 
-        ' Takes the profile and width of the highest position whose layer is 0, then stops. This
+        ' Takes the profile and width of the lowest position whose layer is 0, then stops. This
         ' runs only in the order program, with bit 16 of merkmal8 set, and not for wood.
         If xiProgramm = 1 And (erfz25.Asc_C(CSaftmerk.merkmal8) And 16) = 16 And Not CSaftmerk.material.IsWood Then
-            For liSchrl = 16 To 1 Step -1 ' rückwärts, damit der Wert der oberen Pos. 1 nicht von Pos. 2 überschrieben wird
+            For liSchrl = 1 To 16 ' vorwärts mit Abbruch, damit der Wert der oberen Pos. 1 nicht von Pos. 2 überschrieben wird
                 If ByteBuffer.ToInt16(lwPosDaten.iKunstAufdLage(liSchrl - 1).y) = 0 Then
                     Call ALLG_ByteInString(lwTexte1, 0, 0, lwPosDaten.sKunstAufdProf(liSchrl - 1).y)
                     CSaftmerk.sBasisprofilNeu = lwTexte1
