@@ -492,6 +492,7 @@ Partial Public Module erf10ag
 							
 							sGUIDNeu = Guid.NewGuid.ToString
 							sPositionNeu = Guid.NewGuid.ToString
+							bInsert = False
 							
 							Select Case UCase(BSfuellobj(iFuellungsObj).sProduzent)
 								
