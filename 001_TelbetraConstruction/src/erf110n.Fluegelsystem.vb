@@ -161,7 +161,7 @@ Partial Module erf110n
                             psSystem = SSKfsysa(hiAllg).sKbez
                             SSKfsysv(SSKz.iFsysVar).iPtrAllg = hiGrunddaten
                         Else
-                            psSystem = SSKfsysa(SSKz.iFsys).sKbez
+                            psSystem = SSKfsysa(hiGrunddaten).sKbez
                         End If
 
                     Case "Rahmen"
@@ -278,8 +278,8 @@ Partial Module erf110n
                             If UCase(SSKfsysa(hiPos).sKbez) = UCase(hsLeseSatzW) Then
                                 SSKz.iFsys = SSKz.iFsys - 1
                                 piIdx = hiPos
-                                csFehlerzeile = hFehlerzeile
-                                Exit Sub
+                                pbUeberlesen = True
+                                Exit Select
                             End If
                         Next
                         SSKfsysa(SSKz.iFsys).sKbez = hsLeseSatzW
