@@ -372,7 +372,7 @@ Partial Public Module erf110n
         Utility.Initialize(SSAausf)
         SSAausf(SSAz.iAusf).iLage = 3
         For iCount = 0 To 1
-            SSAausf(SSAz.iAusf).iBeschichtArt = CSaftmerk.tAusfFarben(piIdx, iCount).iBeschichtArt
+            SSAausf(SSAz.iAusf).iBeschichtArt = CSaftmerk.tAusfFarben(piIdx, 0).iBeschichtArt
             SSAausf(SSAz.iAusf).sBeschichter(iCount) = CSaftmerk.tAusfFarben(piIdx, iCount).sBeschichter
             SSAausf(SSAz.iAusf).sAusfPalette(iCount) = CSaftmerk.tAusfFarben(piIdx, iCount).sAusfPalette
             SSAausf(SSAz.iAusf).sAusfVariante(iCount) = CSaftmerk.tAusfFarben(piIdx, iCount).sAusfVariante
