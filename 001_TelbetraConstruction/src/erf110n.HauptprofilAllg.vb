@@ -307,12 +307,15 @@ Partial Public Module erf110n
             SSKz.iHpFormel = SSKz.iHpFormel + 1
             ReDim Preserve SSKhpf(SSKz.iHpFormel)
             Utility.Initialize(SSKhpf)
-            ' The new record goes behind the record where the walk stopped. With an empty chain it
+            ' The new record goes behind the last record of the chain. With an empty chain it
             ' becomes the head, and the head index goes back through piPtr.
             If piPtr = 0 Then
                 piPtr = SSKz.iHpFormel
             Else
                 If iPtr > 0 Then
+                    Do While SSKhpf(iPtr).iPtrFormel > 0
+                        iPtr = SSKhpf(iPtr).iPtrFormel
+                    Loop
                     SSKhpf(iPtr).iPtrFormel = SSKz.iHpFormel
                 End If
             End If
