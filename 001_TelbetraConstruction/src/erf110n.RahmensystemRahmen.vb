@@ -88,6 +88,7 @@ Partial Public Module erf110n
         Dim sKey, sZeile, sData As String : sKey = "" : sZeile = "" : sData = ""
         Dim sVerb(2) As String : Initialize(sVerb, "")
         Dim sHauptprofil, sHauptprofilvariante As String : sHauptprofil = "" : sHauptprofilvariante = ""
+        Dim iNr As Short : iNr = SSKz.iBsysProf
 
         Do While Not EOF_C()
 
@@ -95,47 +96,47 @@ Partial Public Module erf110n
 
             Select Case sKey
             Case "Lage"
-                SSKrsysp(SSKz.iBsysProf).yLage = StringTools.Val(sData)
-                SSKrsysp(SSKz.iBsysProf).yWas = pyWas
+                SSKrsysp(iNr).yLage = StringTools.Val(sData)
+                SSKrsysp(iNr).yWas = pyWas
                 ' Only frame lines register their index per side, so doublers never replace the
                 ' side's frame profile.
                 If pyWas = 0 Then
-                    If (SSKrsysp(SSKz.iBsysProf)).yLage > 0 And (SSKrsysp(SSKz.iBsysProf)).yLage <= 4 Then
-                        piLage((SSKrsysp(SSKz.iBsysProf)).yLage) = SSKz.iBsysProf
+                    If (SSKrsysp(iNr)).yLage > 0 And (SSKrsysp(iNr)).yLage <= 4 Then
+                        piLage((SSKrsysp(iNr)).yLage) = iNr
                     End If
                 End If
 
             Case "Lagebezug"
-                SSKrsysp(SSKz.iBsysProf).iLageBezug = StringTools.Val(sData)
-                SSKrsysp(SSKz.iBsysProf).yWas = pyWas
+                SSKrsysp(iNr).iLageBezug = StringTools.Val(sData)
+                SSKrsysp(iNr).yWas = pyWas
                 ' A doubler takes the Lage of the profile line recorded just before it.
-                If pyWas = 1 Then SSKrsysp(SSKz.iBsysProf).yLage = SSKrsysp(SSKz.iBsysProf - 1).yLage
+                If pyWas = 1 Then SSKrsysp(iNr).yLage = SSKrsysp(iNr - 1).yLage
 
             Case "FlagKopplung"
-                SSKrsysp(SSKz.iBsysProf).bBeiRiegelKopplungNehmen = (sData = "1")
+                SSKrsysp(iNr).bBeiRiegelKopplungNehmen = (sData = "1")
 
             Case "VerbLU"
                 sVerb(1) = sData
                 If pyWas = 0 Then
-                    If (SSKrsysp(SSKz.iBsysProf).yLage > 0) And (SSKrsysp(SSKz.iBsysProf).yLage <= 4) Then
+                    If (SSKrsysp(iNr).yLage > 0) And (SSKrsysp(iNr).yLage <= 4) Then
                         ' A side's left/lower joint goes to slot (Lage-1)*2+1 and its right/upper
                         ' joint to slot Lage*2, so Lage 3 fills slots 5 and 6. Lage must come
                         ' before VerbLU and VerbRO, or the joint is not recorded.
-                        psVerb((SSKrsysp(SSKz.iBsysProf).yLage - 1) * 2 + 1) = sData
+                        psVerb((SSKrsysp(iNr).yLage - 1) * 2 + 1) = sData
                     End If
                 Else
                     ' A doubler's joint is resolved at once, with only its own half filled.
-                    SSKrsysp(SSKz.iBsysProf).yEckPtr(1) = STDK_Eckverb(False, sVerb(1) & "/  ")
+                    SSKrsysp(iNr).yEckPtr(1) = STDK_Eckverb(False, sVerb(1) & "/  ")
                 End If
 
             Case "VerbRO"
                 sVerb(2) = sData
                 If pyWas = 0 Then
-                    If (SSKrsysp(SSKz.iBsysProf).yLage > 0) And (SSKrsysp(SSKz.iBsysProf).yLage <= 4) Then
-                        psVerb(SSKrsysp(SSKz.iBsysProf).yLage * 2) = sData
+                    If (SSKrsysp(iNr).yLage > 0) And (SSKrsysp(iNr).yLage <= 4) Then
+                        psVerb(SSKrsysp(iNr).yLage * 2) = sData
                     End If
                 Else
-                    SSKrsysp(SSKz.iBsysProf).yEckPtr(2) = STDK_Eckverb(False, sVerb(2) & "/  ")
+                    SSKrsysp(iNr).yEckPtr(2) = STDK_Eckverb(False, sVerb(2) & "/  ")
                 End If
 
             Case "Profil"
@@ -147,14 +148,14 @@ Partial Public Module erf110n
             Case "HauptProfil"
                 ' Profil and Profilvariante must be read before this key, and this key must come
                 ' before any HauptprofilFormel.
-                SSKrsysp(SSKz.iBsysProf).iStdPtr = STDK_Hauptprofil(sHauptprofil, False, sHauptprofilvariante)
-                STDK_AutoZulInSystem_Hinzu(1, SSKrsysp(SSKz.iBsysProf).iStdPtr)
+                SSKrsysp(iNr).iStdPtr = STDK_Hauptprofil(sHauptprofil, False, sHauptprofilvariante)
+                STDK_AutoZulInSystem_Hinzu(1, SSKrsysp(iNr).iStdPtr)
 
             Case "HauptprofilFormel"
                 ' The first formula uses the left/lower joint and the second uses the right/upper
                 ' joint.
                 iI = iI + 1
-                STDK_HauptprofilFormel(SSKhp(SSKhpv(SSKrsysp(SSKz.iBsysProf).iStdPtr).iPtrHP).iPtrFormel, sVerb(iI), False, "", 0, 0, 0, 0, 0, 0, 0, "")
+                STDK_HauptprofilFormel(SSKhp(SSKhpv(SSKrsysp(iNr).iStdPtr).iPtrHP).iPtrFormel, sVerb(iI), False, "", 0, 0, 0, 0, 0, 0, 0, "")
 
             Case "Aufdopplungzeile"
 
