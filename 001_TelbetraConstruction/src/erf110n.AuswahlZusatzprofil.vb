@@ -504,6 +504,7 @@ Partial Public Module erf110n
 
                 ' Anmerkung: Wird 6028 einmal aufgerufen, sind alle Kombinationsprofile(VS,ZP,RP) schon aufgebaut.
                 '(Waere auch 6036, wenn Kooperationsbeschlaege...._
+                iProfPtr = 0
                 Select Case SSKbp(iPtr).sProfArt
                     Case "H" 'Fall Hauptprofil
                         ' Aufruf STD_HP_ZU_AUF_HP --> pro Profilaufruf kann nur eine Variante untersucht werden.
