@@ -211,8 +211,8 @@ Partial Public Module erf110n
                                 Call Erfz28.ALLG_FEHL_aufnehmen(4, 1003, 12, CStr(piVarNr), 104, False)
                             End If
 
-                            pcRahmenFls = True
                         End If
+                        pcRahmenFls = True
 
                     Else
 
