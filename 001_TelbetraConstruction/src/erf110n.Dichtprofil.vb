@@ -163,7 +163,7 @@ nex:
         Case "Aktiv"
           If sValue = "1" Then SSKdif(SSKz.iDiFormel).bAktiv(iFormelTMPPtr) = True
         Case "Umlaufend"
-          If sValue = "0" Then SSKdif(SSKz.iDiFormel).bUmlaufend = True
+          If sValue = "1" Then SSKdif(SSKz.iDiFormel).bUmlaufend = True
         Case "Verb"
           SSKdif(SSKz.iDiFormel).sVerb(iFormelTMPPtr) = sValue
       End Select
