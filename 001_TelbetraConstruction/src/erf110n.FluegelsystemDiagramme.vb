@@ -56,6 +56,7 @@ Partial Public Module erf110n
                     Else
                         iVarNr = 0
                         iVonNr = piAnzS
+                        bNeu = True
                     End If
                     ptSys(piAnzS).iWas = iVarNr
 
