@@ -12,6 +12,7 @@ Partial Public Module erf110n
     Dim iFehlerzeile As Integer = csFehlerzeile
     csFehlerzeile = csTitle
     Dim iLinie As Short
+    Dim iLinieAb As Short
     Dim eMassBr(0) As Single
     Dim eMassHoe(0) As Single
     Dim sBez As String = String.Empty
@@ -104,18 +105,19 @@ Partial Public Module erf110n
       ' = 11 and the segments go to 11..13.
       If SSKflgdialz(SSKz.iFlgGrDiaLz).iLanz = 0 Then
         SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr = SSKz.iFlgGrDiaLzLinie + 1
-        SSKz.iFlgGrDiaLzLinie = SSKz.iFlgGrDiaLzLinie + iAnzBr - 1
-        ReDim Preserve SSKflgdialzlinie(SSKz.iFlgGrDiaLzLinie)
-        Initialize(SSKflgdialzlinie)
       End If
+      SSKz.iFlgGrDiaLzLinie = SSKz.iFlgGrDiaLzLinie + iAnzBr - 1
+      ReDim Preserve SSKflgdialzlinie(SSKz.iFlgGrDiaLzLinie)
+      Initialize(SSKflgdialzlinie)
 
+      iLinieAb = SSKflgdialz(SSKz.iFlgGrDiaLz).iLanz
       SSKflgdialz(SSKz.iFlgGrDiaLz).iLanz = SSKflgdialz(SSKz.iFlgGrDiaLz).iLanz + iAnzBr - 1
 
-      For iLinie = 1 To iAnzBr - 1
-        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrVon = eMassBr(iLinie)
-        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrBis = eMassBr(iLinie + 1)
-        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eHoeVon = eMassHoe(iLinie)
-        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eHoeBis = eMassHoe(iLinie + 1)
+      For iLinie = iLinieAb + 1 To iLinieAb + iAnzBr - 1
+        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrVon = eMassBr(iLinie - iLinieAb)
+        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrBis = eMassBr(iLinie - iLinieAb + 1)
+        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eHoeVon = eMassHoe(iLinie - iLinieAb)
+        SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eHoeBis = eMassHoe(iLinie - iLinieAb + 1)
         ' Orders each segment so width runs from low to high. Heights swap together so each width
         ' keeps its own height.
         If SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrVon > SSKflgdialzlinie(SSKflgdialz(SSKz.iFlgGrDiaLz).iLptr + iLinie - 1).eBrBis Then
