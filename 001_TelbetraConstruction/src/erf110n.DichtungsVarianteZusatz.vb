@@ -426,7 +426,7 @@ Exit_Error:
                         ' not deliverable.
                         If SSKdivarzus(iI).ySteuerkode = 1 Then
                             pbNichtLieferbar = True
-                        Else
+                        ElseIf SSKdivarzus(iI).bExist Then
                             STDK_DichtungsVarianteZusatz = iI
                         End If
                         GoTo Exit_Function
