@@ -43,13 +43,13 @@ Partial Public Module erf110n
                 '' AktEinhitsDi-Pos durch über alle Dichtungen laufen
                 ReDim owcDiEinst(4)
                 ' owcDiEinst has slots 0 to 4, so the current collection may hold at most four
-                ' gaskets. Flags are set by gasket position and read below by slot, which lines up
-                ' because new entries copy gtDichtEA into tEA in the same order.
+                ' gaskets. Flags are set by the matched slot and read below by slot; each slot
+                ' can be matched by one gasket only.
                 For iAktDi = 1 To SSKz.iAktDiVar
                     ''alle Positionen in Einsammeltabelle
                     For iAkt = 1 To 4
-                        If gtDichtEA(iAktDi).iStdPtr = SSKdivar(iAktAuto).tEA(iAkt).iPtrDi And gtDichtEA(iAktDi).iAusfNr = SSKdivar(iAktAuto).tEA(iAkt).iAusfNr Then
-                            owcDiEinst(iAktDi) = True
+                        If Not owcDiEinst(iAkt) And gtDichtEA(iAktDi).iStdPtr = SSKdivar(iAktAuto).tEA(iAkt).iPtrDi And gtDichtEA(iAktDi).iAusfNr = SSKdivar(iAktAuto).tEA(iAkt).iAusfNr Then
+                            owcDiEinst(iAkt) = True
                             Exit For
                         End If
                     Next
@@ -317,7 +317,10 @@ Partial Public Module erf110n
         pswert = psEckVb
 
         '' Tabellenfehler vorsichtshalber abfangen
-        sVBFeld = Int(InStr("GS GSFGK GKFSD SZ US SL S1 S2 S3 S4 S5 S6 S7 S8 S9 KS KSVWS WSVLS HD HZ ", pswert) \ 3) + 1
+        sVBFeld = InStr("GS GSFGK GKFSD SZ US SL S1 S2 S3 S4 S5 S6 S7 S8 S9 KS KSVWS WSVLS HD HZ ", pswert)
+        If sVBFeld > 0 Then
+            sVBFeld = Int(sVBFeld \ 3) + 1
+        End If
 
         If ((sVBFeld > 0) And (sVBFeld <= 24)) Then
             STDK_Eckverb_Bez = SSKvorbeleg(1).sBezEckVb(sVBFeld)
