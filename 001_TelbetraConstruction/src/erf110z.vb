@@ -2211,7 +2211,7 @@ Public Module erf110z
         End If
         If Trim(lsVstabnr) = "" Then
             libFehler = True
-        ElseIf (Asc_C(BSfeldueb(piFeldNr).hz) And &H3) = 0 Then     ' nicht 3-kammerzytation?
+        ElseIf (Asc_C(BSfeldueb(piFeldNr).hz) And &H40) = 0 Then     ' nicht 3-kammerzytation?
             If Trim(Left(lsVstabnr, 4)) = "" Then
                 libFehler = True
             End If
@@ -2768,10 +2768,10 @@ Public Module erf110z
         If BSbeschlag(BSfeldupd(piFeldNr).bptr).sBildStil = "G" Then      ' gieûend
             ' bei einleger Autom. Zuordnung da SSKhp verw = 1 und einer manueller Zuordnung von Beschlag
             '   durch die Eingabe von EHKZ-Wert. Beicd der Zuordn. soll Falsch gesperrt werden.
-            If SSKhp(piStdPtr).iVerwLage = 1 Then
+            If SSKhp(SSKhpv(piStdPtr).iPtrHP).iVerwLage = 1 Then
                 liSeZg = 8023
             End If
-        ElseIf SSKhp(piStdPtr).iVerwLage = 2 Then
+        ElseIf SSKhp(SSKhpv(piStdPtr).iPtrHP).iVerwLage = 2 Then
             '   bei manueller Zuordnung von Baubeschlag durch die Eingabe von EHKZ-Wert. Beicd der
             '   Zuordn. soll Falsch gesperrt werden.
             liSeZg = 8024
@@ -2779,7 +2779,7 @@ Public Module erf110z
         '
         If liSeZg > 0 AndAlso xiProgramm = 1 Then
             liFehlerNr = ALLG_FEHL_KlassNr(11, 112)
-            lsText = SSKhp(piStdPtr).sKbez & " / " & BSbeschlag(BSfeldupd(piFeldNr).bptr).sBesTyp & " ; " & BSbeschlag(BSfeldupd(piFeldNr).bptr).kbez.Value
+            lsText = SSKhp(SSKhpv(piStdPtr).iPtrHP).sKbez & " / " & BSbeschlag(BSfeldupd(piFeldNr).bptr).sBesTyp & " ; " & BSbeschlag(BSfeldupd(piFeldNr).bptr).kbez.Value
             Call ALLG_FEHL_aufnehmen(1, liFehlerNr, 0, lsText, liSeZg, False)
         End If
         '
