@@ -146,23 +146,23 @@ Partial Module erf115
 
         sProfNrN = Trim(psProfNr)
 
-        ' Every entry visited overwrites rollfuehrseitl and sKastenBezug. After a hit they hold
-        ' the matched system's values; after a miss they hold the last entry's values until the
+        ' Only the matched entry sets rollfuehrseitl and sKastenBezug. After a hit they hold
+        ' the matched system's values; after a miss they keep their values until the
         ' fetch below replaces them.
         If gbNeueRollladenStammdaten Then
             For iFo = 1 To SRSz.iSys
-                If CSaftmerk.sRolladenMassBasis <> "1"c Then
-                    CSaftmerk.rollfuehrseitl = SRSsys(iFo).eMinSichtBr
-                End If
-                ' Bit &H1 of the first sInfo character is the Kastenvermassung flag set by
-                ' STDRS_Rolladensystem_Daten, so this I/A mapping must stay in step with that
-                ' routine.
-                If (Asc_C(SRSsys(iFo).sInfo) And 1) > 0 Then
-                    BSrollallg(1).sKastenBezug = "I"c
-                Else
-                    BSrollallg(1).sKastenBezug = "A"c
-                End If
                 If SRSsys(iFo).sKbez = sProfNrN Then
+                    If CSaftmerk.sRolladenMassBasis <> "1"c Then
+                        CSaftmerk.rollfuehrseitl = SRSsys(iFo).eMinSichtBr
+                    End If
+                    ' Bit &H1 of the first sInfo character is the Kastenvermassung flag set by
+                    ' STDRS_Rolladensystem_Daten, so this I/A mapping must stay in step with that
+                    ' routine.
+                    If (Asc_C(SRSsys(iFo).sInfo) And 1) > 0 Then
+                        BSrollallg(1).sKastenBezug = "I"c
+                    Else
+                        BSrollallg(1).sKastenBezug = "A"c
+                    End If
                     STDRV_Rolladensystem = iFo
                     csFehlerzeile = ProcErr
                     Exit Function
@@ -202,6 +202,8 @@ Partial Module erf115
                 If Not result.Rollladensystem.Systemzuordnung Is Nothing Then
                     STDRS_Rolladensystem_Systeme(result.Rollladensystem.Systemzuordnung)
                 End If
+
+                iPtr = SRSz.iSys
             Else
                 Call ALLG_FEHL_aufnehmen(2, 1009, 18, psProfNr, 104, False)
 
@@ -210,9 +212,8 @@ Partial Module erf115
                 End If
             End If
 
-            ' This is also reached after the not-found log, so the caller then gets the current
-            ' SRSz.iSys. Only a Nothing result returns 0.
-            iPtr = SRSz.iSys
+            ' Only a found system returns SRSz.iSys; a not-found answer or a Nothing result
+            ' returns 0.
         End If
 
         csFehlerzeile = ProcErr
@@ -241,14 +242,17 @@ Partial Module erf115
         SRSsys(SRSz.iSys).sProfGrp = ptResult.Rollladensystem.Profilgruppe
         ' Only the first character of the number is kept: 3 gives "3", 12 gives "1".
         SRSsys(SRSz.iSys).sPreistabellenBezug = CChar(ptResult.Rollladensystem.PreistabBezug.GetValueOrDefault().ToString())
-        ' Fuehrungsdaten must be present whenever Exist is 1, because it is dereferenced here
-        ' without a Nothing check.
-        SRSsys(SRSz.iSys).eMinLichte = CType(ptResult.Rollladensystem.Fuehrungsdaten.MinLichte.GetValueOrDefault(), Single)
-        SRSsys(SRSz.iSys).eMinSichtBr = CType(ptResult.Rollladensystem.Fuehrungsdaten.MinSichtbreite.GetValueOrDefault(), Single)
+        ' Fuehrungsdaten may be missing; the guide values are then not read from it.
+        If Not ptResult.Rollladensystem.Fuehrungsdaten Is Nothing Then
+            SRSsys(SRSz.iSys).eMinLichte = CType(ptResult.Rollladensystem.Fuehrungsdaten.MinLichte.GetValueOrDefault(), Single)
+            SRSsys(SRSz.iSys).eMinSichtBr = CType(ptResult.Rollladensystem.Fuehrungsdaten.MinSichtbreite.GetValueOrDefault(), Single)
+        End If
 
         If CSaftmerk.sRolladenMassBasis <> "1"c Then CSaftmerk.rollfuehrseitl = SRSsys(SRSz.iSys).eMinSichtBr
 
-        SRSsys(SRSz.iSys).eLuftPanzer = CType(ptResult.Rollladensystem.Fuehrungsdaten.Panzerluft.GetValueOrDefault(), Single)
+        If Not ptResult.Rollladensystem.Fuehrungsdaten Is Nothing Then
+            SRSsys(SRSz.iSys).eLuftPanzer = CType(ptResult.Rollladensystem.Fuehrungsdaten.Panzerluft.GetValueOrDefault(), Single)
+        End If
         SRSsys(SRSz.iSys).ePanzerZugabe = CType(ptResult.Rollladensystem.Panzerzugabe.GetValueOrDefault(), Single)
         SRSsys(SRSz.iSys).eVerstKurz = CType(ptResult.Rollladensystem.ProfilVerstKuerzung.GetValueOrDefault(), Single)
         SRSsys(SRSz.iSys).eVerstAb = CType(ptResult.Rollladensystem.ProfilVerstAb.GetValueOrDefault(), Single)
@@ -283,12 +287,14 @@ Partial Module erf115
 
         ' Material 0 sets &H8 and material 2 sets &H40; material 1 sets neither.
         ' STDRS_Rolladensystem_Leisten reads these bits to choose the rail lookup.
-        Select Case ptResult.Rollladensystem.Fuehrungsdaten.Materialbezug.GetValueOrDefault()
-            Case 0
-                Call ALLG_SetzeBit(SRSsys(SRSz.iSys).sInfo, &H8S, 1)
-            Case 2
-                Call ALLG_SetzeBit(SRSsys(SRSz.iSys).sInfo, &H40S, 1)
-        End Select
+        If Not ptResult.Rollladensystem.Fuehrungsdaten Is Nothing Then
+            Select Case ptResult.Rollladensystem.Fuehrungsdaten.Materialbezug.GetValueOrDefault()
+                Case 0
+                    Call ALLG_SetzeBit(SRSsys(SRSz.iSys).sInfo, &H8S, 1)
+                Case 2
+                    Call ALLG_SetzeBit(SRSsys(SRSz.iSys).sInfo, &H40S, 1)
+            End Select
+        End If
 
         ' One bit per sketch flag, &H1 to &H80, so all eight flags fit in the single character.
         SRSsys(SRSz.iSys).sDarstellung = StringTools.Chr(0)
