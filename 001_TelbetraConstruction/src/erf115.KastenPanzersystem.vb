@@ -321,11 +321,12 @@ Partial Module erf115
 					End With
 				Next
 
-				If SRSz.iKasten > 0 Then
-					BSrollallg(1).iPtrKasten = 1
-				Else
-					BSrollallg(1).iPtrKasten = 0
-				End If
+			End If
+
+			If SRSz.iKasten > 0 Then
+				BSrollallg(1).iPtrKasten = 1
+			Else
+				BSrollallg(1).iPtrKasten = 0
 			End If
 		End If
 
