@@ -272,7 +272,7 @@ Public Module erf161
                 If (CSaftmerk.achsmass <> 0) Then
                     If (fHilfsarray(1, 1) > CSaftmerk.eGrzQuetsch) Then tSKO.daten(0) = tSKO.daten(0) - CSaftmerk.eQuetsch
                     If (fHilfsarray(1, 1) > CSaftmerk.eGrzQuetsch) Then tSKO.daten(3) = tSKO.daten(3) - CSaftmerk.eQuetsch
-                    If (fHilfsarray(1, 1) > CSaftmerk.eGrzQuetsch) Then tSKO.daten(5) = tSKO.daten(5) - CSaftmerk.eQuetsch
+                    If (fHilfsarray(2, 1) > CSaftmerk.eGrzQuetsch) Then tSKO.daten(5) = tSKO.daten(5) - CSaftmerk.eQuetsch
                 End If
 
                 tSKO.daten(6) = CSng(peUmdreh - (fHilfsarray(2, 2) - ptGesamt.ay))
