@@ -97,7 +97,7 @@ Partial Public Module erf167
     ' "PV" in its first three characters stops here and skips every later branch, even when no
     ' Case below matches.
     If InStr(sKbezL3, "PV", CompareMethod.Binary) > 0 Then
-      Select Case Trim(sKbezL3)
+      Select Case sKbez3
 
         Case "PVGHL"
           tSymbolNew.ax = ptRechteck.ax
