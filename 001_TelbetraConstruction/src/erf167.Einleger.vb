@@ -152,6 +152,8 @@ Partial Public Module erf167
 		'Startwerte 1.Druchlauf
 		If piVerbund > 0 Then
 			iElement = 22002
+			iAnfPktKreis = iElement
+			iEndPktKreis = iElement
 			bVerbund = True
 		Else
 
