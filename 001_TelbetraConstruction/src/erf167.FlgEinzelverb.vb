@@ -120,7 +120,7 @@ Partial Public Module erf167
                     sFlwlk = psEckPtr
                 End If
 
-                If BS0averb(piVbptr).erlaubt <> 0 And CLng(2 ^ (StringTools.Val(sFlwlk.Value) - 1)) = 0 Then
+                If BS0averb(piVbptr).erlaubt <> 0 And (BS0averb(piVbptr).erlaubt And CLng(2 ^ (StringTools.Val(sFlwlk.Value) - 1))) = 0 Then
                     csFehlerzeile = iFehlerzeileAlt
                     Exit Sub
                 End If
@@ -292,7 +292,7 @@ Partial Public Module erf167
                         Call SKO_verblinie(iVRNRalt, iVRalt, BS0felds(piN).typ, BS0felds(piN).ptr, tVBpunkt, eFvL,
                                            BS0akverb(piVbptr).x, BS0akverb(piVbptr).y, ptGesamt, peUmdreh, ptPkopf, 14, iVzK)      'Flügel 1
                         Call SKO_IAANS_Flgverbindung(pbFluegelSichtbar, sflInteg, 1, piK, BS0felds(piN).typ, BS0felds(piN).ptr,
-                                                     tVBpunkt, eFvL, 1, iVzKh, ptGesamt, peUmdreh, ptPkopf, BS0felds)
+                                                     tVBpunkt, eFvL, 14, iVzKh, ptGesamt, peUmdreh, ptPkopf, BS0felds)
                         If bDrucken Then
                             Call SKO_verblinie(2, 8, BS0felds(piN).typ, BS0felds(piN).ptr, BS0felds(BS0akverb(piVbptr).knr).aussen, 0, BS0akverb(piVbptr).x, BS0akverb(piVbptr).y, ptGesamt, peUmdreh, ptPkopf, 1, -iVzN)        'unsichtbar BG-Linie 1. Kreuzverbindung
                             Call SKO_verblinie(7, 2, BS0felds(piK).typ, BS0felds(piK).ptr, BS0felds(BS0akverb(piVbptr).knr).aussen, 0, BS0akverb(piVbptr).x, BS0akverb(piVbptr).y, ptGesamt, peUmdreh, ptPkopf, 1, -iVzN)        'unsichtbar BG-Linie 2. Kreuzverbindung
