@@ -172,7 +172,7 @@ L_999999:
             ' The spacing is rounded to whole units. A spacing under half a unit becomes 0, so
             ' pehoeheX and pehoeheY are 0, the loop guards skip all lines, and only the two
             ' rectangles are written.
-            pehoehe = ALLG_Runden(peFeld(5) * 1.5 / peMstY, 0)
+            pehoehe = ALLG_Runden(peFeld(5) * 2.0F / peMstX, 0)
         Else
             pehoehe = ALLG_Runden(peFeld(5) * 2.0F / peMstX, 0)
         End If
