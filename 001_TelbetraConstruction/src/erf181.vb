@@ -1098,6 +1098,8 @@ Public Module erf181
               If (Asc_C(BS0aufd(BS0aufdf(i)).kz) And 8) = 0 Then
                 If BS0aufd(BS0aufdf(i)).snr = iIndu Then
 
+                  bFound = False
+
                   ' For wood, the guide property is bBasisProfil of the standard doubling.
                   ' Otherwise it is bit 16 of the main profile's yVerw.
                   If CSaftmerk.material.IsWoodOrWoodAluminum Then
@@ -1225,11 +1227,11 @@ Public Module erf181
               End If
 
               If iIndex = 0 Then
-                iIndex = iBlaufstlgNr(iZaehler)
+                iIndex = iBlaufstlgNr(i)
                 eAbstand = Math.Abs(ePosEck - eZwabst)
 
               ElseIf (Math.Abs(ePosEck - eZwabst) < eAbstand) Then
-                iIndex = iBlaufstlgNr(iZaehler)
+                iIndex = iBlaufstlgNr(i)
                 eAbstand = Math.Abs(ePosEck - eZwabst)
 
               End If
