@@ -1576,7 +1576,7 @@ Public Module erf23a
                     ptVsutab.ecke(piLfdNr).weay = ptEcke.ay + 5
                 ElseIf ptVsutab.ecke(piLfdNr).wsw >= 90 And
                        ptVsutab.ecke(piLfdNr).wsw <= 360 And
-                       ptVsutab.ecke(piLfdNr).wew >= 0 And
+                       ptVsutab.ecke(piLfdNr).wew >= 90 And
                        ptVsutab.ecke(piLfdNr).wew <= 360 Then
                     ptVsutab.ecke(piLfdNr).weax = ptEcke.ax + 5
                     ptVsutab.ecke(piLfdNr).weay = ptEcke.ay - 13
@@ -2044,14 +2044,14 @@ Public Module erf23a
 
         ' spkorr is 1 for an odd kode and 0 for an even one. Odd records are compared by ax and
         ' even ones by ay. Whichever of prd and rahm is not used stays 0.
-        spkorr = prstab(zutrst).kode Mod 2
+        spkorr = Math.Abs(prstab(zutrst).kode Mod 2)
         If spkorr = 1 Then prd = prstab(zutrst).ax Else rahm = prstab(zutrst).ay 'senkrecht: x-Punkt, waagerecht: y-Punkt
         ' Only entries before piZutr are checked. VPAW_setzeSitzFXaufGH stops at the first frame
         ' member, so none of these entries is B, and their nr is read as a prstab() index.
         For i = 1 To piZutr - 1
             zutrst = eckentab(piEckNr).zutr(i).nr 'nur vorherige
 
-            If prstab(zutrst).kode Mod 2 = spkorr Then
+            If Math.Abs(prstab(zutrst).kode Mod 2) = spkorr Then
                 If (spkorr = 1 And prstab(zutrst).ax = prd) Or (spkorr = 0 And prstab(zutrst).ay = rahm) Then
                     'Gegenpunkt des Prüfsatzes prüfen
                     If prstab(zutrst).nr1 = piEckNr Then gegenpkt = prstab(zutrst).nr2 Else gegenpkt = prstab(zutrst).nr1
