@@ -452,6 +452,7 @@ Partial Module erf250
                If iSprTyp = 2 Then
                   'Kappsprosse
                   iWas = 15
+                  BSspr(i).iPtrZP(2) = 0
                   If BSspr(i).iPtrZP(2) = 0 Then
                      If CSaftmerk.material.IsAluminumOrPlasticsOrAluPlus Then iStdptr = ZPPR_ZuordnungIndex_Spr_StdPtr(1, i, iSprTyp, 2)
                   End If
