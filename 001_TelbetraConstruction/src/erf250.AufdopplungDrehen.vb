@@ -507,11 +507,11 @@ Partial Module erf250
         iBldNrfr = 0
 
         ' A horizontal offset below 1 mm counts as vertical, and past this test the divisor is at
-        ' least 1 in magnitude. Only a rising slope above 1 also counts as vertical.
+        ' least 1 in magnitude. A slope steeper than 1 in either direction also counts as vertical.
         If Math.Abs(BS1zwbld(piZwNr).aussen.ax - BS1zwbld(piZwNr).aussen.ex) < 1 Then
             'Senkrechte Rahmen (Versatz kleiner 1 mm)
             bTypenGleich = False
-        ElseIf (BS1zwbld(piZwNr).aussen.ay - BS1zwbld(piZwNr).aussen.ey) / (BS1zwbld(piZwNr).aussen.ax - BS1zwbld(piZwNr).aussen.ex) > 1 Then
+        ElseIf Math.Abs((BS1zwbld(piZwNr).aussen.ay - BS1zwbld(piZwNr).aussen.ey) / (BS1zwbld(piZwNr).aussen.ax - BS1zwbld(piZwNr).aussen.ex)) > 1 Then
             bTypenGleich = False
         End If
 
