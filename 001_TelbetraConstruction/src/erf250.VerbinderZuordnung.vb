@@ -453,6 +453,7 @@ Partial Public Module erf250
                                     j = MBEV_Laenge_UrIdx(miIndex, BS1z, BS1kpmaufd)
                                     Call VBPR_ZuordnungIndex_Aufd_Zuordnung(miWasG, miIdxG, miAnschlussG, j, miT)
                                     Call VBPR_HoleID(miWasG, miIdxG, miIDg, 0, False)
+                                    miIDg(8) = miAnschlussG
                                     Call VBPR_EintragGehrungAufnehmen(miWas, miId, miWasG, miIDg)
 
                                     If SSAverb(miVbDoppel).iGehrung = 0 Then
