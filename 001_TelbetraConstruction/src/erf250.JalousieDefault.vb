@@ -362,7 +362,7 @@ Partial Public Module erf250
                 ' and the handle on the chosen operation side.
                 If BSfeldupd(piIdx).bptr > 0 Then
                     tmpGriffLage = MBBS_GriffLage(piIdx)
-                    If (tmpGriffLage = "3" And BSallgJ(0).iBedSeite = 1) Or (tmpGriffLage = "4" And BSallgJ(0).iBedSeite = 2) Then
+                    If (tmpGriffLage = "3" And tmpBedSeite = 1) Or (tmpGriffLage = "4" And tmpBedSeite = 2) Then
                         BSbereichJ(lngList).eKorrStdBrHo(0) = BSbereichJ(lngList).eKorrStdBrHo(0) + SSJsysausf(tmpsysausf).eDiffGriff
                     End If
                 End If
