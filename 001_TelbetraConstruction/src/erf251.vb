@@ -509,7 +509,7 @@ Public Module erf251
     ' Element piIdx, the next element and the one after that form the basket. Their combined chord
     ' runs from the start of the first to the end of the third.
     iIdx_k = piIdx + 2
-    If iIdx_k > btz Then iIdx_k = 1
+    If iIdx_k > btz Then iIdx_k = iIdx_k - btz
 
     peAx = BSurbld(piIdx).aussen.ax
     peAy = BSurbld(piIdx).aussen.ay
