@@ -432,7 +432,7 @@ Public Module erf252
                                         poiy(2),
                                         poix(3),
                                         poiy(3),
-                                        BS0zzwbld + 1,
+                                        (BS0zzwbld),
                                         bnext)
             End Select
 
@@ -1333,9 +1333,9 @@ Public Module erf252
 
                 End Select
 
-                BSurbld(BSzurbld).aussen.ex = BSurbld(BSien).aussen.ax + ix0
+                BSurbld(BSzurbld).aussen.ex = BSurbld(BSzurbld).aussen.ax + ix0
 
-                BSurbld(BSzurbld).aussen.ey = BSurbld(BSien).aussen.ay + iy0
+                BSurbld(BSzurbld).aussen.ey = BSurbld(BSzurbld).aussen.ay + iy0
 
                 ' An inserted side has no arc.
                 BSurbld(BSzurbld).ptr = 0
@@ -2271,15 +2271,7 @@ Public Module erf252
                 If (SSKrsysp(iPtr).yWas > 0) Then
 
                     If SSKrsysp(iPtr).iStdPtr > 0 Then
-                        profilinfo = SSKhp(SSKrsysp(iPtr).iStdPtr).eBreite
-                    End If
-
-                    If InStr("24", lage) > 0 Then
-                        ivpr1 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(2))
-                        ivpr2 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(1))
-                    Else
-                        ivpr1 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(1))
-                        ivpr2 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(2))
+                        profilinfo = SSKhp(SSKhpv(SSKrsysp(iPtr).iStdPtr).iPtrHP).eBreite
                     End If
 
                     ' With piBis 2 one profile can be recorded on both a front and a back
@@ -2298,6 +2290,14 @@ Public Module erf252
                             iEvsys = Text.StringTools.Val(lage)
 
                             If (SSKrsysp(iPtr).yLage = iEvsys) AndAlso InStr(psGueltig(zaehl), iWtyp) > 0 Then
+
+                                If InStr("24", lage) > 0 Then
+                                    ivpr1 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(2))
+                                    ivpr2 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(1))
+                                Else
+                                    ivpr1 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(1))
+                                    ivpr2 = Text.StringTools.Chr(SSKrsysp(iPtr).yEckPtr(2))
+                                End If
 
                                 MBLU_aufdaufnehmen(pbHolz, 32, idb, SSKrsysp(iPtr).iStdPtr, profilinfo, ivpr1,
                                                    ivpr2, BS0z.aufdf, BS0aufdf, BS0z.AUFD, BS0aufd)
