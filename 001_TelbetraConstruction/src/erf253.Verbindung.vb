@@ -79,7 +79,8 @@ Partial Module erf253
                             Continue Do
                         End If
                     Next
-                    Continue Do
+                    SuschleifeTeilAufdImKopplungsArray = 0
+                    Exit Do
                 End If
             Next
         Loop
