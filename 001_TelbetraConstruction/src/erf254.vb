@@ -310,7 +310,7 @@ Public Module erf254
 
         Next i
 
-        If ptKoppUeb(piKpu).tptr = 0 Then
+        If ptKoppUeb(piKpu).anzt = 0 Then
             csFehlerzeile = clFehlerStelle
             Exit Sub
         End If
