@@ -956,6 +956,10 @@ Public Module erf255
                             sLage = "Y"
                         End If
                     End If
+                    sPostLage = "L"
+                    If psLage = "A" Then '/* Anfende       */
+                        sPostLage = "R"
+                    End If
                     ' Feldnum/Seitennum von NachbarFeld/Grenze besorgen
                     If MBPF_FlgSystemAusUpdate(sLage, sPostLage, psLage, iPnr, iEbWaag, iEb, iFeldNr, iFeldSeite) > 0 Then
                         sRw = sLage & psLage
@@ -972,10 +976,6 @@ Public Module erf255
 
                                 iSchritt = -1
                         End Select
-                        sPostLage = "L"
-                        If psLage = "A" Then '/* Anfende       */
-                            sPostLage = "R"
-                        End If
                         If psTeilung = "6" Then
                             eWert = eWert + iSchritt * MBPF_AbzugFlgAussenteilung(iPnr, iFeldNr, iFeldSeite)
                         Else
@@ -1842,7 +1842,7 @@ Public Module erf255
                         ReDim ptVtab(1)
                         Initialize(ptVtab)
                         MBPF_SetzeLichtmassWerte(bAchsmass, iAnzVtab, ptVtab, CSanzru, vrutab)
-                        MBPF_teilung("R", iAnzVtab, ptVtab, bNochNichtRichtung, bNochNichtAnfende, iAnzGrz, BldBerc, iFehler, False)
+                        MBPF_teilung("R", iAnzVtab, ptVtab, bNochNichtRichtung, bNochNichtAnfende, iAnzGrz, BldBerc, iFehler, bAchsmass)
 
 
                     End If
@@ -2418,6 +2418,7 @@ Public Module erf255
                     '/*  nur bei stehenden Stulpen                  */
                     '/*  allerdings gilt A kein Nachfolger von V oder F daher */
 
+                    iZaehlTeil = j
                     For iZaehl = j + 1 To piAnz
                         If ptVtab(iZaehl).sperre <> "U" Then
                             Exit For
