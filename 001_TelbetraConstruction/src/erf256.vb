@@ -386,7 +386,7 @@ Public Module erf256
                     If smx > xx Then px = True
 
 
-                    If rx1 > rx2 And px Then
+                    If (rx1 > rx2) = px Then
                         peXs = rx1
                         peYs = ry1
                     Else
@@ -400,7 +400,7 @@ Public Module erf256
                     If smy < yy Then pxu = True
 
 
-                    If ry1 > ry2 And pxu Then
+                    If (ry1 > ry2) = pxu Then
                         peXs = rx1
                         peYs = ry1
                     Else
