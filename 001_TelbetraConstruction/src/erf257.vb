@@ -62,12 +62,13 @@ Public Module erf257
         'Dimensionalisieren
         Dim linierichtung(BS0z.PRS) As Boolean
 
+        ' mrj holds the side-and-end codes used by the coupling pass at the end: 1 LA, 2 LE, 3
+        ' RA, 4 RE.
+        mrj(1) = "LA" : mrj(2) = "LE" : mrj(3) = "RA" : mrj(4) = "RE"
+
         ' Endpoints are only recomputed on the second pass or when CSanzschr is 0. Otherwise the
         ' koord, aptr and eptr already stored are checked and extended as they are.
         If piDurchlauf = 2 Or CSanzschr = 0 Then 'Endkoordinaten ausrechnen
-            ' mrj holds the side-and-end codes used by the coupling pass at the end: 1 LA, 2 LE, 3
-            ' RA, 4 RE.
-            mrj(1) = "LA" : mrj(2) = "LE" : mrj(3) = "RA" : mrj(4) = "RE"
             For a = 1 To BS0z.PRS
                 With BS0prs(a)
                     'MMMMMMMMMMMMM Anfang und Ende ermitteln MMMMMMMMMMMMMMMMMMM
