@@ -901,11 +901,11 @@ verarbfehlerNEUER_KORREKTUR:
         i = MBRA_Kopplungsfeld_Bock_Index(lIdx, piIdx, BS0koppueb, BS0koppfeld)
         j = MBRA_Kopplungsfeld_Bock_Index(GIdx, piIdx, BS0koppueb, BS0koppfeld)
 
-        'stimmt lIdx mit dem letzten Kopplungsfeld der Gruppe überein,
+        'stimmt das Feld i mit dem letzten Kopplungsfeld der Gruppe überein,
         ' dann ist das erste Kopplungsfeld das Zwischenfeld,
         ' sonst das Feld nach i
-        If lIdx = BS0koppueb(piIdx).fptr + BS0koppueb(piIdx).anzf - 1 Then
-            ' lIdx is compared with the group's last field index. When they are equal, the group's
+        If i = BS0koppueb(piIdx).fptr + BS0koppueb(piIdx).anzf - 1 Then
+            ' i is compared with the group's last field index. When they are equal, the group's
             ' first field is the middle field; otherwise it is the field right after i.
             iKParentSnr = BS0koppueb(piIdx).fptr
         Else
