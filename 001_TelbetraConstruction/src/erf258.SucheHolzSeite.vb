@@ -613,7 +613,7 @@ Partial Module erf258
 
                 'Einlegerseite und Fugenschnittbereich holz
                 'ermittlung
-                MBRA_AluAussenBzglHolzInnen_Abzug_ZulFelder(True, piIdxA, piIdxH, erAnzZulFelder, erAnlagerung, False, 0.0F)
+                MBRA_AluAussenBzglHolzInnen_Abzug_ZulFelder(True, piIdxA, piIdxH, erAnzZulFelder, erAnlagerung, erZulKernFalz, D_AluBreite)
                 D_BreiteHolz = MBRA_AluAussenBzglHolzInnen_Abzug_BreiteEinlegerBereich(True, piIdxH, erAnzZulFelder, erAnlagerung, BS1felds, BS1fz, BS1bldfelds, BS1bldfeldsteil, 0.0F, Holzseite, D_AluBreite)
 
                 'Einlegerseite und Fugenschnittbereich alu
