@@ -299,6 +299,7 @@ Partial Public Module erf258
 
         Dim PfostenBeBl(1) As Short, anz As Short
         Dim bPB As Boolean
+        Dim bMerkWechsel As Boolean
         Dim beteil(2) As String
         Call Initialize(beteil, String.Empty)
 
@@ -333,6 +334,7 @@ Partial Public Module erf258
                 'Rahmensystem suchen, in das der Pfosten gehoert
 
                 k = i
+                bMerkWechsel = pbPfostenProfilWechsel
 
                 ' Both hz bits 64 and 128 must be set for the glazing-bar system search.
                 If (Asc_C(BS0prs(i).hz) And 192) = 192 Then
@@ -342,6 +344,7 @@ Partial Public Module erf258
                         ron = BS0bldueb(1).iPtrSys
                         gef = 1
                     Else
+                        ron = 0
                         For j = 1 To BS0z.bldueb
 
                             If MBRA_AbgleichRahmensystemPR_InnerhalbElement(sx, sy, j, BS0bld, BS0bldueb) Then
@@ -623,10 +626,10 @@ Ende_Abgleichprsys:
 
                     BS0prs(i).breite = tRegDatenausBldUpdate.breite
 
-                    ' A profile different from the stored update clears the change flag set above,
-                    ' because this pointer replaces the realigned one.
+                    ' A profile different from the stored update undoes this post's change flag set
+                    ' above, because this pointer replaces the realigned one.
                     If BS0prs(i).stdptr <> tRegDatenausBldUpdate.ptr(1) Then
-                        pbPfostenProfilWechsel = False
+                        pbPfostenProfilWechsel = bMerkWechsel
                     End If
 
                     BS0prs(i).stdptr = tRegDatenausBldUpdate.ptr(1)
