@@ -231,6 +231,7 @@ Partial Public Module erf258
                 ' used, and distances are measured from the inner end point (ex, ey).
                 If (Asc_C(BS1bld(spbldptr(i)).kz) And 24) = 24 Then
                     psnr = Abs(BS1zverb(BS1bld(spbldptr(i)).vbptr(2)).snr)
+                    If psnr > 1000 Then psnr = psnr - 1000
                 Else
                     nachbarbld = Nachfolgerbld(spbldptr(i), 1, BS1bld)
                     If BS1bld(nachbarbld).snr > 1000 Then psnr = BS1bld(nachbarbld).snr - 1000
