@@ -1178,6 +1178,7 @@ Public Module erf25c
         bZurueckB = (Asc_C(BS0prs(ix).Kz) And 64) > 0
         bZurueckE = False
         bUe1 = False : bUe2 = False
+        Bsvr = 0
         Pz = 0 : ZaZeaa = 0 : Pzz = 0 : ZaZee = 0
         '
         lsKurs3 = Richtung(BS0prs(ix).koord.ax, BS0prs(ix).koord.ay, BS0prs(ix).koord.ex, BS0prs(ix).koord.ey, 0)
@@ -1249,6 +1250,7 @@ Public Module erf25c
             End If
           ElseIf BS0z.pfupd = 0 And (Asc_C(BS0prs(ix).Hz) And 64 * ibrii) = 0 Then
             ' Es gibt keine Zuordnungstabelle (erster Durchlauf)
+            Ibirit(ibrii) = 0
             If CSaftmerk.material.IsWoodOrWoodAluminum And durchlauf = 1 Then
               If BS0iverb(BS0prs(ix).vbptr(ibrii)).ptr > 0 Then
                 If SSHeckvb(BS0iverb(BS0prs(ix).vbptr(ibrii)).ptr).typ = "7" Then
