@@ -1363,9 +1363,9 @@ Public Module erf25f
             With BSrollsonst(I)
                 'Vorauswahl Sonstiges gilt für unterschiedliches Führungsprofil auch unterschiedliches Nippelmass
                 If .sKz <> "F" And .iId = piId And (Asc_C(.sKz) And 7) = 1 And (Asc_C(.sKz) And 160) <> piLage Then
-                    If (Asc_C(SRSsys(1).sInfo) And 8) > 0 Then
+                    If (Asc_C(SRSsys(CSaftmerk.iPtrRolladensystem).sInfo) And 8) > 0 Then
                         MBRO_HoleFuehrungsdaten_Nippelmass = SRSleisteH(.iPtr).eNippel
-                    ElseIf (Asc_C(SRSsys(1).sInfo) And 64) > 0 Then
+                    ElseIf (Asc_C(SRSsys(CSaftmerk.iPtrRolladensystem).sInfo) And 64) > 0 Then
                         MBRO_HoleFuehrungsdaten_Nippelmass = SSArollprof(.iPtr).eNippelmass
                     Else
                         MBRO_HoleFuehrungsdaten_Nippelmass = SRSleisteK(.iPtr).eNippel
