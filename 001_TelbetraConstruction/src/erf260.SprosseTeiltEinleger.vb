@@ -153,7 +153,7 @@ Partial Module erf260
                     ' The position is the character code of the first character of the field
                     ' value.
                     iStelle = Asc_C(Left(BSsprbenutzer(i0).feld.Value, 1))
-                    If (Asc_C(BSsprbenutzer(i0).daten.kz) And BIT7) > 0 Then bProfileng = True
+                    bProfileng = (Asc_C(BSsprbenutzer(i0).daten.kz) And BIT7) > 0
 
                     ReDim iPrfId(5)
 
@@ -545,13 +545,13 @@ loop01:
                             GoTo loop01
                         End If
                     Next ii0
-                    GoTo loop01
+                    Exit For
                 End If
             Next i0
-            GoTo loop01
+            bAktSeite = True
         End If
         ' After descending into a part, tEinl already holds that part's data from the intersection
-        ' test, so it is read again only when the first bead was not split.
+        ' test, so it is read again only when no part was taken as the current bead.
         If bAktSeite Then
             If iSeiteAkt > 1000 Then
                 UMRI_Einleger_DatenAusVerbindung(True, iSeiteAkt - 1000, tEinl, BS0zuseinl, BS0iverb)
