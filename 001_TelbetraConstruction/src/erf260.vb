@@ -124,9 +124,9 @@ Partial Public Module erf260
 
         For fnr = 1 To BSz.feldueb    ' Alle Teilfelder 
 
-            ' Exit For ends the whole loop, so fields after the first one with a single element
-            ' are not processed.
-            If BSfeldueb(fnr).anz = 1 Then Exit For
+            ' Continue For skips a field with a single element, and the following fields are
+            ' still processed.
+            If BSfeldueb(fnr).anz = 1 Then Continue For
 
             ' ----- Kandidaten für Spitzenelimination merken ----
 
@@ -153,6 +153,7 @@ Partial Public Module erf260
                         'wird aus dem x- und y-Wert der Anstieg11 berechnet. Dieser wird bei Linienuntreue
                         'als Vergleichsgröße herangezogen.
 
+                        krit = False
                         suchstring = (BSurfelds(n).typ.ToString() + BSurfelds(n).kurs.ToString())
 
                         If InStr("2468", BSurfelds(n).kurs.ToString()) > 0 Then
@@ -655,7 +656,7 @@ Partial Public Module erf260
                             anstieg11 = ALLG_Runden(Math.Abs(anstieg11), 3) 'rel. Ungenauigkeit
 
                             Select Case ix2
-                                Case 0
+                                Case 0, 8
                                     If anstieg11 < 1 Then
                                         m = 128
                                     Else
@@ -813,9 +814,9 @@ Partial Public Module erf260
                 Next ix1
 
                 'SICHERUNGSROUTINE
-                If sicherungsflag = False Then
-                    ' A pass without any assignment ends matching, and ebene and rang are then not
-                    ' copied.
+                If sicherungsflag = False And k > 1 Then
+                    ' A later pass without any assignment ends matching, and ebene and rang are
+                    ' then not copied.
                     sicherfehler = True
                     Exit Do
                 End If
