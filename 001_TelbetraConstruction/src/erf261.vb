@@ -193,7 +193,7 @@ Public Module erf261
 
                                     If PunktinStrecke(BSblaustlg(iTeiltab(l)).innen.ax, BSblaustlg(iTeiltab(l)).innen.ay, BSblaustlg(iTeiltab(l)).innen.ex, BSblaustlg(iTeiltab(l)).innen.ey, sngMx, sngMy, False, 0, False) Then
                                         BSurfelds(unr).breite = BSblaustlg(iTeiltab(l)).breite
-                                        If bKunst Then BSurfelds(unr).eFalz = SSKhpfakz(SSKhp(BSblaustlg(iTeiltab(l)).stdptr).iPtrFalzKz(1)).eBiFalzFlg
+                                        If bKunst Then BSurfelds(unr).eFalz = SSKhpfakz(SSKhp(SSKhpv(BSblaustlg(iTeiltab(l)).stdptr).iPtrHP).iPtrFalzKz(1)).eBiFalzFlg
                                         Exit For
                                     End If
                                 End If
@@ -404,7 +404,7 @@ Public Module erf261
             End If
 
             If BSfeldueb(i).anz = 1 Then
-                Exit For
+                Continue For
             End If
 
             '###############################################################################
@@ -1910,6 +1910,7 @@ MBUF_korrektureinfuegen_k2:
 
                                     'Prüfung ob Kopplungsmitte
 
+                                    bKopplungSitzM(1) = False
                                     If BSurfelds(snrb(j)).snr > 1000 Then
 
                                         bKopplungSitzM(1) = MBUF_PruefeIdentischeSeiten_SitzM(CShort(BSurfelds(snrb(j)).snr - 1000))
