@@ -1796,6 +1796,8 @@ Public Module erf262
                 ilFeldNr = piFlgIndex(ilIdx)
 
                 If CSaftmerk.material.IsWoodAluminum Then
+                    slVglFeld = BSfeldueb(ilFeldNr).ebene.ToString & BSfeldueb(ilFeldNr).rang.ToString
+
                     If BS2fz.einlf > 0 Then 'Noch vorhanden??
                         blFelderloeschen = (Asc_C(BSfeldueb(ilFeldNr).hz) And &H40) = &H40
                         ilVglFeldIdx = 1
@@ -3544,7 +3546,7 @@ Public Module erf262
                                     a1VergleichFeld(ilAnzahl) = ils
                                     ReDim Preserve a1Einstand(ilAnzahl)
 
-                                    If STDK_EinstandFluegel_Manuell(r, rlREinstand) Then        'Vergleich Flügel und zugeordneter Flügel
+                                    If STDK_EinstandFluegel_Manuell(ils, rlREinstand) Then        'Vergleich Flügel und zugeordneter Flügel
                                         blFHS = True
 
                                         a1Einstand(ilAnzahl) = rlREinstand
@@ -3553,7 +3555,7 @@ Public Module erf262
                                             rlMaxEinstand = rlREinstand
                                         End If
                                     Else
-                                        a1Einstand(ilAnzahl) = STDK_EinstandFluegel(r, False, False, False, False)
+                                        a1Einstand(ilAnzahl) = STDK_EinstandFluegel(ils, False, False, False, False)
                                     End If
 
                                     a1Vglfeldgefunden(ils) = True
