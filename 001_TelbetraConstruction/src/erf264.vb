@@ -414,6 +414,7 @@ Public Module erf264
                 ' the connection moves below are then not processed.
                 If EckigRundEingabeOk(msName, True, miErrNr, False, mr_x, mr_y) = False Then
                     Call ALLG_FEHL_aufnehmen(2, 400, 0, "", miErrNr, False)
+                    gtSchalter.bBearbeitenBldEinleger = mif_MerkNeuZeichnen
                     Public50.csFehlerzeile = ilLast
                     Exit Sub
                 End If
@@ -801,7 +802,7 @@ Public Module erf264
             Public50.csFehlerzeile = ilLast
         Else
             '-- Außenecke Einleger ermitteln
-            altecke = BS0felds(ilOldPtr).innen.Clone()
+            altecke = BS0felds(iti).innen.Clone()
             altecke.ax = BS0felds(ilNb).innen.ex
             altecke.ay = BS0felds(ilNb).innen.ey
 
