@@ -154,7 +154,7 @@ Public Module erf26a
             pi = ptInnendat(lc1).pnr - 1000
             ' Fields with bit 32 set in kz are left alone unless the material is wood or
             ' wood-aluminium.
-            If (Asc_C(BS1prs(lc1).kz) And 32) = 0 Or breiten Then
+            If (Asc_C(BS1prs(pi).kz) And 32) = 0 Or breiten Then
 
                 'Wenn Fläche mit Schnittpfosten ist, dann die Schnittobjekte bestimmen,
                 'die nochmal behandelt werden müssen.
