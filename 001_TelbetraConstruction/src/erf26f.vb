@@ -86,6 +86,7 @@ Public Module erf26f
 				Next
 			End If
 		End If
+		miMerkFehlanz = xiFehlanz
 
 		'********************************************************************
 		' Falzwechsel werden über die PHxx Variante dargestellt.
@@ -809,6 +810,7 @@ Public Module erf26f
 					Exit For
 				End If
 			Next j
+			lastBldiPtr = UBound(asyTmpBeschlagskennung)
 		End If
 
 		xybez1 = RTrim(SSHfeinla(SSHflgq(BS1einl(piIdx).stdptr).aptr).profnr.ToString)
@@ -2736,7 +2738,7 @@ Public Module erf26f
 			Case "A"
 
 				Select Case psWas
-					Case "F"
+					Case "F", "V"
 						Call VARH_SucheAnliegendeRahmenseite(lage, piIdx, pyProfilTyp, psQuer)
 
 					Case "E"
@@ -3881,6 +3883,7 @@ Public Module erf26f
 					Exit For
 				End If
 			Next j
+			lastBldiPtr = UBound(asyTmpBeschlagskennung)
 		End If
 
 		xybez1 = RTrim(SSHfeinla(SSHflgq(BS1einl(piIdx).stdptr).aptr).profnr.ToString)
