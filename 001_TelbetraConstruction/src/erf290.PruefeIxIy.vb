@@ -640,7 +640,7 @@ Partial Module erf290
                         Call VSTI_IyProfilAufnehmen(iW, ii, 5, .iIdx(1), .iStdPtr(1), 0)
                         If .iIdx(2) > 0 Then
                             iAnz += 1
-                            Call VSTI_IxProfilAufnehmen(iW, ii, 13, .iIdx(2), .iStdPtr(2), iAnz)
+                            Call VSTI_IyProfilAufnehmen(iW, ii, 13, .iIdx(2), .iStdPtr(2), iAnz)
                         End If
                     ElseIf (.iZusatz And 1) > 0 Then
                         'feldprofile die unten unten einen blendrahmen haben
