@@ -568,7 +568,7 @@ Partial Public Module erf290
                                 ' pbEndlos, which ends the caller's search; iAufbauNr has already
                                 ' been advanced by then. The caller clears the list whenever the
                                 ' stage changes.
-                                If InStr(ptProf(i).sListeAufbauNr, sDummy) > 0 Then
+                                If InStr("/" & ptProf(i).sListeAufbauNr, "/" & sDummy) > 0 Then
                                     pbEndlos = True
                                 Else
                                     ptProf(i).sListeAufbauNr = ptProf(i).sListeAufbauNr & sDummy
