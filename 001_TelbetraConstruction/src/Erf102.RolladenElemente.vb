@@ -297,10 +297,10 @@ Partial Public Module Erf102
 
                 'Tabellenkennzeichen bilden: <>Zahl (Sonstiges-Satzart)
                 i = (Asc_C(BSrollsonst(BSrollz(1).iAnzSonst).sKz) And 7)
+                btrtyp = String.Empty
 
                 ' i is the low three bits of the first character, e.g. "3" (51) And 7 = 3 gives
-                ' "Z". For 0 or 7 no case matches and btrtyp keeps its value from the previous
-                ' record.
+                ' "Z". For 0 or 7 no case matches and btrtyp stays empty.
                 Select Case i
                     Case 1  'Leiste
                         btrtyp = "2"
