@@ -112,9 +112,7 @@ Partial Public Module Erf122
         intStep = 255
         xSatz = 0
         zlen = UBound(intBuf)
-        ' The key is built from the untrimmed psProfNr, unlike the trimmed s18 used in
-        ' STDH_Glashalteprofil.
-        Call AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 200, False, 0, 0, False, "", 0, tbyKey.y)
+        Call AufbauBtrKeyAllg("  " & s18, 0, True, 1, 200, False, 0, 0, False, "", 0, tbyKey.y)
         Call MkiInByte(0, 14, tbyKey.y)
         eby = BTRCALL(5, gtTPblk(7).y, intBuf, zlen, tbyKey.y, intStep, xSatz)
         If eby = 0 Then
