@@ -311,7 +311,7 @@ Partial Public Module Erf122
 
         'Datensatzschlüssel aufbereiten für Getnext
         With ltKey0lokal
-            Call AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 152, False, 0, 0, False, String.Empty, 0, .y)
+            Call AufbauBtrKeyAllg("  " & lsBez, 0, True, 1, 152, False, 0, 0, False, String.Empty, 0, .y)
             Call MkiInByte(0, 14, .y)
         End With
 
