@@ -84,7 +84,7 @@ Partial Public Module Erf122
         ' ReDim byBuffer(360) gives 361 bytes (0..360), so the length passed to the read is 360.
         iRecLen = UBound(byBuffer)
 
-        AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 156, False, 0, 0, False, "", 0, tWork.y) ' Variable-Key
+        AufbauBtrKeyAllg("  " & sObjektKey, 0, True, 1, 156, False, 0, 0, False, "", 0, tWork.y) ' Variable-Key
 
         MkiInByte(0, 14, tWork.y)
 
@@ -531,7 +531,7 @@ Partial Public Module Erf122
         iKeyNr = 255
         iRecLen = UBound(byBuffer)
 
-        AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 215, False, 0, 0, False, "", 0, tWork.y) ' Variable-Key
+        AufbauBtrKeyAllg("  " & sObjektKey, 0, True, 1, 215, False, 0, 0, False, "", 0, tWork.y) ' Variable-Key
 
         '   KennzeichendesInhaltesFuerVariableKey
         '   sO. 1774 im Auswahlbuch
