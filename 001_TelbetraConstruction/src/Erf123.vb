@@ -339,7 +339,7 @@ Sprossenvariante_Exit:
             llSatz = 255
             liDatLngBlk = UBound(lyDaten)
             'Benutzerbereich als ES-Byte aufbauen
-            Call AufbauBtrKeyAllg("  " & psProfNr, 0, True, 1, 218, False, 0, 0, False, String.Empty, 0, _
+            Call AufbauBtrKeyAllg("  " & Trim(psProfNr), 0, True, 1, 218, False, 0, 0, False, String.Empty, 0, _
                              lyBlkKey.y)
             Call MkiInByte(0, 14, lyBlkKey.y)
             liRetCode = BTRCALL(BTR_GET_EQUAL, gtTPblk(7).y, lyDaten, liDatLngBlk, lyBlkKey.y, llSatz, liKeyNr)
