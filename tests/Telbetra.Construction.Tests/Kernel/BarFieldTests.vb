@@ -151,6 +151,23 @@ Namespace Kernel
             Assert.Equal(0S, SPR_B_KreisYausX(0.0F, 0.0F, 5.0F, 6.0F, x1, x2))
         End Sub
 
+        <Fact>
+        Public Sub Ersetzung28MitFarbeUndAussenfarbe()
+            ' Regel 28 mit zwei Teilen (Farbe, Außenfarbe) lässt die Innenfarbe stehen.
+            BSz.sprben = 1
+            ReDim BSsprbenutzer(1) : Utility.Initialize(BSsprbenutzer)
+            gtDiAa(0) = New DatenImAuftragAendern()
+            gtDiAa(0).bErsetze(28) = True
+            gtDiAa(0).iFlag(28) = 32
+            gtDiAa(0).sNach(28) = "F1" & Chr(1) & "A1"
+
+            Erf10c.KDIP_DiAa_ProduktSprosse(1)
+            gtDiAa(0) = New DatenImAuftragAendern()
+
+            Assert.Equal("F1", BSsprbenutzer(1).tWiener(1).sSystemFarbeKey)
+            Assert.Equal("A1", BSsprbenutzer(1).tWiener(1).sSystemFarbeAussenKey)
+        End Sub
+
     End Class
 
 End Namespace
