@@ -38,21 +38,21 @@ Namespace Types
         Implements ISimpleCloneable(Of Standarddaten), ITransformable, IEquatable(Of Standarddaten)
 
         ''' <summary>
-        ''' A Nothing left operand makes this return False, even when right is Nothing as well.
+        ''' Two Nothing operands are equal. A Nothing left operand with an instance on the right
+        ''' gives False.
         ''' </summary>
         Public Shared Operator =(ByVal left As Standarddaten, ByVal right As Standarddaten) As Boolean
             Dim result As Boolean = False
-            If Not ReferenceEquals(left, Nothing) Then result = left.Equals(right)
+            If Not ReferenceEquals(left, Nothing) Then result = left.Equals(right) Else result = ReferenceEquals(right, Nothing)
             Return result
         End Operator
 
         ''' <summary>
-        ''' A Nothing left operand also returns False here. For two Nothing operands, neither = nor
-        ''' &lt;&gt; is True.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As Standarddaten, ByVal right As Standarddaten) As Boolean
             Dim result As Boolean = False
-            If Not ReferenceEquals(left, Nothing) Then result = Not left.Equals(right)
+            If Not ReferenceEquals(left, Nothing) Then result = Not left.Equals(right) Else result = Not ReferenceEquals(right, Nothing)
             Return result
         End Operator
 
@@ -301,13 +301,13 @@ Namespace Types
 
         Public Shared Operator =(ByVal left As StandardSonderVergleich, ByVal right As StandardSonderVergleich) As Boolean
             Dim result As Boolean = False
-            If Not ReferenceEquals(left, Nothing) Then result = left.Equals(right)
+            If Not ReferenceEquals(left, Nothing) Then result = left.Equals(right) Else result = ReferenceEquals(right, Nothing)
             Return result
         End Operator
 
         Public Shared Operator <>(ByVal left As StandardSonderVergleich, ByVal right As StandardSonderVergleich) As Boolean
             Dim result As Boolean = False
-            If Not ReferenceEquals(left, Nothing) Then result = Not left.Equals(right)
+            If Not ReferenceEquals(left, Nothing) Then result = Not left.Equals(right) Else result = Not ReferenceEquals(right, Nothing)
             Return result
         End Operator
 
