@@ -496,10 +496,12 @@ Namespace Types
 
             Dim bEqual As Boolean = False
 
-            ' A Nothing on the left gives False. Otherwise Equals decides, and Equals gives False
-            ' for a Nothing on the right.
+            ' Two Nothing operands are equal, and a Nothing on the left alone gives False.
+            ' Otherwise Equals decides, and Equals gives False for a Nothing on the right.
             If Not ReferenceEquals(left, Nothing) Then
                 bEqual = left.Equals(right)
+            Else
+                bEqual = ReferenceEquals(right, Nothing)
             End If
 
             Return bEqual
@@ -511,9 +513,11 @@ Namespace Types
 
             Dim bNotEqual As Boolean = False
 
-            ' Also False when left is Nothing, whatever right is.
+            ' Always the opposite of =, including when either side is Nothing.
             If Not ReferenceEquals(left, Nothing) Then
                 bNotEqual = Not left.Equals(right)
+            Else
+                bNotEqual = Not ReferenceEquals(right, Nothing)
             End If
 
             Return bNotEqual
@@ -703,9 +707,12 @@ Namespace Types
 
             Dim bEqual As Boolean = False
 
-            ' A Nothing on the left gives False. Otherwise Equals decides.
+            ' Two Nothing operands are equal, and a Nothing on the left alone gives False.
+            ' Otherwise Equals decides.
             If Not ReferenceEquals(left, Nothing) Then
                 bEqual = left.Equals(right)
+            Else
+                bEqual = ReferenceEquals(right, Nothing)
             End If
 
             Return bEqual
@@ -717,9 +724,11 @@ Namespace Types
 
             Dim bNotEqual As Boolean = False
 
-            ' Also False when left is Nothing, whatever right is.
+            ' Always the opposite of =, including when either side is Nothing.
             If Not ReferenceEquals(left, Nothing) Then
                 bNotEqual = Not left.Equals(right)
+            Else
+                bNotEqual = Not ReferenceEquals(right, Nothing)
             End If
 
             Return bNotEqual
