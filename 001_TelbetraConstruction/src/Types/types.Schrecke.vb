@@ -33,25 +33,28 @@ Namespace Types
 #Region "Construction and Destruction"
 
         ''' <summary>
-        ''' When left is Nothing this returns False, even if right is also Nothing. Otherwise it
+        ''' Two Nothing operands are equal; a Nothing left alone gives False. Otherwise it
         ''' defers to Equals, which returns False for a Nothing right.
         ''' </summary>
         Public Shared Operator =(ByVal left As schrecke, ByVal right As schrecke) As Boolean
             Dim result = False
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
+            Else
+                result = Object.ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
 
         ''' <summary>
-        ''' A Nothing left also gives False here, so with a Nothing left both = and &lt;&gt; are
-        ''' False.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As schrecke, ByVal right As schrecke) As Boolean
             Dim result = False
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not Object.ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
@@ -545,25 +548,28 @@ Namespace Types
 #Region "Construction and Destruction"
 
         ''' <summary>
-        ''' When left is Nothing this returns False, even if right is also Nothing. Otherwise it
+        ''' Two Nothing operands are equal; a Nothing left alone gives False. Otherwise it
         ''' defers to Equals.
         ''' </summary>
         Public Shared Operator =(ByVal left As schrutlg, ByVal right As schrutlg) As Boolean
             Dim result = False
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
+            Else
+                result = Object.ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
 
         ''' <summary>
-        ''' A Nothing left also gives False here, so with a Nothing left both = and &lt;&gt; are
-        ''' False.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As schrutlg, ByVal right As schrutlg) As Boolean
             Dim result = False
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not Object.ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
