@@ -13,26 +13,29 @@ Namespace Types
 #Region "Operatoren"
 
         ''' <summary>
-        ''' Nothing on the left gives False, even for Nothing = Nothing.
+        ''' Nothing = Nothing gives True; Nothing on the left alone gives False.
         ''' </summary>
         Public Shared Operator =(ByVal left As kanteneingabe, ByVal right As kanteneingabe) As Boolean
             Dim valueEqual As Boolean = False
 
             If (Not Object.ReferenceEquals(left, Nothing)) Then
                 valueEqual = left.Equals(right)
+            Else
+                valueEqual = Object.ReferenceEquals(right, Nothing)
             End If
             Return valueEqual
         End Operator
 
         ''' <summary>
-        ''' Nothing on the left also gives False here, so with a Nothing left operand both = and
-        ''' &lt;&gt; are False.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As kanteneingabe, ByVal right As kanteneingabe) As Boolean
             Dim valueEqual As Boolean = False
 
             If (Not Object.ReferenceEquals(left, Nothing)) Then
                 valueEqual = Not left.Equals(right)
+            Else
+                valueEqual = Not Object.ReferenceEquals(right, Nothing)
             End If
             Return valueEqual
         End Operator
