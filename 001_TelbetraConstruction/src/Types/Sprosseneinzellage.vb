@@ -8,27 +8,29 @@ Namespace Types
 #Region "Operatoren"
 
         ''' <summary>
-        ''' If left is Nothing the result is False, even when right is Nothing too. To test for
-        ''' Nothing, use Is instead of this operator.
+        ''' Two Nothing operands are equal; a Nothing left operand alone gives False.
         ''' </summary>
         Public Shared Operator =(ByVal left As Sprosseneinzellage, ByVal right As Sprosseneinzellage) As Boolean
             Dim result As Boolean = False
 
             If (Not ReferenceEquals(left, Nothing)) Then
                 result = left.Equals(right)
+            Else
+                result = ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
 
         ''' <summary>
-        ''' This is also False when left is Nothing, so with a Nothing left operand both = and
-        ''' &lt;&gt; return False.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As Sprosseneinzellage, ByVal right As Sprosseneinzellage) As Boolean
             Dim result As Boolean = False
 
             If (Not ReferenceEquals(left, Nothing)) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
