@@ -522,8 +522,7 @@ Namespace Types
 #Region " Operator overloads "
 
         ''' <summary>
-        ''' When left is Nothing the result is False, even if right is also Nothing. A null test
-        ''' must use Is Nothing rather than this operator.
+        ''' Two Nothing operands are equal; a Nothing left side alone gives False.
         ''' </summary>
         Public Shared Operator =(ByVal left As FuellungsDaten, ByVal right As FuellungsDaten) As Boolean
 
@@ -531,6 +530,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
+            Else
+                result = Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -538,8 +539,7 @@ Namespace Types
         End Operator
 
         ''' <summary>
-        ''' The same Nothing rule as for = applies here, so with a Nothing left side both x = y and
-        ''' x &lt;&gt; y are False.
+        ''' Always gives the opposite of =, including when either side is Nothing.
         ''' </summary>
         Public Shared Operator <>(ByVal left As FuellungsDaten, ByVal right As FuellungsDaten) As Boolean
 
@@ -547,6 +547,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -916,6 +918,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
+            Else
+                result = Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -928,6 +932,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -1122,6 +1128,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = left.Equals(right)
+            Else
+                result = Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
@@ -1134,6 +1142,8 @@ Namespace Types
 
             If Not Object.ReferenceEquals(left, Nothing) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not Object.ReferenceEquals(right, Nothing)
             End If
 
             Return result
