@@ -12,23 +12,25 @@ Namespace Types
         '   Operatoren
         '-----------------------------------------------------------------------------------
         Public Shared Operator =(ByVal left As SprossenEingabe, ByVal right As SprossenEingabe) As Boolean
-            ' If left is Nothing the result is False, even when right is Nothing too. To test for
-            ' Nothing, use Is instead of this operator.
+            ' Two Nothing operands are equal; a Nothing left operand alone gives False.
             Dim result As Boolean = False
 
             If (Not ReferenceEquals(left, Nothing)) Then
                 result = left.Equals(right)
+            Else
+                result = ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
 
         Public Shared Operator <>(ByVal left As SprossenEingabe, ByVal right As SprossenEingabe) As Boolean
-            ' This is also False when left is Nothing, so with a Nothing left operand both = and
-            ' <> return False.
+            ' Always the opposite of =, including when either side is Nothing.
             Dim result As Boolean = False
 
             If (Not ReferenceEquals(left, Nothing)) Then
                 result = Not left.Equals(right)
+            Else
+                result = Not ReferenceEquals(right, Nothing)
             End If
             Return result
         End Operator
