@@ -75,13 +75,13 @@ Namespace Types
         End Property
 
         ''' <summary>
-        ''' Throws ArgumentNullException while sProfNr is still Nothing, because the With
-        ''' initializer goes through its setter.
+        ''' The With initializer copies the m_sProfNr field directly, so an sProfNr that was never
+        ''' assigned is copied as Nothing.
         ''' </summary>
         Public Function Clone() As TRSprofilepanzer Implements ISimpleCloneable(Of TRSprofilepanzer).Clone
             Return New TRSprofilepanzer With { _
                 .sProfArt = sProfArt, _
-                .sProfNr = sProfNr, _
+                .m_sProfNr = m_sProfNr, _
                 .iStdPtr = iStdPtr, _
                 .iVerwendung = iVerwendung, _
                 .eLgKorr = eLgKorr, _
