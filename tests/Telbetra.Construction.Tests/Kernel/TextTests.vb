@@ -27,6 +27,15 @@ Namespace Kernel
             Assert.Equal("Stufe 1", sText)
         End Sub
 
+        <Fact>
+        Public Sub InchEingabeMitFussDezimalUndBruch()
+            ' 1 Fuß, 2.5 Zoll und 1/8 Zoll sind 14,625 Zoll.
+            Dim iFehler As Short = 0
+            Dim eMM As Double = Telbetra.Construction.Text.StringTools.ValLengthInputInternal("1'2.5 1/8", True, iFehler)
+            Assert.Equal(0S, iFehler)
+            Assert.Equal(14.625 * 25.4, eMM, 6)
+        End Sub
+
     End Class
 
 End Namespace
