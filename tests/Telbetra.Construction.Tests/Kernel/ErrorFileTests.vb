@@ -61,6 +61,26 @@ Namespace Kernel
         End Sub
 
         <Fact>
+        Public Sub ObsoleterFehlerMachtFehlerAndererArtNichtZumDoppel()
+            ' Aus der Erfassung: ein obsoleter 'X'-Fehler vor einem Dateifehler mit gleicher Klasse,
+            ' Id und Nummer; eine Direktmeldung dazu ist ein neuer Fehler.
+            gbKommeAusErfassung = True
+            Try
+                Erfz28.ALLG_FEHL_aufnehmen(Fehlerart.Datei, 9, 0, String.Empty, 9)
+                xtFehler(1).sKz = "X"c
+                Erfz28.ALLG_FEHL_aufnehmen(Fehlerart.Datei, 1, 0, String.Empty, 5)
+                Erfz28.ALLG_FEHL_aufnehmen(Fehlerart.Direktmeldung, 1, 0, String.Empty, 5)
+                Assert.Equal(3S, xiFehlges)
+                Assert.Equal(Chr(Fehlerart.Direktmeldung), xtFehler(3).sKz)
+            Finally
+                gbKommeAusErfassung = False
+                xiFehlges = 0
+                xiFehlanz = 0
+                xiFehldat = 0
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub CloseSchliesstDieDateienDesAuftrags()
             gtDaten67.sLosBelegNr = "L1"
             erfz04.FehlerProt("Satz 1")
