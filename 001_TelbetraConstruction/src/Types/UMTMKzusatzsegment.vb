@@ -46,6 +46,7 @@ Public NotInheritable Class UMTMKzusatzsegment
     ''' Deserialize.
     ''' </summary>
     Public Sub New(ByVal transformation() As Byte)
+        Me.New()
         Deserialize(transformation)
     End Sub
     Private Const s_Version As Integer = 1
