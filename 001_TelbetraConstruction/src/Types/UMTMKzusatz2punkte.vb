@@ -127,9 +127,10 @@ Public NotInheritable Class UMTMKzusatz2punkte
         Utility.Initialize(Me.eVs)
     End Sub
     ''' <summary>
-    ''' Initialize is not called here; all values come from Deserialize.
+    ''' New() initializes the arrays first; all values come from Deserialize.
     ''' </summary>
     Public Sub New(ByVal transformation() As Byte)
+        Me.New()
         Me.Deserialize(transformation)
     End Sub
 #Region "ITransformable"
