@@ -32,10 +32,11 @@ Public NotInheritable Class UMTMKzusatzhobel
 	End Sub
 
 	''' <summary>
-	''' This bypasses the parameterless constructor, so the arrays are not passed to
+	''' This runs the parameterless constructor, so the arrays are passed to
 	''' Utility.Initialize before reading.
 	''' </summary>
 	Public Sub New(ByVal transformation() As Byte)
+		Me.New()
 		Deserialize(transformation)
 	End Sub
 #End Region
