@@ -34,10 +34,11 @@ Public NotInheritable Class UMTMKzusatzindex
 	End Sub
 
 	''' <summary>
-	''' This bypasses the parameterless constructor, so the arrays are not passed to
+	''' This runs the parameterless constructor, so the arrays are passed to
 	''' Utility.Initialize before Deserialize reads into them.
 	''' </summary>
 	Public Sub New(ByVal transformation() As Byte)
+		Me.New()
 		Deserialize(transformation)
 	End Sub
 #End Region
