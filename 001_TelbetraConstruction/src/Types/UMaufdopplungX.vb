@@ -204,6 +204,7 @@ Public NotInheritable Class UMaufdopplungX
   End Sub
 
   Public Sub New(ByVal transformation As Byte())
+    Me.New()
     Deserialize(transformation)
   End Sub
 
