@@ -28,6 +28,7 @@ Namespace Types
 
         Public Sub New(ByVal transformation As Byte())
             MyBase.New()
+            Utility.Initialize(Of UMschreckeX)(Me.ecke)
             Me.Deserialize(transformation)
         End Sub
 
