@@ -71,7 +71,7 @@ Namespace Types
         ''' Serialize.
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
-            MyBase.New()
+            Me.New()
             Me.Deserialize(transformation)
         End Sub
 
