@@ -36,12 +36,13 @@ Namespace Types
 #Region "Konstruktoren"
 
         Public Sub New()
-            ' Only the empty constructor runs Initialize on the sFrei elements. The byte
-            ' constructor leaves filling them to Deserialize.
+            ' Both constructors run Initialize on the sFrei elements. The byte constructor
+            ' then leaves filling them to Deserialize.
             Utility.Initialize(Of Byte1)(sFrei)
         End Sub
 
         Public Sub New(ByVal transformation() As Byte)
+            Me.New()
             Deserialize(transformation)
         End Sub
 
