@@ -156,7 +156,7 @@ Namespace Types
             Clone.sText = Me.sText.Clone()
             Clone.sRabattsatz = Me.sRabattsatz.Clone()
 
-            Array.Copy(Me.sFrei, Clone.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, Clone.sFrei)
         End Function
 
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
