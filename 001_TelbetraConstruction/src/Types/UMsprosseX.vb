@@ -46,9 +46,10 @@ Public NotInheritable Class UMsprosseX
     End Sub
     ''' <summary>
     ''' Field declarations still run before this body, so the scalar fields exist. This constructor
-    ''' skips Utility.Initialize and relies on Deserialize for every field.
+    ''' runs New() for the array elements and relies on Deserialize for every field.
     ''' </summary>
     Public Sub New(transformation() As Byte)
+        Me.New()
         Deserialize(transformation)
     End Sub
 #End Region
