@@ -87,10 +87,11 @@ Namespace Types
 			Utility.Initialize(Me.sProfilVariante)
 		End Sub
 		''' <summary>
-		''' Runs only the field initializers and Deserialize. The Initialize calls of the
-		''' parameterless constructor are not made here.
+		''' Runs the field initializers, the Initialize calls of the parameterless constructor
+		''' and then Deserialize.
 		''' </summary>
 		Sub New(ByVal transformation() As Byte)
+			Me.New()
 			Me.Deserialize(transformation)
 		End Sub
 		Public Property kz As Byte
