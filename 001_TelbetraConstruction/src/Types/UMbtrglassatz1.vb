@@ -26,7 +26,7 @@ Namespace Types
             Utility.Initialize(Me.sFrei)
         End Sub
         Public Sub New(ByVal transformation As Byte())
-            MyBase.New()
+            Me.New()
             Me.Deserialize(transformation)
         End Sub
 
