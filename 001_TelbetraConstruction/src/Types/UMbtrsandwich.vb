@@ -18,7 +18,7 @@ Namespace Types
 #Region " Constructors "
 
         ''' <summary>
-        ''' All ten arrays are initialized here. The byte constructor below skips this and relies on
+        ''' All ten arrays are initialized here. The byte constructor below runs this too and relies on
         ''' Deserialize to fill them.
         ''' </summary>
         Public Sub New()
@@ -36,11 +36,11 @@ Namespace Types
             Utility.Initialize(Me.sFrei)
         End Sub
         ''' <summary>
-        ''' The arrays reach Deserialize without Utility.Initialize. They hold only what the field
-        ''' declarations create until they are read.
+        ''' The arrays reach Deserialize after Utility.Initialize in New(), which fills their
+        ''' entries in place.
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
-            MyBase.New()
+            Me.New()
             Me.Deserialize(transformation)
         End Sub
 
