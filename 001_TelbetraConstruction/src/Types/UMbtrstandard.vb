@@ -79,10 +79,11 @@ Public NotInheritable Class UMbtrstandard
     End Sub
 
     ''' <summary>
-    ''' Unlike the parameterless constructor, this one does not call Initialize on the arrays. Their
-    ''' elements are left entirely to Deserialize.
+    ''' Runs the parameterless constructor to Initialize the arrays. Their element values are left
+    ''' entirely to Deserialize.
     ''' </summary>
     Public Sub New(ByVal transformation As Byte())
+        Me.New()
         Deserialize(transformation)
     End Sub
 
