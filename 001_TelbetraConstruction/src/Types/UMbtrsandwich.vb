@@ -130,7 +130,7 @@ Namespace Types
             End Set
         End Property
         ''' <summary>
-        ''' Accepts Nothing, like sKennung. Clone also assigns it directly rather than through
+        ''' Accepts Nothing, like sKennung. Clone assigns it directly rather than through
         ''' Clone().
         ''' </summary>
         Public Property sFuellkz As Byte1
@@ -418,7 +418,7 @@ Namespace Types
             ' The new instance already has arrays of the declared lengths, so everything below
             ' fills them in place rather than replacing them.
             Dim _clone As New UMbtrsandwich
-            _clone.sKennung = Me.sKennung
+            _clone.sKennung = If(Me.sKennung Is Nothing, Nothing, Me.sKennung.Clone())
             ' Clone() is called so the copy does not share these objects with the source.
             _clone.iLaufNr = Me.iLaufNr.Clone()
             _clone.sKurzBez = Me.sKurzBez.Clone()
