@@ -483,7 +483,7 @@ Public NotInheritable Class UMbtrstandard
 
     ''' <summary>
     ''' Builds a separate record field by field. Multi-byte scalars go through their own Clone,
-    ''' while Byte1 scalars are assigned directly.
+    ''' while sFuellkz and sSortkz are assigned directly.
     ''' </summary>
     Public Function Clone() As UMbtrstandard Implements ISimpleCloneable(Of UMbtrstandard).Clone
         Dim l_clone As UMbtrstandard
@@ -491,7 +491,7 @@ Public NotInheritable Class UMbtrstandard
         ' Starting from the parameterless constructor gives the copy initialised arrays of the
         ' right lengths. Both Array.Copy and Utility.Clone write into those arrays.
         l_clone = New UMbtrstandard
-        l_clone.sKennung = sKennung
+        l_clone.sKennung = If(sKennung Is Nothing, Nothing, sKennung.Clone())
         l_clone.iLaufNr = iLaufNr.Clone()
         l_clone.sKurzBez = sKurzBez.Clone()
         l_clone.sBez = sBez.Clone()
