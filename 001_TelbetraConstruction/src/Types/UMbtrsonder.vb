@@ -82,7 +82,7 @@ Namespace Types
 			Dim result As New UMbtrsonder
 
 			With result
-				.sKennung = sKennung
+				.sKennung = If(sKennung Is Nothing, Nothing, sKennung.Clone())
 				.iLaufNr = iLaufNr.Clone()
 				.sKurzBez = sKurzBez.Clone()
 				.sBez = sBez.Clone()
