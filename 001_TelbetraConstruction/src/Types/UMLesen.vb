@@ -33,10 +33,11 @@ Namespace Types
             Utility.Initialize(sFrei)
         End Sub
         ''' <summary>
-        ''' Unlike the default constructor, no Utility.Initialize runs here. The arrays keep their
-        ''' declared lengths and get their contents from Deserialize alone.
+        ''' Like the default constructor, Utility.Initialize runs here through New(). The arrays keep
+        ''' their declared lengths and get their contents from Deserialize.
         ''' </summary>
         Public Sub New(ByVal transformation() As Byte)
+            Me.New()
             Deserialize(transformation)
         End Sub
 
@@ -997,10 +998,11 @@ Namespace Types
             Utility.Initialize(sFrei)
         End Sub
         ''' <summary>
-        ''' Utility.Initialize is not called here. The arrays keep their declared lengths of 18 and
-        ''' 65 and get their contents from Deserialize.
+        ''' Utility.Initialize is called here through New(). The arrays keep their declared lengths of
+        ''' 18 and 65 and get their contents from Deserialize.
         ''' </summary>
         Public Sub New(ByVal transformation() As Byte)
+            Me.New()
             Deserialize(transformation)
         End Sub
 
