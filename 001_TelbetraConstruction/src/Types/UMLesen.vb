@@ -164,7 +164,7 @@ Namespace Types
             Utility.Clone(sFormel, c.sFormel)
             Utility.Clone(sEinhMenge, c.sEinhMenge)
             Utility.Clone(sEinhKenn, c.sEinhKenn)
-            Array.Copy(sFrei, c.sFrei, sFrei.Length)
+            Utility.Clone(sFrei, c.sFrei)
             Return c
         End Function
         ''' <summary>
@@ -1073,7 +1073,7 @@ Namespace Types
             ' Fills the clone's own 18-element array, created by its default constructor, instead
             ' of handing it this record's array.
             Utility.Clone(eWert, c.eWert)
-            Array.Copy(sFrei, c.sFrei, m_sFrei.Length)
+            Utility.Clone(sFrei, c.sFrei)
             Return c
         End Function
         ''' <summary>
