@@ -202,7 +202,7 @@ Namespace Types
         ''' Deserialization Constructor
         ''' </summary>
         Public Sub New(ByVal transformation As Byte())
-            ' Initialize is not called here, so the entries of sFrei are set only by Deserialize.
+            Initialize(sFrei)
             Deserialize(transformation)
         End Sub
 
