@@ -21,10 +21,10 @@ Namespace Types
         End Sub
 
         ''' <summary>
-        ''' Utility.Initialize is not called here; Deserialize sets every field, including both
-        ''' arrays.
+        ''' Like New(), this runs Utility.Initialize over both arrays before Deserialize fills them.
         ''' </summary>
         Public Sub New(transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
