@@ -22,10 +22,10 @@ Namespace Types
         End Sub
 
         ''' <summary>
-        ''' Utility.Initialize is not called here; Deserialize sets every field, including all four
-        ''' arrays.
+        ''' Like New(), this runs Utility.Initialize over all four arrays before Deserialize fills them.
         ''' </summary>
         Public Sub New(transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
