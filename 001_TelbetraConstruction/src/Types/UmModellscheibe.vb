@@ -17,9 +17,10 @@ Namespace Types
 		End Sub
 
 		''' <summary>
-		''' Skips Utility.Initialize and reads the fields straight from bytes.
+		''' Runs New() first, so sFrei holds instances when the fields are read from bytes.
 		''' </summary>
 		Public Sub New(ByVal transformation() As Byte)
+			Me.New()
 			Deserialize(transformation)
 		End Sub
 
