@@ -27,6 +27,7 @@ Public NotInheritable Class UmLesenVerstaerkungKasten
     End Sub
 
     Public Sub New(ByVal transformation() As Byte)
+        Me.New()
         Deserialize(transformation)
     End Sub
 
@@ -469,6 +470,7 @@ Public NotInheritable Class UmLesenZusatzProfil
     End Sub
 
     Public Sub New(ByVal transformation() As Byte)
+        Me.New()
         Deserialize(transformation)
     End Sub
 
