@@ -92,9 +92,9 @@ Namespace Types
             result.sSkizzenhoehe = sSkizzenhoehe.Clone
             result.sVerstaerkungskuerzung = sVerstaerkungskuerzung.Clone
             result.sBeidseitigeKuerzung = sBeidseitigeKuerzung.Clone
-            ' This copies into the array the new instance already owns. Both arrays were allocated
+            ' This clones into the array the new instance already owns. Both arrays were allocated
             ' with the same bound, so the lengths always match.
-            Array.Copy(Me.sFrei1, result.sFrei1, Me.sFrei1.Length)
+            Utility.Clone(Me.sFrei1, result.sFrei1)
 
             ' tBedienung is filled through Utility.Clone into the 15-element array created by the
             ' new instance's constructor.
