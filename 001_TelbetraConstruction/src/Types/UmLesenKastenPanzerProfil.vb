@@ -379,7 +379,7 @@ Public NotInheritable Class UmLesenKastenPanzerProfil
         value.sTechAbw = sTechAbw.Clone
         value.sKgLfm = sKgLfm.Clone
         value.sSchnittMenge = sSchnittMenge.Clone
-        Array.Copy(sFrei, value.sFrei, sFrei.Length)
+        Utility.Clone(sFrei, value.sFrei)
 
         Return value
     End Function ' Clone
