@@ -91,9 +91,9 @@ Namespace Types
             result.sPanzerZugabe = sPanzerZugabe.Clone
             result.sAussenprofilOben = sAussenprofilOben.Clone
             result.sProfileDa = sProfileDa
-            ' This copies into the 6-element array the new instance already owns. Both were
+            ' This clones into the 6-element array the new instance already owns. Both were
             ' allocated with the same bound, so the lengths always match.
-            Array.Copy(Me.sFrei, result.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, result.sFrei)
 
             Return result
         End Function
