@@ -528,7 +528,7 @@ Public NotInheritable Class UMbtrstandard
         l_clone.eMinKalkQm = eMinKalkQm.Clone()
         l_clone.eUgWert = eUgWert.Clone()
         l_clone.ePsiWert = ePsiWert.Clone()
-        Array.Copy(sFrei, l_clone.sFrei, sFrei.Length)
+        Utility.Clone(sFrei, l_clone.sFrei)
 
         Return l_clone
     End Function
