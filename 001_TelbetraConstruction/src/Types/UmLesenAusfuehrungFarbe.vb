@@ -141,9 +141,9 @@ Namespace Types
             tNew.sSchluessel = sSchluessel.Clone()
             tNew.sText = sText.Clone()
             tNew.sPalNr = sPalNr.Clone()
-            ' Copies into the array the new instance already allocated. Both arrays have 53
+            ' Clones into the array the new instance already allocated. Both arrays have 53
             ' entries, so the lengths match.
-            Array.Copy(sFrei, tNew.sFrei, sFrei.Length)
+            Utility.Clone(sFrei, tNew.sFrei)
             Return tNew
         End Function
 
