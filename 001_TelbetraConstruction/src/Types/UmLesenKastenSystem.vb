@@ -266,7 +266,7 @@ Public NotInheritable Class UmLesenKastenSystem
         value.sKorrLgLiRe = sKorrLgLiRe.Clone
         value.sGrenzmassBezug = sGrenzmassBezug
         value.sAbzugVerst = sAbzugVerst.Clone
-        Array.Copy(sFrei2, value.sFrei2, sFrei2.Length)
+        Utility.Clone(sFrei2, value.sFrei2)
         Utility.Clone(Of UmLesenKasten)(Me.tKasten, value.tKasten)
 
         Return value
