@@ -368,7 +368,7 @@ Namespace Types
             Clone.sKgLfm = Me.sKgLfm.Clone()
             Clone.sSchnittMenge = Me.sSchnittMenge.Clone()
 
-            Array.Copy(Me.sFrei, Clone.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, Clone.sFrei)
         End Function
 
         Public Function SizeOf() As Integer Implements ITransformable.SizeOf
