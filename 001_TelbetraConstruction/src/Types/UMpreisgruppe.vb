@@ -182,7 +182,7 @@ Namespace Types
             copy.sKurzBez = Me.sKurzBez.Clone()
             copy.sBez = Me.sBez.Clone()
             copy.dPreis = Me.dPreis.Clone()
-            Array.Copy(Me.sFrei, copy.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, copy.sFrei)
             Return copy
         End Function
 
