@@ -770,7 +770,7 @@ Namespace Types
       result.eMindPreisFeld = Me.eMindPreisFeld.Clone()
       result.eMindFelder = Me.eMindFelder.Clone()
       result.ePreisFeld = Me.ePreisFeld.Clone()
-      Array.Copy(Me.sFrei1, result.sFrei1, Me.sFrei1.Length)
+      Utility.Clone(Me.sFrei1, result.sFrei1)
       result.ePreisLfm = Me.ePreisLfm.Clone()
       result.eMindMassLfm = Me.eMindMassLfm.Clone()
       result.eAufprAnsS = Me.eAufprAnsS.Clone()
@@ -784,7 +784,7 @@ Namespace Types
       result.eSprKrPreis = Me.eSprKrPreis.Clone()
       result.eSprTPreis90 = Me.eSprTPreis90.Clone()
       result.eSprTPreis = Me.eSprTPreis.Clone()
-      Array.Copy(Me.sFrei2, result.sFrei2, Me.sFrei2.Length)
+      Utility.Clone(Me.sFrei2, result.sFrei2)
       Return result
     End Function
 
