@@ -441,7 +441,7 @@ Namespace Types
             Array.Copy(Me.sVerlauf, _clone.sVerlauf, Me.sVerlauf.Length)
             Utility.Clone(Me.ePreis, _clone.ePreis)
             Utility.Clone(Me.sStueck, _clone.sStueck)
-            Array.Copy(Me.sFrei, _clone.sFrei, Me.sFrei.Length)
+            Utility.Clone(Me.sFrei, _clone.sFrei)
             Return _clone
         End Function
 #End Region
