@@ -46,7 +46,7 @@ Public NotInheritable Class bogeneingabe
 
 #Region "Operators"
     Public Shared Operator =(left As bogeneingabe, right As bogeneingabe) As Boolean
-        Dim isEqual As Boolean = False
+        Dim isEqual As Boolean = Object.ReferenceEquals(right, Nothing)
         If Not System.Object.ReferenceEquals(left, Nothing) Then
             isEqual = left.Equals(right)
         End If
