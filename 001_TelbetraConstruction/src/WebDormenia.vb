@@ -98,6 +98,7 @@ Public Module WebDormenia
         iTuKoIdx = FLLG_IdxKonfigurator(BSfuellobj(iFuellIdxObj).sProduzent)
         If gtTuerKonfiguratorInfo(iTuKoIdx).bBestellInfoSpeichern Then
             sAusgabePfad = Trim(gtTuerKonfiguratorInfo(iTuKoIdx).sAusgabePfad)
+            If sAusgabePfad <> "" AndAlso Not sAusgabePfad.EndsWith("\") Then sAusgabePfad = sAusgabePfad & "\"
             If sAusgabePfad = "" Then
                 bBool = True
             ElseIf Not New IO.DirectoryInfo(sAusgabePfad).Exists Then
