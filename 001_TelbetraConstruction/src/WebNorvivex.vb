@@ -88,6 +88,7 @@ Public Module WebNorvivex
 
                 If gtTuerKonfiguratorInfo(idxTKonf).bBestellInfoSpeichern = True Then
                     ausgabePfad = Trim(gtTuerKonfiguratorInfo(idxTKonf).sAusgabePfad)
+                    If ausgabePfad <> "" AndAlso Not ausgabePfad.EndsWith("\") Then ausgabePfad = ausgabePfad & "\"
 
                     ' bestellInfoSpeichern is set only when the configured output path is empty or
                     ' missing. It selects the fallback folder and triggers message 8165 after the
