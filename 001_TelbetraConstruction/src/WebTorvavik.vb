@@ -112,6 +112,7 @@ Public Module WebTorvavik
 
             If gtTuerKonfiguratorInfo(iIdxKonfigurator).bBestellInfoSpeichern = True Then
                 sSaveOrderPath = Trim(gtTuerKonfiguratorInfo(iIdxKonfigurator).sAusgabePfad)
+                If sSaveOrderPath <> "" AndAlso Not sSaveOrderPath.EndsWith("\") Then sSaveOrderPath = sSaveOrderPath & "\"
                 If sSaveOrderPath = "" Then
                     bSaveOrder = True
                 Else
