@@ -263,6 +263,7 @@ Public Module WebDormenia
         End If
 
 PrgEnd:
+        wc.Dispose()
         csFehlerzeile = lastLC
         Return retval
 
