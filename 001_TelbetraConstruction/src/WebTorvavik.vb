@@ -40,7 +40,7 @@ Public Module WebTorvavik
 
         Dim iLogCtrl As Int16
 
-        Dim MyWebClient As New System.Net.WebClient
+        Using MyWebClient As New System.Net.WebClient
         Dim ByteArray() As Byte
         Dim iIdxFillLights As Int16
         Dim gConfig As Torvavik.BenutzerStore()
@@ -328,6 +328,7 @@ Public Module WebTorvavik
         End If
 
         csFehlerzeile = lFehlerzeile
+        End Using
 
     End Function
 
