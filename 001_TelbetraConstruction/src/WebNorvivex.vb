@@ -296,6 +296,7 @@ Public Module WebNorvivex
 
                         End If
                     Catch ex As Exception
+                        Loggen("web: ROD_HoleDaten: " & ex.ToString)
                         csFehlerzeile = iFehlerzeileAlt
                         Exit Function
                     End Try
