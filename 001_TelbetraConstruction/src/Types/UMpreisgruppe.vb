@@ -45,8 +45,9 @@ Namespace Types
         ''' </summary>
         ''' <param name="transformation">The transformation.</param>
         Public Sub New(ByVal transformation As Byte())
-            ' No Initialize here; Deserialize fills the 260 slots allocated by the field
-            ' initializer.
+            ' New() fills the 260 slots allocated by the field initializer before Deserialize
+            ' reads into them.
+            Me.New()
             Deserialize(transformation)
         End Sub
 
