@@ -18,9 +18,10 @@ Namespace Types
         End Sub
 
         ''' <summary>
-        ''' Utility.Initialize is not called here; Deserialize sets every field, including sFrei.
+        ''' Like New(), this runs Utility.Initialize over sFrei before Deserialize fills it.
         ''' </summary>
         Public Sub New(transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
