@@ -56,6 +56,7 @@ Public NotInheritable Class UmLesenKastenProfil
     ''' when Deserialize reads into it.
     ''' </summary>
     Public Sub New(ByVal transformation As Byte())
+        Me.New()
         Deserialize(transformation)
     End Sub ' New
 
