@@ -61,6 +61,7 @@ Public NotInheritable Class UmLesenKastenSystem
     ''' when Deserialize reads into it.
     ''' </summary>
     Public Sub New(ByVal transformation As Byte())
+        Me.New()
         Deserialize(transformation)
     End Sub ' New
 
