@@ -119,6 +119,7 @@ Namespace Types
         End Sub
 
         Public Sub New(ByVal transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
