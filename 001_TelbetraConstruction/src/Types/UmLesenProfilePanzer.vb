@@ -113,7 +113,8 @@ Namespace Types
 
         Public Sub New(ByVal transformation As Byte())
             ' Field initializers run before this body, so the arrays already exist at their fixed
-            ' lengths when Deserialize reads into them.
+            ' lengths; New() fills their elements before Deserialize reads into them.
+            Me.New()
             Deserialize(transformation)
         End Sub
 
@@ -288,6 +289,7 @@ Namespace Types
         End Sub
 
         Public Sub New(ByVal transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
@@ -448,6 +450,7 @@ Namespace Types
         End Sub
 
         Public Sub New(ByVal transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
@@ -613,6 +616,7 @@ Namespace Types
         End Sub
 
         Public Sub New(ByVal transformation As Byte())
+            Me.New()
             Deserialize(transformation)
         End Sub
 
