@@ -52,12 +52,13 @@ Namespace Types
 #Region "Konstruktoren"
 
         Public Sub New()
-            ' Only this constructor runs Initialize on the sFrei elements. The byte constructor
-            ' relies on Deserialize to fill them.
+            ' The byte constructor runs this too, so the sFrei elements exist before Deserialize
+            ' fills them.
             Utility.Initialize(Of Byte1)(sFrei)
         End Sub
 
         Public Sub New(ByVal transformation() As Byte)
+            Me.New()
             Deserialize(transformation)
         End Sub
 
