@@ -53,6 +53,7 @@ Namespace Types
             m_sSchluessel = New Byte24
             m_sText = New Byte30
             m_sPalNr = New Byte3
+            Utility.Initialize(sFrei)
             Me.Deserialize(transformation)
         End Sub
 
