@@ -54,6 +54,7 @@ Namespace Types
     '''</summary>
     '''<param name="transformation">Die Werte aus denen das UMTBtrVglTabSeite-Objekt initialisiert werden soll.</param>
     Public Sub New(ByVal transformation As Byte())
+      Me.New()
       Me.Deserialize(transformation)
     End Sub
 
@@ -391,6 +392,7 @@ Namespace Types
     '''</summary>
     '''<param name="transformation">Die Werte aus denen das UMTBtrWienerSprosse-Objekt initialisiert werden soll.</param>
     Public Sub New(ByVal transformation As Byte())
+      Me.New()
       Me.Deserialize(transformation)
     End Sub
 
@@ -897,6 +899,7 @@ Namespace Types
     '''</summary>
     '''<param name="transformation">Die Werte aus denen das UmTexte-Objekt initialisiert werden soll.</param>
     Public Sub New(ByVal transformation As Byte())
+      Me.New()
       Me.Deserialize(transformation)
     End Sub
 
@@ -1047,6 +1050,7 @@ Namespace Types
     '''</summary>
     '''<param name="transformation">Die Werte aus denen das UMTMK2punkte-Objekt initialisiert werden soll.</param>
     Public Sub New(ByVal transformation As Byte())
+      Me.New()
       Me.Deserialize(transformation)
     End Sub
 
