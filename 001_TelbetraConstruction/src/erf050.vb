@@ -490,7 +490,7 @@ Partial Public Module erf050
 
         bGefunden = False
         For i = 1 To SSKz.iZultestWo
-            If SSKzultestWo(i).yWo = pyWo And SSKzultestWo(i).iPtrWo = piPtrWo And SSKzultestWo(i).sPruef = psWo Then
+            If SSKzultestWo(i).yWo = pyWo And SSKzultestWo(i).iPtrWo = piPtrWo And SSKzultestWo(i).sPruef = RTrim(psWo) Then
                 bGefunden = True
                 Exit For
             End If
