@@ -187,6 +187,8 @@ Public Module erf050
 		'Eck-Kennung bestimmen
 		psVerb = VERB_Getauscht(STDK_Eckverb_Get(ieck, 1))
 		
+		pbVerbPruefen = False
+		pbGleicheVerbindung = False
 		' Exact comparison, unlike the substring test used for frames and sashes.
 		If (psVerb = "GS") Or (psVerb = "GK") Then
 			pbVerbPruefen = True
@@ -371,6 +373,8 @@ Public Module erf050
 		'Eck-Kennung bestimmen
 		psVerb = VERB_Getauscht(STDK_Eckverb_Get(ieck, 1))
 		
+		pbVerbPruefen = False
+		pbGleicheVerbindung = False
 		If (psVerb = "GS") Or (psVerb = "GK") Then
 			pbVerbPruefen = True
 			pbGleicheVerbindung = True
