@@ -320,6 +320,7 @@ Partial Public Module erf110n
                         ' number piOrdner.
                         iOrdnerAkt = 0
                         iOrdner = piAnzS
+                        bOrdner = True
                     End If
                     ptSys(piAnzS).iWas = iOrdnerAkt
                     ptSys(piAnzS).sKbez = sWert
@@ -460,6 +461,7 @@ Partial Public Module erf110n
                         ' number piOrdner.
                         iOrdnerAkt = 2
                         iOrdner = piAnzS
+                        bOrdner = True
                     End If
                     ptDaten(piAnzS).iWas = iOrdnerAkt
                     ptDaten(piAnzS).sKbez = sWert
