@@ -409,6 +409,7 @@ Partial Public Module erf110n
                 Else
                     piWas = CShort(0)
                     piVater = piAnzS
+                    pbList = True
                 End If
                 ptDaten(piAnzS).iWas = piWas
                 ptDaten(piAnzS).sKbez = sTmp
