@@ -41,6 +41,21 @@ Namespace Kernel
             Assert.Equal(New Short() {1, 2, 3, 4}, lKette.ToArray())
         End Sub
 
+        ''' <summary>
+        ''' PLSB_ZulSTDK_WasHinzu: derselbe Eintrag mit Leerzeichen am Ende wird nur einmal aufgenommen.
+        ''' </summary>
+        <Fact>
+        Public Sub ZulaessigkeitWasOhneDoppelte()
+            SSKz.iZultestWas = 0
+            ReDim SSKzultestWas(1) : Utility.Initialize(SSKzultestWas)
+
+            erf050.PLSB_ZulSTDK_WasHinzu(9, 2, "SYS70  ")
+            erf050.PLSB_ZulSTDK_WasHinzu(9, 2, "SYS70  ")
+
+            Assert.Equal(1S, SSKz.iZultestWas)
+            Assert.Equal("SYS70", SSKzultestWas(1).sPruef)
+        End Sub
+
     End Class
 
 End Namespace
