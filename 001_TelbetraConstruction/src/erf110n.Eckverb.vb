@@ -480,7 +480,10 @@ Partial Public Module erf110n
         tmpStr = New FixedString(3)
         tmpStr = CType(psEckVb, FixedString)
         '' Tabellenfehler vorsichtshalber abfangen
-        iVBFeld = Int(InStr("GS GSFGK GKFSD SZ US SL S1 S2 S3 S4 S5 S6 S7 S8 S9 KS KSVWS WSVLS HD HZ ", tmpStr.Value) \ 3) + 1
+        iVBFeld = InStr("GS GSFGK GKFSD SZ US SL S1 S2 S3 S4 S5 S6 S7 S8 S9 KS KSVWS WSVLS HD HZ ", tmpStr.Value)
+        If iVBFeld > 0 Then
+            iVBFeld = Int(iVBFeld \ 3) + 1
+        End If
 
         ' Outside the 24 cells the inset is 0.
         If ((iVBFeld > 0) And (iVBFeld <= 24)) Then
