@@ -602,9 +602,9 @@ Partial Public Module erf260
                 feldufr = nummer                     'Für zweiten Durchlauf
             End If
 
-            ' Exit For stops at the first field with only one element, so fields after it keep
-            ' their previous criteria.
-            If BSfeldueb(fnr).anz = 1 Then Exit For  'Kein äußeres Feld
+            ' Continue For skips a field with only one element, and the fields after it still
+            ' get their criteria.
+            If BSfeldueb(fnr).anz = 1 Then Continue For  'Kein äußeres Feld
 
             falsch = 0
 
