@@ -587,7 +587,7 @@ Partial Module erf260
                     If BSredFlg(liIx2).iZwNr = liIzwNr Then
                         If BSredFlg(liIx2).yAnfEcke = lyAnf Then
                             If BSredFlg(liIx2).yEndEcke = lyEnd Then
-                                BS1felds(liIx1).eKorrEinstStd = SSKhpfakz(SSKhp(BS1felds(liIx1).stdptr).iPtrFalzKz(2)).eFaKorr(BSredFlg(liIx2).iIdx)
+                                BS1felds(liIx1).eKorrEinstStd = SSKhpfakz(SSKhp(SSKhpv(BS1felds(liIx1).stdptr).iPtrHP).iPtrFalzKz(2)).eFaKorr(BSredFlg(liIx2).iIdx)
                                 Exit For
                             End If
                         End If
