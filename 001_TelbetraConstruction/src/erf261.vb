@@ -1873,7 +1873,7 @@ MBUF_korrektureinfuegen_k2:
 
         csFehlerzeile = 6094034
         ' Nicht erforderlich bei Feldern, die nur aus einer Seite bestehen
-        If BSfeldueb(1).anz = 1 Then
+        If BSz.feldueb = 1 And BSfeldueb(1).anz = 1 Then
             csFehlerzeile = iFehlerzeile
             Exit Sub
         End If
