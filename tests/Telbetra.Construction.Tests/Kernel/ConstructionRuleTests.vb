@@ -1,0 +1,124 @@
+Imports Telbetra.Construction
+Imports Telbetra.Construction.Types
+Imports Telbetra.Framework.ApplicationServices
+Imports Xunit
+
+Namespace Kernel
+
+    ''' <summary>
+    ''' Regeln der Konstruktionsberechnung, an kleinen Tabellen ohne Server geprüft.
+    ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection("Kernel globals")>
+    Public Class ConstructionRuleTests
+
+        Public Sub New()
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' VPAW_setzeSitzFXaufGH: ab dem dritten Prüfsatz einer Ecke wird der Sitz F zu G, außer ein
+        ''' früherer Prüfsatz derselben Linie sitzt an seiner anderen Ecke F.
+        ''' </summary>
+        <Fact>
+        Public Sub SenkrechterPruefsatzMitKodeMinus3BleibtF()
+            ' Prüfsätze 1 (kode 1) und 3 (kode -3) liegen beide senkrecht auf x = 0 zwischen
+            ' Ecke 1 und Ecke 2; Satz 1 sitzt an Ecke 2 F.
+            ReDim prstab(3)
+            For i As Integer = 1 To 3
+                prstab(i) = New prssatz()
+                prstab(i).nr1 = 1
+                prstab(i).nr2 = 2
+            Next
+            prstab(1).kode = 1
+            prstab(2).kode = 2
+            prstab(3).kode = -3
+            anzeck = 2
+            ReDim eckentab(2)
+            eckentab(1) = New ecksatz()
+            eckentab(2) = New ecksatz()
+            eckentab(1).anz = 3
+            For i As Short = 1 To 3
+                eckentab(1).zutr(i).kenn = "P"c
+                eckentab(1).zutr(i).nr = i
+                eckentab(1).zutr(i).sitz = "F"c
+            Next
+            eckentab(2).anz = 1
+            eckentab(2).zutr(1).kenn = "P"c
+            eckentab(2).zutr(1).nr = 1
+            eckentab(2).zutr(1).sitz = "F"c
+
+            erf23a.VPAW_setzeSitzFXaufGH(0)
+
+            Assert.Equal("F"c, eckentab(1).zutr(3).sitz)
+        End Sub
+
+        ''' <summary>
+        ''' MBUF_korrekturspitze: zwei Ur-Feldseiten mit gleichem Typ und Kurs hintereinander werden zu
+        ''' einer zusammengefasst, auch wenn ein Feld aus nur einer Seite (Kreis) davor liegt.
+        ''' </summary>
+        <Fact>
+        Public Sub UnterteilteSeiteNachKreisfeldWirdZusammengefasst()
+            ' Feld 1: Kreis aus einer Seite; Feld 2: 1000 x 1200, unten in zwei Stücke geteilt
+            Dim x() As Single = {0, 0, 1000, 1000, 500}
+            Dim y() As Single = {0, 1200, 1200, 0, 0}
+            Dim k() As Char = {"1"c, "3"c, "5"c, "7"c, "7"c}
+            ReDim BSurfelds(6) : Utility.Initialize(BSurfelds)
+            BSurfelds(1).kz = ChrW(1) : BSurfelds(1).typ = "k"c : BSurfelds(1).kurs = "9"c
+            BSurfelds(1).wptr = 1 : BSurfelds(1).zptr = 1
+            For i As Short = 2 To 6
+                BSurfelds(i).kz = ChrW(1) : BSurfelds(i).typ = "l"c : BSurfelds(i).kurs = k(i - 2)
+                BSurfelds(i).aussen.ax = x(i - 2) : BSurfelds(i).aussen.ay = y(i - 2)
+                BSurfelds(i).aussen.ex = x((i - 1) Mod 5) : BSurfelds(i).aussen.ey = y((i - 1) Mod 5)
+                BSurfelds(i).wptr = CShort(If(i = 6, 2, i + 1))
+                BSurfelds(i).zptr = CShort(If(i = 2, 6, i - 1))
+            Next
+            BSz.feldueb = 2
+            ReDim BSfeldueb(2) : Utility.Initialize(BSfeldueb)
+            BSfeldueb(1).anz = 1 : BSfeldueb(1).urptr = 1
+            BSfeldueb(2).anz = 5 : BSfeldueb(2).urptr = 2
+
+            erf260.MBUF_korrekturspitze(0)
+
+            Assert.Equal(1S, BSfeldueb(1).anz)
+            Assert.Equal(4S, BSfeldueb(2).anz)
+            ' das zweite Stück unten reicht jetzt von (1000,0) nach (0,0)
+            Assert.Equal(1000.0F, BSurfelds(6).aussen.ax)
+            Assert.Equal(4S, BSurfelds(6).zptr)
+            Assert.Equal(6S, BSurfelds(4).wptr)
+        End Sub
+
+        ''' <summary>
+        ''' VSTI_HoleNaechsteAufbauNr: die nächste Verstärkungsaufbau-Nummer eines Profils aus der
+        ''' Variantenliste seines Hauptprofils; schon besuchte Nummern stehen als "n/" in der Liste.
+        ''' </summary>
+        <Fact>
+        Public Sub AufbauNr2NachAufbauNr12IstKeineWiederholung()
+            ' Hauptprofil 1 mit den Aufbauten 12 und 2, Variante 1 zeigt darauf
+            ReDim SSKhpvstaufbau(2) : Utility.Initialize(SSKhpvstaufbau)
+            SSKhpvstaufbau(1).iNr = 12 : SSKhpvstaufbau(2).iNr = 2
+            ReDim SSKhp(1) : Utility.Initialize(SSKhp)
+            SSKhp(1).iVptr = 1 : SSKhp(1).iVanz = 2
+            ReDim SSKhpv(1) : Utility.Initialize(SSKhpv)
+            SSKhpv(1).iPtrHP = 1
+            ReDim VSTprofile(1) : Utility.Initialize(VSTprofile)
+            VSTprofile(1).iStdPtr = 1
+
+            Dim tProf(1) As VstIxIyErmittlung
+            Utility.Initialize(tProf)
+            tProf(1).iIdxProf = 1 : tProf(1).iStufe = 1 : tProf(1).bWeiterSuchen = True
+            tProf(1).iAufbauNr = 12 : tProf(1).sListeAufbauNr = "12/"
+            Dim bEndlos As Boolean = False
+
+            erf290.VSTI_HoleNaechsteAufbauNr(1, 1, tProf, bEndlos)
+
+            Assert.False(bEndlos)
+            Assert.Equal(2S, tProf(1).iAufbauNr)
+            Assert.Equal("12/2/", tProf(1).sListeAufbauNr)
+        End Sub
+
+    End Class
+
+End Namespace
