@@ -12,6 +12,7 @@ namespace Telbetra.Framework.Ipc.Services
     {
         private readonly ServiceHost m_Host;
         private readonly SynchronizationContext m_Context;
+        private int m_Terminating;
 
         public ServiceDispatcher(ServiceHost host, SynchronizationContext context)
         {
@@ -40,7 +41,21 @@ namespace Telbetra.Framework.Ipc.Services
         /// <summary>Asks the host to end; true when it ends.</summary>
         public bool RequestTerminate(bool required)
         {
-            return OnHostThread(() => m_Host.Terminate(required));
+            Interlocked.Increment(ref m_Terminating);
+            try
+            {
+                return OnHostThread(() => m_Host.Terminate(required));
+            }
+            finally
+            {
+                Interlocked.Decrement(ref m_Terminating);
+            }
+        }
+
+        /// <summary>True while a terminate request has not returned to its client yet.</summary>
+        internal bool Terminating
+        {
+            get { return Volatile.Read(ref m_Terminating) > 0; }
         }
 
         private T OnHostThread<T>(Func<T> call)

@@ -118,6 +118,8 @@ namespace Telbetra.Framework.Ipc.Services
         {
             foreach (ServiceDispatcher dispatcher in m_Dispatchers)
             {
+                // The accepted terminate that ended the message loop answers its client first.
+                SpinWait.SpinUntil(() => !dispatcher.Terminating, 5000);
                 RemotingServices.Disconnect(dispatcher);
             }
 
