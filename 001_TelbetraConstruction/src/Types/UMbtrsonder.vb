@@ -76,7 +76,7 @@ Namespace Types
 #Region " ISimpleCloneable Member "
 		''' <summary>
 		''' Builds the copy through the parameterless constructor, so the target arrays already
-		''' exist before Utility.Clone and Array.Copy fill them.
+		''' exist before Utility.Clone fills them.
 		''' </summary>
 		Public Function Clone() As UMbtrsonder Implements ISimpleCloneable(Of UMbtrsonder).Clone
 			Dim result As New UMbtrsonder
@@ -102,7 +102,7 @@ Namespace Types
 				.sFolgeGlas = sFolgeGlas.Clone
 				.eAufPreis = eAufPreis.Clone
 				.eMinKalkQm = eMinKalkQm.Clone
-				Array.Copy(Me.sFrei, result.sFrei, Me.sFrei.Length)
+				Utility.Clone(Me.sFrei, result.sFrei)
 			End With
 
 			Return result
