@@ -669,6 +669,7 @@ Partial Module erf290
         lsEckvb = ""
 
         For liI = 1 To 2
+            lsEckvb = ""
 
             gtSpezDat.iIdxf(liI) = Nothing
             gtSpezDat.iEckVbTyp(liI) = Nothing      'nicht definiert
