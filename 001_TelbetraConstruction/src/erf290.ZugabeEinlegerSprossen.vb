@@ -91,7 +91,7 @@ Partial Public Module erf290
                             iEinlPtr = ALLG_EINL_ObersterEinleger(bL,
                                                                   BS1bldfelds(iIdxFeld).iErfFeld,
                                                                   BS1bldfelds(iIdxFeld).iErfSeite, 0, iEinleger,
-                                                                  BS1bld, BS1felds, BS1einlf, BS1einl,
+                                                                  BS1bld, BS1felds, BS1einlf, BS0einl,
                                                                   True, False, 0)
                         End If
 
@@ -195,8 +195,8 @@ Partial Public Module erf290
                             iStdPtr = SSKsprvar(iVariante).iStdPtr(1)
                         End If
 
-                        mtZugabeLg(0).eGF(i - 1) = SSKhpfakz(SSKhp(iStdPtr).iPtrFalzKz(1)).eVgFalz
-                        mtZugabeLg(0).eFF(i - 1) = SSKhpfakz(SSKhp(iStdPtr).iPtrFalzKz(1)).eVgFalzFormel
+                        mtZugabeLg(0).eGF(i - 1) = SSKhpfakz(SSKhp(SSKhpv(iStdPtr).iPtrHP).iPtrFalzKz(1)).eVgFalz
+                        mtZugabeLg(0).eFF(i - 1) = SSKhpfakz(SSKhp(SSKhpv(iStdPtr).iPtrHP).iPtrFalzKz(1)).eVgFalzFormel
                     Else
                         ' iIdxFeldEbene serves both the insert lookup and the BSfeldueb flags
                         ' below.
@@ -472,6 +472,9 @@ Partial Public Module erf290
                 End If
 
                 For iSprIdxTemp = 1 To iStulp
+                    nTempBasisLaenge = 0
+                    nTempFlaeche = 0
+                    nTempLaenge = 0
                     ' Values above 5000 point to another glazing bar, offset by 5000; e.g. 5007
                     ' means bar 7. Lower values index BS1felds.
                     If iStdPtrSnrStulp(iSprIdxTemp) > 5000 Then
