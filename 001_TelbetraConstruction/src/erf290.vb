@@ -721,6 +721,8 @@ Partial Public Module erf290
 							Else
 								fuell = sabms
 							End If
+						Else
+							fuell = 16								 'kein Füllung 16
 						End If			  					'aptr = Adresse des ersten Elementes aus Glasseitenliste
 						saptr = BSglas(saaptr).aptr
 						If saptr > 0 Then
