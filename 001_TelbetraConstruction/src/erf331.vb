@@ -456,6 +456,10 @@ Module erf331
         Else
             rMx = BSbogen(BS0bld(bnr).ptr).mpx
             rMy = BSbogen(BS0bld(bnr).ptr).mpy
+            rPax = BS0bld(bnr).aussen.ax
+            rPay = BS0bld(bnr).aussen.ay
+            rPex = BS0bld(bnr).aussen.ex
+            rPey = BS0bld(bnr).aussen.ey
             ' Same radius rule as REV_KoordinatenBldPf: "a" adds breite, other arc types subtract
             ' it, and a non-zero axis dimension keeps the plain radius.
             If BS0bld(bnr).typ = "a" Then
