@@ -1566,7 +1566,7 @@ Public Module erf332
         ' cut with n's outer edge. peX and peY change only on a successful cut, and the reference
         ' flag is cleared afterwards either way.
         Dim lAktivesModulHilf As Integer = Public50.csFehlerzeile
-        Public50.csFehlerzeile = klModulID + 26
+        Public50.csFehlerzeile = klModulID + 28
 
         Dim iPointEx, iPointAbs(2) As Short
         Dim xAbs(3), yAbs(3), dProfBr As Single
