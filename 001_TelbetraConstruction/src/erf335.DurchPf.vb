@@ -203,6 +203,7 @@ Partial Module erf335
             ' as 1000 plus its index in BSpfaustlg. It stops at a part without the run-through bit
             ' 2, so a profile that was split before is split again in the piece actually crossed.
             Do
+                Dim iPrsVorher As Short = iPrs
                 ' Anfügeteiltypprofil in die Teilprofiltypliste eintragen 
                 With BSstpz(1)
                     For iGetTp = 1 To .iAnzTpf
@@ -219,7 +220,7 @@ Partial Module erf335
                         End If
                     Next iGetTp
                     'Nicht gefundene Rahmen bei dieser Profilschnittlinie
-                    If iGetTp <= .iAnzTpf Then Continue Do
+                    If iPrs = iPrsVorher Then Exit Do
                 End With
             Loop
         End If
