@@ -680,8 +680,8 @@ Partial Public Module erf335
 						End If
 					ElseIf (Asc_C(BS1prs(iuS1).kz) And 16) > 0 Then 'Gegenstand ist links
 						If bGegenstand Then
-							BSwg(BSstpz(1).iAnzWg).eYg(1) = BSpfaustlg(iTeil(1)).koord.ay + iVorzeichen(BSteiltpf(i).iLage(1)) * BSpfaustlg(iTeil(1)).breite
-							BSwg(BSstpz(1).iAnzWg).eYg(2) = BSpfaustlg(iTeil(2)).koord.ay + iVorzeichen(BSteiltpf(i).iLage(1)) * BSpfaustlg(iTeil(2)).breite
+							BSwg(BSstpz(1).iAnzWg).eYg(1) = BSpfaustlg(iTeil(1)).koord.ay + BSpfaustlg(iTeil(1)).breite
+							BSwg(BSstpz(1).iAnzWg).eYg(2) = BSpfaustlg(iTeil(2)).koord.ay + BSpfaustlg(iTeil(2)).breite
 						Else
 							BSwg(BSstpz(1).iAnzWg).eYg(1) = BSpfaustlg(iTeil(1)).koord.ay
 							BSwg(BSstpz(1).iAnzWg).eYg(2) = BSpfaustlg(iTeil(2)).koord.ay
