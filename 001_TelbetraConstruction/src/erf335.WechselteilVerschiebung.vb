@@ -74,6 +74,8 @@ Partial Public Module erf335
                     STDK_Wechselteile(idx, iebene, index, BSstpz(1).iAnzTpf, BSteiltpf)
                     '
                     bTest = True
+                    sStilNichtZ = String.Empty
+                    d1 = 0
                     For i = 1 To iebene
                         ' The first non-standard part supplies the target width d2 and the style.
                         ' Later non-standard parts are not looked at.
