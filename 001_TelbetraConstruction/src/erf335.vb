@@ -20,6 +20,7 @@ Partial Public Module erf335
         Dim c2 As Short, c As Short
         Dim iGetNr As Short
         Dim iDurchNr As Short
+        Dim iVorher As Short
         Dim i4 As Short, i3 As Short, i1 As Short
         Dim iFeld(1) As Short
         Dim iFehler As Short
@@ -82,8 +83,8 @@ Partial Public Module erf335
                 'Senkrechter Längsprofil von Wechselgebilde
                 STPK_Wechselgebilde_Vergleichswerte(i4, n, iFeld)
                 For i = 1 To BSstpz(1).iAnzPf
-                    If (BSpfaustlg(i).ebene = i4 AndAlso piLage = 1 AndAlso BSpfaustlg(i).aptr = i1) _
-                            OrElse (piLage = 2 AndAlso BSpfaustlg(i).eptr = i1) Then
+                    If BSpfaustlg(i).ebene = i4 AndAlso ((piLage = 1 AndAlso BSpfaustlg(i).aptr = i1) _
+                            OrElse (piLage = 2 AndAlso BSpfaustlg(i).eptr = i1)) Then
                         m = i
                         Exit For
                     End If
@@ -183,6 +184,7 @@ Partial Public Module erf335
             'deswegen hohe iGetNr suchen
 
             Do
+                iVorher = iDurchNr
                 For i = 1 To BSstpz(1).iAnzTbl
                     If BSteiltbl(i).iGetSeite = iDurchNr Then
                         For c = 1 To 2
@@ -215,6 +217,9 @@ Partial Public Module erf335
                 Next i
                 If i <= BSstpz(1).iAnzTbl Then
                     Continue Do
+                End If
+                If iDurchNr = iVorher Then
+                    Exit Do
                 End If
             Loop
         End If
