@@ -437,6 +437,7 @@ suchewinkel:
             Else
                 nb(1) = BS0bld(nnr).wptr
             End If
+            If nb(1) > 0 Then j = 1
         ElseIf tnr(1) > 1000 Or
                 tnr(2) > 1000 Then
             ' Only the first tnr above 1000 is examined. Its profile's iso connections (side bits
