@@ -169,8 +169,8 @@ Module erf613
         lLaufvariable = 1
         Do
             '--->1=links 2=rechts
-            For y = 3 To piAnz - 1
-                If y Mod 2 = 1 Then
+            For y = 3 To piAnz
+                If y Mod 2 = 1 AndAlso y < piAnz Then
                     ' A sum of -1 is, for example, one entry without intersection (-1) paired with
                     ' a real crossing (0).
                     If CShort(ptSchnitte(y).seite(lLaufvariable).sperre + ptSchnitte(y + 1).seite(lLaufvariable).sperre) = -1 Then
