@@ -223,27 +223,27 @@ Public Module erf617
                                 ' even though the search has already stopped.
                                 If bAGI Then
                                     '-----------------------Variante der Sprosse
-                                    If BS1einl(i).iStdI > 0 Then
+                                    If BS1einl(BS1einlf(i)).iStdI > 0 Then
                                         If pbFib Then
                                             SPR_FALZ_SprFeldseite = _
                                                 STDH_HoleFalzWert _
                                                          (e_StDH.Falz, e_StDH.Eigenschaft, piFeldNr, _
                                                           False, _
-                                                          BS1einl(i).iStdI, -i, _
+                                                          BS1einl(BS1einlf(i)).iStdI, -BS1einlf(i), _
                                                           0, 0, False, 0)
                                         Else
                                             SPR_FALZ_SprFeldseite = _
                                                 STDH_HoleFalzWert _
                                                          (e_StDH.Falz, e_StDH.Std, piFeldNr, _
                                                           pbVerbund, _
-                                                          BS1einl(i).iStdI, -i, _
+                                                          BS1einl(BS1einlf(i)).iStdI, -BS1einlf(i), _
                                                           0, 0, False, 0)
                                         End If
                                     End If
                                 Else
-                                    If BS1einl(i).stdptr > 0 Then
+                                    If BS1einl(BS1einlf(i)).stdptr > 0 Then
                                         SPR_FALZ_SprFeldseite = _
-                                                  SSKhpfakz(SSKhp(SSKhpv(BS1einl(i).stdptr).iPtrHP). _
+                                                  SSKhpfakz(SSKhp(SSKhpv(BS1einl(BS1einlf(i)).stdptr).iPtrHP). _
                                                                                          iPtrFalzKz(1)). _
                                                                                              eVgFalz
                                     End If
@@ -525,9 +525,9 @@ Public Module erf617
                         If iAluVar > 0 Then
                             lPtrSI = SSKsprvar(iAluVar).iStdPtr(1)
                             If pbLinksOben Then
-                                eEinstFabl = SSKhpfakz(SSKhp(lPtrSI).iPtrFalzKz(1)).eVgGlasRed
+                                eEinstFabl = SSKhpfakz(SSKhp(SSKhpv(lPtrSI).iPtrHP).iPtrFalzKz(1)).eVgGlasRed
                             Else
-                                eEinstFabl = SSKhpfakz(SSKhp(lPtrSI).iPtrFalzKz(2)).eVgGlasRed
+                                eEinstFabl = SSKhpfakz(SSKhp(SSKhpv(lPtrSI).iPtrHP).iPtrFalzKz(2)).eVgGlasRed
                             End If
                         End If
                         peEinstGlas = peEinstGlas - eEinstFabl
