@@ -129,7 +129,7 @@ Public Module erf620
 
       If BSspr(IssBef).typ(2) = "l" Then
             ptKoord(2).typ = "l"
-            ptKoord(3).typ = "l"
+            ptKoord(1).typ = "l"
             For i = 1 To 2
                 ptOV(i).ax = BSspr(IssBef).seiteLiRe(i).ax
                 ptOV(i).ay = BSspr(IssBef).seiteLiRe(i).ay
@@ -1952,8 +1952,8 @@ fehler:
 
                     ' Cuts the horizontal line through py with the circle; the points 0 and 100
                     ' only fix the direction. No hit gives error 7 and one hit is taken as it is.
-                    ' With two hits, the second one (Lx) is chosen only when the code of
-                    ' schnittbogen equals index.
+                    ' With two hits, the second one (Lx) is chosen only when the schnittbogen
+                    ' bit for index is set.
                     itktz = Schnittkreislinie(0, py, 100, py, ActLx, ActLy, rr, x, y, Lx, Ly,
                                                                     1, 0, 0, 0, 0, False, 0.01F)
                     If itktz = 0 Then
@@ -1962,7 +1962,7 @@ fehler:
                         Exit Function
                     ElseIf itktz = 1 Then
                         px = x
-                    ElseIf Asc_C(eingabe.ezlage.schnittbogen) = index Then
+                    ElseIf (Asc_C(eingabe.ezlage.schnittbogen) And index) = index Then
                         px = Lx
                     Else
                         px = x
