@@ -433,7 +433,7 @@ ho:
             Next i
             ' Endlich: Das Blendrahmen-Feld kriegt in die Feldzeiger der Startsprosse die Startsprosse des ehemaligen Sprossen-Rahmenfeldes als Startsprosse
             For i = 1 To iSprRahmenZaehler
-                HSsprfeld(iGefundenerFeldzeiger(i)).fptr = iStartSprTemp(i)  ' Blendrahmenfeld_FPTR auf Spr.-Rahmenfeld_FPTR
+                If iGefundenerFeldzeiger(i) > 0 Then HSsprfeld(iGefundenerFeldzeiger(i)).fptr = iStartSprTemp(i)  ' Blendrahmenfeld_FPTR auf Spr.-Rahmenfeld_FPTR
             Next i
         End If
 
