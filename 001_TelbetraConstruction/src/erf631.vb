@@ -236,7 +236,7 @@ Public Module erf631
                 SPR_B_STvbsetzen(sprfeldnr(1), BSsprfeldseite(holsitz).urseite, -(5000 + sprfeldnr(2)), BSsprfeldseite(holsitz).urseite, 5000 + sprfeldnr(2))
                 SPR_B_STvbsetzen(sprfeldnr(2), -(5000 + sprfeldnr(1)), BSsprfeldseite(holorient).urseite, 5000 + sprfeldnr(1), BSsprfeldseite(holorient).urseite)
             Case 2
-                SPR_B_STvbsetzen(sprfeldnr(1), 5000 + sprfeldnr(2), BSsprfeldseite(holsitz).urseite, 5000 + sprfeldnr(2), BSsprfeldseite(holsitz).urseite)
+                SPR_B_STvbsetzen(sprfeldnr(1), 5000 + sprfeldnr(2), BSsprfeldseite(holsitz).urseite, -(5000 + sprfeldnr(2)), BSsprfeldseite(holsitz).urseite)
                 SPR_B_STvbsetzen(sprfeldnr(2), 5000 + sprfeldnr(1), BSsprfeldseite(holorient).urseite, -(5000 + sprfeldnr(1)), BSsprfeldseite(holorient).urseite)
             Case 4
                 SPR_B_STvbsetzen(sprfeldnr(1), BSsprfeldseite(holsitz).urseite, 5000 + sprfeldnr(2), BSsprfeldseite(holsitz).urseite, -(5000 + sprfeldnr(2)))
