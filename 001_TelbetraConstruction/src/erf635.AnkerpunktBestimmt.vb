@@ -44,11 +44,12 @@ Partial Public Module erf635
 					If SPR_B_Gebilde_AnkerpunktBestimmt_MassWinkelOk_PruefePunkt(piIdx, exS, eyS) = True Then 
                         mtAnker(piIdx).ex = exS
                         mtAnker(piIdx).ey = eyS
-                        ' Value 3 sets both flag bits (1 = X known, 2 = Y known). There is no Exit
-                        ' For, so a second cutting action is still tried. Because the flag is now
-                        ' 3, that try uses a horizontal line through the new point.
+                        ' Value 3 sets both flag bits (1 = X known, 2 = Y known). The loop ends
+                        ' here, so a second cutting action is not tried and cannot move the
+                        ' point again.
                         mtAnker(piIdx).iMassBestimmt = 3
                         SPR_B_Gebilde_AnkerpunktBestimmt_MassWinkelOk = True
+                        Exit For
                     End If
                 End If
             End If
