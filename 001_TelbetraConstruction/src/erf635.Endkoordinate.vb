@@ -66,11 +66,11 @@ Partial Module erf635
             iIdxB = Vonrechtsoderlinks("O", 0, _
                                        mtAktion(iMk(1)).ex(0), mtAktion(iMk(1)).ey(0), _
                                        mtAktion(iMk(1)).ex(1), mtAktion(iMk(1)).ey(1), _
-                                       ptKoordS.ax, ptKoordS.ay)
+                                       mtAktion(piIdx).ex(0), mtAktion(piIdx).ey(0))
 
-            ' Only when both tests put the point on the side opposite the second bar's end does
-            ' the bisector point become the end of the reference line. Otherwise the tangent end
-            ' is used.
+            ' Only when the bisector point and the object's first point both lie on the side
+            ' opposite the second bar's end does the bisector point become the end of the reference
+            ' line. Otherwise the tangent end is used.
             If iI = -iZu AndAlso iIdxB = -iZu Then
                 '** Punkt liegt auf der falschen Seite des Objektes dran denken, dass gedreht werden muss 
                 If piLageAE = 1 Then
