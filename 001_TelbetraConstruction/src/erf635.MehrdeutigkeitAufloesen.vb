@@ -135,10 +135,10 @@ Partial Public Module erf635
                         End If
                     End If
                 End If
-                tSchnSW.ax = mtAktion(iLageS).tLiRe(iSnrS(iSeite), 0).ePx
-                tSchnSW.ay = mtAktion(iLageS).tLiRe(iSnrS(iSeite), 0).ePy
-                tSchnSW.ex = mtAktion(iLageS).tLiRe(iSnrS(iSeite), 1).ePx
-                tSchnSW.ey = mtAktion(iLageS).tLiRe(iSnrS(iSeite), 1).ePy
+                tSchnSW.ax = mtAktion(iLageS).tLiRe(iSnrS(iSeite) - 1, 0).ePx
+                tSchnSW.ay = mtAktion(iLageS).tLiRe(iSnrS(iSeite) - 1, 0).ePy
+                tSchnSW.ex = mtAktion(iLageS).tLiRe(iSnrS(iSeite) - 1, 1).ePx
+                tSchnSW.ey = mtAktion(iLageS).tLiRe(iSnrS(iSeite) - 1, 1).ePy
             Else
                 sSWtyp = BSsprfeldseite(iSnrAE(iSeite)).typ
                 sSWKurs = BSsprfeldseite(iSnrAE(iSeite)).kurs
