@@ -1197,6 +1197,7 @@ SPR_PflickenFuerAchsmass_Weiter:
                 If (pbSucheLfdNr) Then
                     If (piLfdNrFeld <> piSnr) Then GoTo SPR_seitennummersuchen_Weiter
                     SPR_seitennummersuchen = i
+                    pbNichtGefunden = False
                     csFehlerzeile = ii
                     Exit Function
                 Else
@@ -2474,6 +2475,8 @@ SPR_seitennummersuchen_Weiter:
                         ends = 2
                         iLagen(1) = 1
                         iLagen(2) = 2
+                    Case Else
+                        ends = 0
                 End Select
 
                 For ilage = 1 To ends
