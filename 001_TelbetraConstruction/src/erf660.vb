@@ -48,7 +48,6 @@ Public Module erf660
         csFehlerzeile = 6181002
 
         'BODY
-        BSvssprfeldseite(piIdx).kz = "F" ' Vorsatzrahmenseite löschen
         ' Clearing ptr keeps a second call from freeing an arc slot that has since been reused.
         If BSvssprfeldseite(piIdx).ptr > 0 Then
             BSbogen(BSvssprfeldseite(piIdx).ptr).kz = "F" ' Bogen löschen
@@ -66,6 +65,7 @@ Public Module erf660
                 BSvssprfeldseite(piIdx).vbptr(i1) = 0
             End If
         Next i1
+        BSvssprfeldseite(piIdx).kz = "F" ' Vorsatzrahmenseite löschen
 
         'EXIT
         csFehlerzeile = aktprog
@@ -769,7 +769,7 @@ Public Module erf660
                 BS1averb(piVbptr).kz = "F"
 
             Case 8, 16
-                BS1akverb(piVbptr).fz = "F"
+                BS1akverb(piVbptr).kz = "F"
         End Select
 
         'EXIT
