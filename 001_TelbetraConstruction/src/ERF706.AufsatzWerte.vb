@@ -148,7 +148,7 @@ Partial Module erf706
                     Else
                         'T666 Wenn Holzflügel, dann Abzug über Tabelle SSHbldq holen
                         If CSaftmerk.material.IsWood Then
-                            If BS1bld(iPrsNr).stdptr < 1000 Then
+                            If BS1prs(iBldIdx).stdptr < 1000 Then
                                 peAbzug(piIdx, 3) = SSHbldq(BS1prs(iBldIdx).stdptr).eAbzugFG
                             End If
                         Else
@@ -366,7 +366,7 @@ Partial Module erf706
             "&languagedesc=" & gsLangKey                                ' Sprachkennzeichen D/F/I                   (languagedesc)
         ' Kommissionsnummer
         psUrl = psUrl &
-            "&kommission=" & gtDaten67.sBelegNr                         ' Kommissionsnummer                         (kommission)
+            "&kommission=" & FLLG_UrlWert(gtDaten67.sBelegNr)           ' Kommissionsnummer                         (kommission)
         ' Preissichtbarkeit
         psUrl = psUrl &
             "&preisesichtbar=" & MakeString(gtTuerKonfiguratorInfo(piIdxKonf).bPreiseBearbeiten)            ' Preise Sichtbar                           (Preiesichtbar)
@@ -377,7 +377,7 @@ Partial Module erf706
         psUrl = psUrl &
             "&zuschlag=" & MakeString(gtTuerKonfiguratorInfo(piIdxKonf).dZuAbschlagFaktor)                  ' Zuschlagsfaktor                           (zuschlag)
         psUrl = psUrl &
-            "&sachbearbeiter=" & CSaftmerk.bearbeiter.Value             ' Sachbearbeiter                            (sachbearbeiter)
+            "&sachbearbeiter=" & FLLG_UrlWert(CSaftmerk.bearbeiter.Value) ' Sachbearbeiter                          (sachbearbeiter)
 
         ' Posliste
         psUrl = psUrl & "&modelle=["                                    ' Start für Liste der Positionen (modelle)
@@ -435,7 +435,7 @@ Partial Module erf706
                 psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("blr_farbeaussen") & Anfuehrungszeichen(psRalLack(0)) & ","  ' Lackfarbe außen                                (blr_farbeaussen)
                 psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("flr_farbeinnen") & Anfuehrungszeichen(psRalFolie(1)) & ","  ' Foliefarbe innen                                (flr_farbeinnen)
                 psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("flr_farbeaussen") & Anfuehrungszeichen(psRalFolie(0)) & "," ' Foliefarbe außen                                (flr_farbeaussen)
-                psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("posnr") & Anfuehrungszeichen(ptBearb(iZaehler).sPos) & ","  ' Position                                       (posnr)
+                psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("posnr") & Anfuehrungszeichen(FLLG_UrlWert(ptBearb(iZaehler).sPos)) & ","  ' Position                                       (posnr)
                 psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("oeffnungsrichtung") & Anfuehrungszeichen(sOeffnungsrichtung) & "," ' Oeffnungsrichtung                               (oeffnungsrichtung)
                 psUrl = psUrl & AnfuehrungszeichenDoppelpunkt("din") & Anfuehrungszeichen(sDIN) & ","                                                                           ' DIN                                            (din)
 
@@ -549,5 +549,13 @@ Partial Module erf706
         ' runs.
         csFehlerzeile = iSave
     End Sub
+
+    ''' <summary>
+    ''' Kodiert einen Wert für die Verwendung in der Url.
+    ''' </summary>
+    Private Function FLLG_UrlWert(ByVal oWert As Object) As String
+        If oWert Is Nothing Then Return ""
+        Return System.Uri.EscapeDataString(oWert.ToString())
+    End Function
 
 End Module
