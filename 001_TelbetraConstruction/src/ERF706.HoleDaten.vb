@@ -80,7 +80,7 @@ Public Module erf706
                             OrElse CSaftmerk.tTW(iPtr).dSC <> gtGlasProdukt(piPtr).tTW.dSC _
                             OrElse CSaftmerk.tTW(iPtr).dTL <> gtGlasProdukt(piPtr).tTW.dTL _
                             OrElse CSaftmerk.tTW(iPtr).dRL <> gtGlasProdukt(piPtr).tTW.dRL _
-                            OrElse CSaftmerk.tTW(iPtr).dRA <> gtGlasProdukt(piPtr).tTW.dRA _
+                            OrElse CSaftmerk.tTW(iPtr).dUG <> gtGlasProdukt(piPtr).tTW.dUG _
                             OrElse CSaftmerk.tTW(iPtr).dRW <> gtGlasProdukt(piPtr).tTW.dRW _
                             OrElse CSaftmerk.tTW(iPtr).iWS <> gtGlasProdukt(piPtr).tTW.iWS Then GoTo LG_Ende
                         End If
