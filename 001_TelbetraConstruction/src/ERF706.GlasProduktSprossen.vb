@@ -456,6 +456,7 @@ Ende:
                     End If
                     ' Reset first, so a bar without a glass product pointer keeps 0.
                     Public50.BSspr(liSprNr).iPtrWiener = 0
+                    liPtrGPakt = 0
                     If liGlasNr > 0 AndAlso Public50.BSglasupd(liGlasNr).fuptr > 0 Then
                         liPtrGPakt = Public50.BSfuellDaten(Public50.BSglasupd(liGlasNr).fuptr).iPtrGPakt
                     End If
