@@ -60,11 +60,14 @@ Partial Public Module erf706
                 noAuswerten = True
 
                 ' Glas-GetSprosseData aufrufen
-                Dim ServiceResult As Telbetra.Construction.Gateways.StdGlas.Global.GetSprosseDataResult = Telbetra.Construction.Services.Outgoing.StdGlasGetSprosseDataService.Execute(piIdx, piLage, piPtrGP)
-
-                ' The flag is cleared right after the service call, so only that call is guarded
-                ' against re-entry.
-                noAuswerten = False
+                Dim ServiceResult As Telbetra.Construction.Gateways.StdGlas.Global.GetSprosseDataResult = Nothing
+                Try
+                    ServiceResult = Telbetra.Construction.Services.Outgoing.StdGlasGetSprosseDataService.Execute(piIdx, piLage, piPtrGP)
+                Finally
+                    ' The flag is cleared right after the service call, so only that call is guarded
+                    ' against re-entry.
+                    noAuswerten = False
+                End Try
 
                 ' Without bar data no cache slot is added; only the error handling below still
                 ' runs.
@@ -192,7 +195,7 @@ Partial Public Module erf706
 
                 If ServiceResult.GlasWithError.GetValueOrDefault() Then
                     If Not pbPlausi Then
-                        If gtCacheGetSpr(gtGPz.iGetSpr).iLageSprosse = 0 Then
+                        If delSprosseauslesen AndAlso gtCacheGetSpr(gtGPz.iGetSpr).iLageSprosse = 0 Then
                             Call ALLG_FEHL_aufnehmen(1, FehlerURsache, piGlasNr, "",
                                                      8014, False)
                         End If
@@ -201,8 +204,12 @@ Partial Public Module erf706
                     Dim arrSprosseErrorLogItem As Telbetra.Construction.Gateways.StdGlas.Global.SprosseErrorLogEntryOut() = ServiceResult.GetFehler()
 
                     If arrSprosseErrorLogItem IsNot Nothing Then
-                        gtCacheGetSpr(gtGPz.iGetSpr).bFehlerVorhanden = True
-                        Call FLLG_ServiceSprosseFehler(pbPlausi, arrSprosseErrorLogItem, piFehler, gtGPz.iGetSpr)
+                        If delSprosseauslesen Then
+                            gtCacheGetSpr(gtGPz.iGetSpr).bFehlerVorhanden = True
+                            Call FLLG_ServiceSprosseFehler(pbPlausi, arrSprosseErrorLogItem, piFehler, gtGPz.iGetSpr)
+                        Else
+                            Call FLLG_ServiceSprosseFehler(pbPlausi, arrSprosseErrorLogItem, piFehler, 0)
+                        End If
 
                         ' When bar data was found, the error flag set by FLLG_ServiceSprosseFehler
                         ' is reset to 0. FLLG_GetSprosseDaten then still returns the new cache
@@ -339,9 +346,10 @@ Partial Public Module erf706
             Next
         End With
 
+        Dim iAnzCache As Short = gtGPz.iGetSpr
         Call FLLG_ServiceGlasGetSprosseDaten(piIdxBen, piLage, piGlasNr, piPtrGP, pbPlausi, piFehler)
-        ' Returns 0 when the service path reported an error, otherwise the newest cache slot.
-        If piFehler > 0 Then
+        ' Returns 0 when the service path reported an error or added no slot, otherwise the newest cache slot.
+        If piFehler > 0 OrElse gtGPz.iGetSpr = iAnzCache Then
             FLLG_GetSprosseDaten = 0
         Else
             FLLG_GetSprosseDaten = gtGPz.iGetSpr
@@ -580,6 +588,7 @@ Partial Public Module erf706
 
         ' Convert byte[] to Image
         ms.Write(pbBytes, 0, pbBytes.Length)
+        ms.Position = 0
         ' The bytes must hold an image format GDI+ can read; otherwise the Bitmap constructor
         ' throws.
         Dim imageBmp As New System.Drawing.Bitmap(ms)
@@ -611,6 +620,7 @@ Partial Public Module erf706
             ConvertToJpeg = pbBytes
         End If
 
+        csFehlerzeile = MP
         Exit Function
 
     End Function
@@ -748,7 +758,10 @@ Partial Public Module erf706
                         arrProd(anzF) = ""
                         gsGemappteGlasprodukte = Chr(2)
                         For anzV = 1 To anz
-                            gsGemappteGlasprodukte = gsGemappteGlasprodukte & arrProd(anzV)
+                            If arrProd(anzV) <> "" Then
+                                If gsGemappteGlasprodukte.Length > 1 Then gsGemappteGlasprodukte = gsGemappteGlasprodukte & Chr(2)
+                                gsGemappteGlasprodukte = gsGemappteGlasprodukte & arrProd(anzV)
+                            End If
                         Next
                         Exit For
                     End If
