@@ -165,10 +165,15 @@ Public Module erf805
 							If (peY <= ptSpr(iZaehlerSpr).ey And peY >= ptSpr(iZaehlerSpr).ay And ptStrecke(iAnzaehl).ex > ptSpr(iZaehlerSpr).ax And ptStrecke(iAnzaehl).ax < ptSpr(iZaehlerSpr).ex) Then 'Abfragebedingung (Glashöhe=0 -> peY ist Oberkante, ptSpr().ey->unten, ptSpr().ay->oben)
 								bSprossenAktiv(iZaehlerSpr) = True
 								If ptSpr(iZaehlerSpr).ax <= ptStrecke(iAnzaehl).ax And ptSpr(iZaehlerSpr).ex >= ptStrecke(iAnzaehl).ex Then 'Sprosse verdeckt Strecke
-									' A muntin spanning the whole segment sets the count to 0,
-									' which also ends the outer loops.
-									piAnzStrecken = 0
-									Exit For 'nach rechts abbrechen, da bereits keine Strecke mehr
+									' A muntin spanning the whole segment removes that segment; the
+									' remaining segments are then tested again.
+									ptStrecke(iAnzaehl).ax = ptStrecke(piAnzStrecken).ax
+									ptStrecke(iAnzaehl).ay = ptStrecke(piAnzStrecken).ay
+									ptStrecke(iAnzaehl).ex = ptStrecke(piAnzStrecken).ex
+									ptStrecke(iAnzaehl).ey = ptStrecke(piAnzStrecken).ey
+									piAnzStrecken = piAnzStrecken - 1
+									lDoFlag = piAnzStrecken > 0
+									Exit For 'nach rechts abbrechen, da diese Strecke entfernt ist
 								ElseIf ptSpr(iZaehlerSpr).ax <= ptStrecke(iAnzaehl).ax And ptSpr(iZaehlerSpr).ex < ptStrecke(iAnzaehl).ex Then 'Sprosse schneidet linke Strecke
 									ptStrecke(iAnzaehl).ax = ptSpr(iZaehlerSpr).ex
 								ElseIf ptSpr(iZaehlerSpr).ax > ptStrecke(iAnzaehl).ax And ptSpr(iZaehlerSpr).ex >= ptStrecke(iAnzaehl).ex Then 'Sprosse schneidet rechte Strecke
