@@ -1337,7 +1337,7 @@ GefundenBldTb:
                     dSNX = ALLG_Runden(dKX(1), 3)
                     dSNY = ALLG_Runden(dKY(1), 3)
                     'Wenn keine Linie, dann prüfe, ob Schnittpunkt auf Bogen liegt
-                    If ptUmriss(piAnz).sTyp <> "l" Then
+                    If ptUmriss(piCnt).sTyp <> "l" Then
                         If PunktinBogenNeu("O", _
                                            ptUmriss(piCnt).sTyp.ToString, _
                                            ptUmriss(piCnt).eMpx, _
@@ -1633,7 +1633,7 @@ GefundenBldTb:
                 If iRC = 1 Then
                     pSNX = ALLG_Runden(dSNX(1), 3)
                     pSNy = ALLG_Runden(dSNY(1), 3)
-                    If Not ptUmriss(2).sTyp = "l" Then
+                    If Not ptUmriss(piCnt).sTyp = "l" Then
                         'Wenn keine Linie, dann prüfe, ob Schnittpunkt auf Bogen liegt
                         If PunktinBogenNeu("O", _
                                        ptUmriss(piCnt).sTyp.ToString, _
