@@ -426,10 +426,10 @@ Public Module erfb04g    '6318xxx
             r4KF(0) = (ptKoord(1).ay - ptKoord(2).ay) / (ptKoord(1).ax - ptKoord(2).ax)
             r4KF(1) = (ptKoord(1).ey - ptKoord(2).ey) / (ptKoord(1).ex - ptKoord(2).ex)
 
-            ' This is a signed relative difference, not an absolute one. Slopes 1.0 and 0.97 give
+            ' This is an absolute relative difference. Slopes 1.0 and 0.97 give
             ' 0.03 and count as parallel (False). Slopes 1.0 and 0.9 give 0.1 and keep True.
-            ' Slopes 1.0 and 1.2 give -0.2, which is also below 0.05.
-            If (r4KF(0) - r4KF(1)) / r4KF(0) < 0.05 Then
+            ' Slopes 1.0 and 1.2 give 0.2 and also keep True.
+            If Math.Abs((r4KF(0) - r4KF(1)) / r4KF(0)) < 0.05 Then
                 UMRI_Pfosten_Daten_Drehen = False
             End If
         End If
