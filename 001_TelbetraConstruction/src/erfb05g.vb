@@ -950,7 +950,7 @@ UMRI_Fluegel_10:
 
                     llNStgEX = ALLG_Runden(llErgX(1), 3)
                     llNStgEY = ALLG_Runden(llErgY(1), 3)
-                    If ptUmriss(piAnz).sTyp <> "l" Then
+                    If ptUmriss(l).sTyp <> "l" Then
                         'Punkt muß zwischen den Bogengrenzen liegen
                         If PunktinBogenNeu("O", ptUmriss(l).sTyp.ToString, ptUmriss(l).eMpx, _
                                            ptUmriss(l).eMpy, _
@@ -984,6 +984,10 @@ UMRI_Fluegel_10:
                 If BS0felds(piKnr).typ = "l" And lboSchnitt Then
                     ptUmriss(liAnsNrA).ePx = llNstgEPS1
                     ptUmriss(liAnsNrA).ePy = llNstgEPS2
+                End If
+
+                If (bWinkelKont Or bWinkelNext) And ltNstg1(2).ptr > 0 Then
+                    BSbogen(ltNstg1(2).ptr).kz = "F"
                 End If
 
                 If bWinkelKont Then
@@ -1084,6 +1088,9 @@ UMRI_Fluegel_10:
                         End If
                     End If
                 End If
+            End If
+            If ptUmriss(1).sTyp <> "l" Then
+                BSbogen(ltNstg1(2).ptr).kz = "F"
             End If
             UMRI_ALLG_VorgKurs(False, piAnz, ptUmriss)
         End If   'vorhandenes Korrekturelement
@@ -1415,6 +1422,9 @@ UMRI_Fluegel_10:
                     End If
                 End If
             End If   'Verschiebungsschnitt
+            If ptUmriss(liAnsNrA2).sTyp <> "l" Then
+                BSbogen(ltNstg1(2).ptr).kz = "F"
+            End If
             UMRI_ALLG_VorgKurs(False, piAnz, ptUmriss)
         End If 'vorhandenes Korrekturelement
         csFehlerzeile = liFehlerzeileAlt
