@@ -947,6 +947,7 @@ Public Module erfb07g
         'Seite I:     BS0aufd.kz = 0 oder 1
         'Seite II:    BS0aufd.kz = 0 oder 128
         For k = 1 To 2
+            ilSatz = String.Empty
             ilZuganginBykz = (Asc_C(BS0aufd(piIdx).kz) And ilBykz(k))
             ilLage = BS0aufd(piIdx).vbptr(k)
 
@@ -1457,14 +1458,15 @@ AnschlussFestgestellt:
                     Schnittlinielinie(ilKoord_ilSprosseR_sp.ax, ilKoord_ilSprosseR_sp.ay, ilKoord_ilSprosseR_sp.ex, ilKoord_ilSprosseR_sp.ey, ilKoord_Winkelhalbierende.ax, ilKoord_Winkelhalbierende.ay, ilKoord_Winkelhalbierende.ex, ilKoord_Winkelhalbierende.ey, ilX, ilY, False)
                 Else
                     ilBogPtr = BSspr(ilKreuzPtr).ptrbogen(ilAnsichtGS(1))
-                    Schnittkreislinie(ilKoord_Winkelhalbierende.ax, ilKoord_Winkelhalbierende.ay, ilKoord_Winkelhalbierende.ex, ilKoord_Winkelhalbierende.ey, BSbogen(ilBogPtr).mpx, BSbogen(ilBogPtr).mpy, BSbogen(ilBogPtr).radius, ilXx(1), ilYy(1), ilXx(2), ilYy(2), 1, 0, 0, 0, 0, False, 0.01)
+                    If Schnittkreislinie(ilKoord_Winkelhalbierende.ax, ilKoord_Winkelhalbierende.ay, ilKoord_Winkelhalbierende.ex, ilKoord_Winkelhalbierende.ey, BSbogen(ilBogPtr).mpx, BSbogen(ilBogPtr).mpy, BSbogen(ilBogPtr).radius, ilXx(1), ilYy(1), ilXx(2), ilYy(2), 1, 0, 0, 0, 0, False, 0.01) > 0 Then
 
-                    If AbstandAnachB(ptDaten(piLageAE).ePx(ilAnsichtGS(0)), ptDaten(piLageAE).ePy(ilAnsichtGS(0)), ilXx(1), ilYy(1)) < AbstandAnachB(ptDaten(piLageAE).ePx(ilAnsichtGS(0)), ptDaten(piLageAE).ePy(ilAnsichtGS(0)), ilXx(2), ilYy(2)) Then
-                        ilX = ilXx(1)
-                        ilY = ilYy(1)
-                    Else
-                        ilX = ilXx(2)
-                        ilY = ilYy(2)
+                        If AbstandAnachB(ptDaten(piLageAE).ePx(ilAnsichtGS(0)), ptDaten(piLageAE).ePy(ilAnsichtGS(0)), ilXx(1), ilYy(1)) < AbstandAnachB(ptDaten(piLageAE).ePx(ilAnsichtGS(0)), ptDaten(piLageAE).ePy(ilAnsichtGS(0)), ilXx(2), ilYy(2)) Then
+                            ilX = ilXx(1)
+                            ilY = ilYy(1)
+                        Else
+                            ilX = ilXx(2)
+                            ilY = ilYy(2)
+                        End If
                     End If
                 End If
                 If ilEinbindeGehrung Then
@@ -1472,7 +1474,7 @@ AnschlussFestgestellt:
                     UMRI_SeiteAufnehmen(ptDaten(2).ePx(2), ptDaten(2).ePy(2), False, "l", 0, piAnz, ptUmriss, 0, 0, True, ptDaten(piLageAE).bSprGehrung)
                 Else
                     UMRI_SeiteAufnehmen(ilX, ilY, False, "l", 0, piAnz, ptUmriss, 0, 0, True, ptDaten(piLageAE).bSprGehrung)
-                    UMRI_SeiteAufnehmen(ptDaten(2).ePx(2), ptDaten(2).ePy(2), False, BSspr(ilKreuzPtr).typ(1).Value, ilBogPtr, piAnz, ptUmriss, ptDaten(1).iAnsSnr(1), 0, True, ptDaten(piLageAE).bSprGehrung)
+                    UMRI_SeiteAufnehmen(ptDaten(2).ePx(2), ptDaten(2).ePy(2), False, BSspr(ilKreuzPtr).typ(1).Value, ilBogPtr, piAnz, ptUmriss, ptDaten(2).iAnsSnr(2), 0, True, ptDaten(piLageAE).bSprGehrung)
                 End If
 
             End If
