@@ -642,6 +642,8 @@ Public Module erfb11g
                 End If
             End If
         End If
+        ' bogen Schliessen durch mpx mpy vorher entwerten
+        If ptUmriss(1).sTyp <> "l" Then BSbogen(tBerechseite(2).ptr).kz = "F"
         csFehlerzeile = iFehlerzeileAlt
     End Sub
 
@@ -889,6 +891,8 @@ Public Module erfb11g
                 End If
             End If
         End If
+        ' bogen Schliessen durch mpx mpy vorher entwerten
+        If ptUmriss(iRchtSeit).sTyp <> "l" Then BSbogen(tBerechseite(2).ptr).kz = "F"
         csFehlerzeile = iFehlerzeileAlt
     End Sub
 
