@@ -114,7 +114,7 @@ Public Module erfmod0
                 sKey = sWort.TrimEnd()
 
                 pi = InStr(sKey, "#") - 1 'bis # rueckwaerts kopieren
-                If pi <= 0 Then pi = 1
+                If pi <= 0 Then pi = Len(sKey)
 
                 psTexte(piAnz) = RTrim(Left(sKey, pi))
             End If
