@@ -63,6 +63,7 @@ Public Sub ALLG_FEHL_auswerten(Optional ByRef piAktionWiederholen As Short = 0)
         If (((Asc_C(xtFehler(ig).sKz) And 99) = 2 AndAlso xtFehler(ig).iAnz < 2) Or _
             ((Asc_C(xtFehler(ig).sKz) And 99) = 32 And (xiProgramm = 2 Or bFehlerAnzeigen))) Then
 
+            iAnzMeldTexte = 0
             ' nur im Auswertungsmodul erfolgt die Unterscheidung zw. Warn- und Fehlermeldungen
             If (Asc_C(xtFehler(ig).sKz) And 99) = 32 Then
                 iFehlerTyp = 2
