@@ -991,7 +991,7 @@ Public Module erfz05
                         Else
                             xs(2) = s1.ex : ys(2) = s1.ey
                         End If
-                        If FehlerbeiSchnitt("i2", sx1, sy1, sx1 + e, sy1 + d, s1, ptr2, 0, 0, _
+                        If FehlerbeiSchnitt("i2", sx1, sy1, sx1 + e, sy1 + d, s2, ptr2, 0, 0, _
                                                                     dr2, xs(3), ys(3)) Then
                             csFehlerzeile = alt_csFehlerzeile : Return m_empty
                         End If
