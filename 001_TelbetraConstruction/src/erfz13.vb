@@ -452,7 +452,7 @@ Public Module erfz13
                 End If
             ElseIf dQW = 0 Then
                 Schnittkreiskreis = 1
-                peXS1 = CSng(dMpx1 + dRad1)
+                peXS1 = CSng(dMpx1 + Sign(dMpx2 - dMpx1) * dRad1)
                 peYS1 = dMpy1
                 peXS2 = peXS1
                 peYS2 = peYS1
@@ -576,7 +576,7 @@ Public Module erfz13
             fXs2 = pdAx
             fQDet = pdRadius * pdRadius - (pdAx - pdMpx) * (pdAx - pdMpx)
             'Korrektur numerischer Phänomene
-            If System.Math.Abs(fQDet) < 1.0# Then fQDet = 0
+            If (fQDet < 0 AndAlso System.Math.Abs(fQDet) < 1.0#) OrElse (fQDet >= 0 AndAlso fQDet < peSchranke) Then fQDet = 0
             If fQDet < 0 Then
                 Schnittkreislinie = 0
                 csFehlerzeile = iAlt_Err
