@@ -138,8 +138,8 @@ Public Module erfz14
         Dim i1 As Integer, i2 As Integer, i3 As Integer, j1 As Integer, j2 As Integer
         Dim rmx As Integer, rlg As Integer
 
-        ' Ten spare cells per axis, because lgx and lgy are rounded and an end point can land a
-        ' few cells past schweite.
+        ' Ten spare cells per axis. lgx and lgy are rounded up, so end points stay within
+        ' schweite.
         schwz = schweite + 10
         Dim feld(schwz, schwz) As Short
         ' Line tracing steps 0.8 of a cell, less than one cell, so consecutive samples never skip
@@ -189,6 +189,8 @@ Public Module erfz14
         ' 10.
         lgx = (mx - minx) / schweite
         lgy = (May - miny) / schweite
+        If lgx > 0 And lgx * schweite < mx - minx Then lgx = lgx + 1
+        If lgy > 0 And lgy * schweite < May - miny Then lgy = lgy + 1
         ' Below about half a unit per cell the size rounds to 0 and would divide by zero below. A
         ' fixed 5 by 5 box at the first segment's start is returned instead.
         If lgx = 0 Or lgy = 0 Then ' *** fuer kleine oeffungen
@@ -274,7 +276,7 @@ Public Module erfz14
                     Else
                         ' Same as above in rising y, with x taken back from the line equation.
                         If s(j).koord.ay > s(j).koord.ey Then ' ist notwendig zum Aufzeichnen der Punkte
-                            j2 = (s(j).koord.ay - miny) / lgy
+                            j2 = (s(j).koord.ay - miny) \ lgy
                             Swap(s(j).koord.ax, s(j).koord.ex)
                             Swap(s(j).koord.ay, s(j).koord.ey)
                         End If
@@ -415,7 +417,7 @@ Public Module erfz14
         Dim ztrx As Short, ztry As Short
 
         ' Distance of the best square's middle to the raster middle. It starts at 100 and is set
-        ' back to 100 whenever a larger square is found.
+        ' to the new square's distance whenever a larger square is found.
         ztrx = 100
         ztry = 100
         mitte = piSchweite \ 2
@@ -508,8 +510,8 @@ Public Module erfz14
                     'Wenn groesse Lg > maxlg dann die Diagonale ersetzen mit maxgr=lg sowie den
                     'parameter ermitteln.
                     If lg > maxlg Then
-                        ztrx = 100
-                        ztry = 100
+                        ztrx = Math.Abs(mitte - (ox + (lg - 1) \ 2))
+                        ztry = Math.Abs(mitte - (oy + (lg - 1) \ 2))
                         mx = ox
                         my = oy
                         maxlg = lg
