@@ -214,7 +214,8 @@ Public Module erfz18
         liOld = csFehlerzeile
         csFehlerzeile = CInt(klModulID + 4)
 
-        Call Formeloperator(liPos2, psTerm, llOp)
+        lsHelp = Replace(Replace(Replace(Replace(psTerm, "E+", "E?"), "E-", "E?"), "D+", "D?"), "D-", "D?")
+        Call Formeloperator(liPos2, lsHelp, llOp)
         lsEnd = LTrim(Str(Val(psTerm)))
 
         ' The loop ends when no operator is left or the term already equals its own numeric form.
@@ -273,7 +274,13 @@ Public Module erfz18
             ' Rechnung aufloesen
             Select Case llOp
                 Case 1
-                    ldOP1 = ldOP1 ^ ldOP2
+                    ' A minus taken from a subtraction ("5-2^2") is not part of the base.
+                    If ldOP1 < 0 AndAlso Len(lsTermBefore) > 0 AndAlso _
+                        InStr("1234567890.", Right(lsTermBefore, 1)) > 0 Then
+                        ldOP1 = -((-ldOP1) ^ ldOP2)
+                    Else
+                        ldOP1 = ldOP1 ^ ldOP2
+                    End If
                 Case 2
                     ldOP1 = (ldOP1 * ldOP2)
                 Case 3
@@ -311,7 +318,10 @@ Public Module erfz18
                     End If
             End Select
             ' Formelinhalt baden
-            If ldOP1 <> 0 Then
+            If ldOP1 > 0 AndAlso Len(lsTermBefore) > 0 AndAlso _
+                InStr("1234567890.", Right(lsTermBefore, 1)) > 0 Then
+                psTerm = lsTermBefore & "+" & LTrim(Str(ldOP1)) & lsTermAfter
+            ElseIf ldOP1 <> 0 Then
                 psTerm = lsTermBefore & LTrim(Str(ldOP1)) & _
                     lsTermAfter
             Else
@@ -521,7 +531,7 @@ Public Module erfz18
                 Else
                     ' psVariablen must list each name followed by a space, including the last one.
                     ' A token with any character other than a digit or "." must be found there.
-                    If InStr(psVariablen, lsNeu & " ") Then
+                    If InStr(" " & psVariablen, " " & lsNeu & " ") Then
                     Else
                         piFehler = 4
                         csFehlerzeile = liOld
