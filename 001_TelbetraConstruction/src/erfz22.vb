@@ -708,9 +708,9 @@ Public Module erfz22
         keDY = (peEy - peAy)
         keLen = System.Math.Sqrt(keDX * keDX + keDY * keDY)
 
-        ' Coincident end points give no arc, so False is returned and the output arguments are
-        ' left unchanged.
-        If keLen < 0.00001 Then
+        ' Coincident end points or a zero bulge give no arc, so False is returned and the output
+        ' arguments are left unchanged.
+        If keLen < 0.00001 Or peBulge = 0 Then
             csFehlerzeile = keFehlerzeile_alt
             ALLG_BogenAusBulge = False
             Exit Function
