@@ -220,11 +220,11 @@ Public Module erfz24
 
         'teilung bei bedarf in bogenteile
         For i = 1 To piAnzSeiten
-            If (ptSeite(ptr(i)).ken = "i" Or ptSeite(ptr(i)).ken = "k") Then
-                If ptSeite(ptr(i)).bGesperrt = False Then
+            If (ptSeite(i).ken = "i" Or ptSeite(i).ken = "k") Then
+                If ptSeite(i).bGesperrt = False Then
                     ' piAnzSeiten grows through ByRef, but a For bound is read only once, so sides
                     ' appended here are not visited in this loop.
-                    PIF_BogenTeilung(piAnzSeiten, ptr(i), ptSeite, ptr)
+                    PIF_BogenTeilung(piAnzSeiten, i, ptSeite, ptr)
                 End If
             End If
         Next i
@@ -339,6 +339,9 @@ Public Module erfz24
                     ' vonp2 is removed from the ring and p2 stays put, so the next triangle starts
                     ' from the same corner.
                     csPoint(p2).nach = NachP2
+                    If vonp2 = i Then
+                        i = p2
+                    End If
                     'dreieck eliminiert, p2 bleibt
                     gueltig = True
                 End If
