@@ -617,7 +617,7 @@ Partial Public Module erfz27
                 If BSidps(j).pnr1 = piPfNr(i) Then
                     '--------------- angrenzende Feldseite suchen links 
                     If InStr(sLageDurchLR(BSidps(j).iLageDurchLR), psKurs) > 0 Then
-                        If ALLG_AnliegendeFeldseite_Ident_Ok(piIdx, ptKoord) Then
+                        If ALLG_AnliegendeFeldseite_Ident_Ok(BSidps(j).pnr2, ptKoord) Then
                             MBPF_Richtung_SonderAnpassung_Ident_Hinzu(BSidps(j).pnr2, piAnz, piPfNr)
                         End If
                     End If
@@ -625,7 +625,7 @@ Partial Public Module erfz27
                     '--------------------- Anliegende Wand Feldseite suchen rechts 
                     If BSidps(j).pnr2 = piPfNr(i) Then
                         If InStr(sLageDurchLR(BSidps(j).iLageDurchLR), psKurs) > 0 Then
-                            If ALLG_AnliegendeFeldseite_Ident_Ok(piIdx, ptKoord) Then
+                            If ALLG_AnliegendeFeldseite_Ident_Ok(BSidps(j).pnr1, ptKoord) Then
                                 MBPF_Richtung_SonderAnpassung_Ident_Hinzu(BSidps(j).pnr1, piAnz, piPfNr)
                             End If
                         End If
