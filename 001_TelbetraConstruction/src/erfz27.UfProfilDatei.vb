@@ -469,7 +469,7 @@ Get_DataRoutine:
 							' The result is a bit set where 0 means no pivot sash. Here it is
 							' 16+8+4+1 = 29.
 							iReturn = 2 ^ 4 + 2 ^ 3 + 2 ^ 2 + 2 ^ 0
-							If ALLG_PivotProfil(1) = False Then iReturn = 0
+							If ALLG_PivotProfil(BSfeldueb(piFeldNr).fptr(1)) = False Then iReturn = 0
 						End If
 					Else
 						iPtrFirst = BSfeldueb(piFeldNr).fptr(1) : iFptr = iPtrFirst
