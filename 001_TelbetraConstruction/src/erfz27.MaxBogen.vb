@@ -674,7 +674,7 @@ Partial Public Module erfz27
 
             For liZaehler = 1 To BS1fz.einlf
                 If BS1einlf(liZaehler) > 0 AndAlso BS1einl(BS1einlf(liZaehler)).kz <> "F" AndAlso (Asc_C(BS1einl(BS1einlf(liZaehler)).kz) And 8) = 0 Then
-                    If BS1einl(liZaehler).zwnr = liZwNr Then
+                    If BS1einl(BS1einlf(liZaehler)).zwnr = liZwNr Then
                         If pbToolbarSetzen Then
                             piBitwert = piBitwert Or 1
                             ' Only the first matching insert is recorded, because Exit For ends
