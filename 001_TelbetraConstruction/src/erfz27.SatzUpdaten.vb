@@ -26,7 +26,7 @@ Partial Public Module erfz27
 
             For z = 1 To BS0z.rahmupd
                 If BS0bldupd(z).typ = "L" And BS0bldupd(z).idnr1 = piPnr And
-                   BS0bldupd(z).idnr3 = sRahmName Then
+                   BS0bldupd(z).idnr2 = Chr(piTeilNr) And BS0bldupd(z).idnr3 = sRahmName Then
                     ' Only entries whose ptr(1) shares at least one bit with piWas are reset, so
                     ' several kinds can be cleared in one call.
                     If (BS0bldupd(z).ptr(1) And piWas) > 0 Then
