@@ -471,7 +471,6 @@ Fehler:
             For iJ = iI + 1 To iAnzPrs
                 If prstab(iTmp(iI)).ay < prstab(iTmp(iJ)).ay Then
                     Swap(iTmp(iI), iTmp(iJ))
-                    Exit For
                 End If
             Next iJ
         Next iI
