@@ -90,7 +90,7 @@ Partial Module erfz27
 
         tEinlauf = BS1felds(iPtr).einlg.Clone()
         Schnittlinielinie(tHilfslinie.ax, tHilfslinie.ay, tHilfslinie.ex, tHilfslinie.ey, tEinlauf.ax, tEinlauf.ay, tEinlauf.ex, tEinlauf.ey, eSchnittX, eSchnittY, False)
-        If PunktinStrecke(tEinlauf.ax, tEinlauf.ay, tEinlauf.ex, tEinlauf.ay, eSchnittX, eSchnittY, False, 0, False) Then
+        If PunktinStrecke(tEinlauf.ax, tEinlauf.ay, tEinlauf.ex, tEinlauf.ey, eSchnittX, eSchnittY, False, 0, False) Then
             ' An intersection within 10 of either end of the inlet line counts as no second
             ' segment.
             If AbstandAnachB(tEinlauf.ax, tEinlauf.ay, eSchnittX, eSchnittY) < 10 Or AbstandAnachB(tEinlauf.ex, tEinlauf.ey, eSchnittX, eSchnittY) < 10 Then
