@@ -1005,6 +1005,9 @@ Partial Public Module erfz27
             For BldF_SnrBf = 1 To BS1z.aufdf
                 ' Zero entries in BS1aufdf are skipped, as are Aufdopplungen with kz bit 8 set.
                 If BS1aufdf(BldF_SnrBf) > 0 AndAlso (Asc_C(BS1aufd(BS1aufdf(BldF_SnrBf)).kz) And 8) = 0 Then
+                    j = 0
+                    ReDim tAufrufListe(1)    'ZURÜCKSETZEN
+                    Call Initialize(Of UfWertErmittlungProfil)(tAufrufListe)
                     If BS1zwbld(BS1aufd(BS1aufdf(BldF_SnrBf)).snr).yLage < 3 Then
                         sSeitenTyp = 2
                     Else
@@ -1077,8 +1080,8 @@ Partial Public Module erfz27
             Next
         End If
 
-        ' Also runs for AluPlus when bUfAufdKoppAuswerten is off.
-        If CSaftmerk.material.IsAluPlus OrElse (CSaftmerk.material.IsAluminumOrPlastics AndAlso SSKvorbeleg(1).bUfAufdKoppAuswerten) Then
+        ' Runs for AluPlus when the block above has not already evaluated the couplings.
+        If CSaftmerk.material.IsAluPlus AndAlso Not (CSaftmerk.material.IsAluminumOrPlastics AndAlso SSKvorbeleg(1).bUfAufdKoppAuswerten) Then
             For BldF_SnrBf = 1 To BS1kz.kpu
                 If BS1koppueb(BldF_SnrBf).anzt > 2 Then
                     j = 0
