@@ -418,7 +418,7 @@ Partial Public Module erfz27
                 iLage = ptAnlfL(piIdxL).iFeldSeite
                 If ptAnlfL(piIdxL).iFeldNr = 0 Then
                     iSnr = Nachfolgerzwbld(iLage, 2, BS1zwbld)
-                    tSchLA = BS1zwbld(iSnr).aussen.Clone
+                    tSchLA = BS1zwbld(iSnr).innen.Clone
                 Else
                     iSnr = Vorgaengerflg(iLage, 4, BS1felds)
                     ' A value above 1000 addresses BS1prs at that value minus 1000, for example
