@@ -449,7 +449,7 @@ Beginn:
           With BSidbp(i)
             If .pnr = piPnr Then
               k = k + 1
-              mibldnr(k) = .bldnr
+              If k <= 2 Then mibldnr(k) = .bldnr
             End If
           End With
         Next i
