@@ -114,7 +114,7 @@ Public Module erfz99
             For i = gtInOutStatus.lPos To gtInOutStatus.lBytes Step 2
                 ' The last two-byte character closes the line even without CR LF, so a final line
                 ' with no line end is still returned. The count includes that character.
-                If i = gtInOutStatus.lBytes + 1 - 2 Then ' wegen Byte-Doppelung  (2003-03-18)
+                If i >= gtInOutStatus.lBytes - 2 Then ' wegen Byte-Doppelung  (2003-03-18)
                     bFound = True
                     siZeichenZahl = i - gtInOutStatus.lPos + 2
                 Else
@@ -125,9 +125,9 @@ Public Module erfz99
                         gyInOutPuffer(i + 1) = 0
                     End If
 
-                    ' Positions passed to ALLG_ByteInString are the array index plus one.
-                    ALLG_ByteInString(False, False, lsZeichEreinzeln, i + 1, 2, gyInOutPuffer)
-                    ALLG_ByteInString(False, False, lsZeichPaar, i + 1 + 2, 2, gyInOutPuffer)
+                    ' Positions passed to ALLG_ByteInString are the array index plus one, counted in bytes (absolute).
+                    ALLG_ByteInString(False, False, lsZeichEreinzeln, i + 1, 2, gyInOutPuffer, 0, True)
+                    ALLG_ByteInString(False, False, lsZeichPaar, i + 1 + 2, 2, gyInOutPuffer, 0, True)
                     If lsZeichEreinzeln = vbCr And lsZeichPaar = vbLf Then
                         bFound = True
                         siZeichenZahl = i - gtInOutStatus.lPos
@@ -138,7 +138,7 @@ Public Module erfz99
                     If siZeichenZahl = 0 Then
                         lsZeichen = ""
                     Else
-                        ALLG_ByteInString(True, False, lsZeichen, gtInOutStatus.lPos + 1, siZeichenZahl, gyInOutPuffer)
+                        ALLG_ByteInString(True, False, lsZeichen, gtInOutStatus.lPos + 1, siZeichenZahl, gyInOutPuffer, 0, True)
                     End If
 
                     ' Skips the four bytes of the two-byte CR and LF. Example: lPos 2, text "AB"
@@ -210,9 +210,15 @@ Public Module erfz99
         gtInOutStatus.bEOF = True
 
         ' gtInoutStatus.lBytes ermitteln
-        FileOpen(1, psDatei, OpenMode.Input)
-        gtInOutStatus.lBytes = LOF(1)
-        FileClose(1)
+        Dim liFreeFile As Integer = FreeFile()
+        Try
+            FileOpen(liFreeFile, psDatei, OpenMode.Input)
+        Catch ex As Exception
+            csFehlerzeile = slModulId
+            Return
+        End Try
+        gtInOutStatus.lBytes = LOF(liFreeFile)
+        FileClose(liFreeFile)
 
         If gtInOutStatus.lBytes > 0 Then
             Try
@@ -377,7 +383,7 @@ Public Module erfz99
         For i = 1 To type.Length - 1 Step 1
             typesize = type(i).SizeOf()
 
-            If (type(i).Serialize()(((i - 1) * typesize)) = 70) Then
+            If (type(i).Serialize()(0) = 70) Then
                 anzahl = i
                 Exit For
             End If
