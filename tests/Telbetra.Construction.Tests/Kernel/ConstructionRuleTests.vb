@@ -119,6 +119,30 @@ Namespace Kernel
             Assert.Equal("12/2/", tProf(1).sListeAufbauNr)
         End Sub
 
+        ''' <summary>
+        ''' REV_KoordinatenzverbBldBld: ein Rundbogen (Mitte 500/1000, Radius 500, Breite 60) trifft
+        ''' am Anfang die Innenlinie x = 80 des linken Rahmens; die Innenecke liegt oben auf dem Bogen.
+        ''' </summary>
+        <Fact>
+        Public Sub BogenTrifftInnenlinieImBogen()
+            CSaftmerk.achsmass = 0
+            ReDim BSbogen(1) : Utility.Initialize(BSbogen)
+            BSbogen(1).mpx = 500 : BSbogen(1).mpy = 1000 : BSbogen(1).radius = 500
+            Dim tBld(2) As Tblendrahmen
+            Utility.Initialize(tBld)
+            tBld(1).typ = "i"c : tBld(1).ptr = 1 : tBld(1).breite = 60 : tBld(1).vbptr(1) = 1
+            tBld(1).aussen.ax = 0 : tBld(1).aussen.ay = 1000 : tBld(1).aussen.ex = 1000 : tBld(1).aussen.ey = 1000
+            tBld(2).typ = "l"c
+            tBld(2).innen.ax = 80 : tBld(2).innen.ay = 0 : tBld(2).innen.ex = 80 : tBld(2).innen.ey = 1200
+            Dim tZverb(1) As Tzverbindung
+            Utility.Initialize(tZverb)
+
+            erf331.REV_KoordinatenzverbBldBld("A", 1, 1, 2, tBld, tZverb)
+
+            Assert.Equal(80.0, tBld(1).innen.ax, 1)
+            Assert.Equal(1131.15, tBld(1).innen.ay, 2)
+        End Sub
+
     End Class
 
 End Namespace
