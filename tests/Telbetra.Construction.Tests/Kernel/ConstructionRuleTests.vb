@@ -143,6 +143,42 @@ Namespace Kernel
             Assert.Equal(1131.15, tBld(1).innen.ay, 2)
         End Sub
 
+        ''' <summary>
+        ''' STPK_durchPf: der untere Rahmen (Mitte y = 30) läuft an seinem Ende durch den senkrechten
+        ''' Pfosten 1 (Achse x = 500, schon als durchlaufend markiert, aber ohne Teilprofile); der
+        ''' Pfosten wird bei y = 30 in zwei Teile geteilt, statt dass die Suche nie endet.
+        ''' </summary>
+        <Fact>
+        Public Sub DurchlaufenderPfostenOhneTeileWirdGeteilt()
+            ReDim prstab(1) : prstab(1) = New prssatz()
+            ReDim SSKhpv(0) : Utility.Initialize(SSKhpv)
+            ReDim SSKhp(0) : Utility.Initialize(SSKhp)
+            BSstpz(1) = New TSTPzaehler()
+            ReDim BSteiltpf(0) : Utility.Initialize(BSteiltpf)
+            ReDim BSpfaustlg(0) : Utility.Initialize(BSpfaustlg)
+            Dim tZ As New Tzaehler()
+            Dim tBld(2) As Tblendrahmen
+            Utility.Initialize(tBld)
+            tBld(1).kz = ChrW(0) : tBld(1).snr = 1 : tBld(1).wptr = 2
+            tBld(1).aussen.ax = 0 : tBld(1).aussen.ex = 1000
+            tBld(1).innen.ay = 60 : tBld(1).innen.ex = 1000 : tBld(1).innen.ey = 60
+            tBld(2).kz = ChrW(0) : tBld(2).snr = 1001 : tBld(2).wptr = 1
+            Dim tPrs(1) As Tprs
+            Utility.Initialize(tPrs)
+            tPrs(1).kz = ChrW(0) : tPrs(1).jz = ChrW(2) : tPrs(1).breite = 80
+            tPrs(1).koord.ax = 500 : tPrs(1).koord.ex = 500 : tPrs(1).koord.ey = 1000
+            Dim tIverb(0) As Tiverbindung
+            Utility.Initialize(tIverb)
+            Dim tUpd(0) As Trahmenupdate
+            Utility.Initialize(tUpd)
+
+            Dim t As Task = Task.Run(Sub() erf335.STPK_durchPf(1, 2, False, tZ, tBld, tPrs, tIverb, tUpd))
+
+            Assert.True(t.Wait(10000))
+            Assert.Equal(2S, BSstpz(1).iAnzPf)
+            Assert.Equal(30.0F, BSpfaustlg(1).koord.ey)
+        End Sub
+
     End Class
 
 End Namespace
