@@ -168,6 +168,26 @@ Namespace Kernel
             Assert.Equal("A1", BSsprbenutzer(1).tWiener(1).sSystemFarbeAussenKey)
         End Sub
 
+        <Fact>
+        Public Sub Einzel100MittigZuGeraderSprosse()
+            ' Sprosse 1 (Benutzer 1) mit Seiten x = 485 und x = 515; mitfeld nennt Benutzer 1, erste Sprosse.
+            BSz.sprosse = 1
+            ReDim BSspr(1) : Utility.Initialize(BSspr)
+            BSspr(1).ptrben = 1 : BSspr(1).kurs = "1"c
+            BSspr(1).typ(1) = "l" : BSspr(1).typ(2) = "l"
+            BSspr(1).seiteLiRe(1).ax = 485 : BSspr(1).seiteLiRe(1).ex = 485 : BSspr(1).seiteLiRe(1).ey = 1200
+            BSspr(1).seiteLiRe(2).ax = 515 : BSspr(1).seiteLiRe(2).ex = 515 : BSspr(1).seiteLiRe(2).ey = 1200
+            Dim t As New SprossenEingabe()
+            t.mitfeld = ChrW(1) & ChrW(0) & ChrW(1) & ChrW(0)
+            t.breite(1) = 20
+            Dim k(2) As neukoord : Utility.Initialize(k)
+            Dim g As New neukoord()
+
+            Assert.Equal(0S, SPR_B_Einzel100(t, k, g))
+            Assert.Equal("l"c, k(1).typ)
+            Assert.Equal(500.0F, g.ax, 3)
+        End Sub
+
     End Class
 
 End Namespace
