@@ -1,5 +1,6 @@
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
+Imports System.Threading.Tasks
 Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
@@ -177,6 +178,45 @@ Namespace Kernel
             Assert.True(t.Wait(10000))
             Assert.Equal(2S, BSstpz(1).iAnzPf)
             Assert.Equal(30.0F, BSpfaustlg(1).koord.ey)
+        End Sub
+
+        ''' <summary>
+        ''' STPK_durchBl: trifft das Profil eine schon geteilte Seite auf einem Teil, das als geteilt
+        ''' gilt, aber keinen eigenen Eintrag hat, endet die Suche bei diesem Teil.
+        ''' </summary>
+        <Fact>
+        Public Sub DurchbindungEndetAnTeilOhneEintrag()
+            ' Profil 1 senkrecht bei x = 500 trifft Seite 1 (innen y = 80); Seite 1 ist schon in
+            ' Teil 1 (x 0 bis 600) und Teil 2 geteilt, Teil 1 ist markiert.
+            ReDim prstab(1)
+            prstab(1) = New prssatz()
+            prstab(1).nr1 = 1
+            Dim z As New Tzaehler()
+            Dim bld(1) As Tblendrahmen : Utility.Initialize(bld)
+            bld(1).typ = "l"c : bld(1).jz = ChrW(1)
+            bld(1).innen.ay = 80 : bld(1).innen.ex = 1000 : bld(1).innen.ey = 80
+            bld(1).aussen.ex = 1000
+            Dim prs(1) As Tprs : Utility.Initialize(prs)
+            prs(1).kz = ChrW(0) : prs(1).vbptr(1) = 1
+            prs(1).koord.ax = 500 : prs(1).koord.ex = 500 : prs(1).koord.ey = 1200
+            Dim iverb(1) As Tiverbindung : Utility.Initialize(iverb)
+            iverb(1).tnr(1) = 1
+            Dim zverb(0) As Tzverbindung : Utility.Initialize(zverb)
+            Dim upd(0) As Trahmenupdate : Utility.Initialize(upd)
+            BSstpz(1).iAnzTbl = 1 : BSstpz(1).iAnzBl = 2
+            ReDim BSteiltbl(1) : Utility.Initialize(BSteiltbl)
+            BSteiltbl(1).iEckNr = 2 : BSteiltbl(1).iGetSeite = 1 : BSteiltbl(1).iUrSeite = 1
+            BSteiltbl(1).iTeil(1) = 1 : BSteiltbl(1).iTeil(2) = 2
+            ReDim BSblaustlg(2) : Utility.Initialize(BSblaustlg)
+            BSblaustlg(1).jz = ChrW(1)
+            BSblaustlg(1).innen.ay = 80 : BSblaustlg(1).innen.ex = 600 : BSblaustlg(1).innen.ey = 80
+            ReDim SSKhpv(0) : Utility.Initialize(SSKhpv)
+            ReDim SSKhp(0) : Utility.Initialize(SSKhp)
+
+            Dim tLauf As Task = Task.Run(Sub() erf335.STPK_durchBl(1001S, 1S, False, z, bld, prs, iverb, zverb, upd))
+
+            Assert.True(tLauf.Wait(10000))
+            Assert.Equal(1001S, BSteiltbl(2).iGetSeite)
         End Sub
 
     End Class
