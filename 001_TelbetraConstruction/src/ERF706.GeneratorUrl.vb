@@ -74,7 +74,7 @@ Partial Public Module erf706
 
         psUrl += "?token=" & psToken & "&transkey=" & psTransKey
 
-        psUrl += "&kommission=" & sKommission
+        psUrl += "&kommission=" & FLLG_UrlWert(sKommission)
         psUrl += "&modus=" & psModus
 
         psUrl += "&language=" & Anfuehrungszeichen(gsLangKey) _
@@ -92,7 +92,7 @@ Partial Public Module erf706
         psUrl += "&rabattfaktor=" & MakeString(gtTuerKonfiguratorInfo(piIdxKonf).dRabattFaktor)
         psUrl += "&zuschlag=" & MakeString(gtTuerKonfiguratorInfo(piIdxKonf).dZuAbschlagFaktor)
 
-        psUrl += "&clerk=" & CSaftmerk.bearbeiter.Value
+        psUrl += "&clerk=" & FLLG_UrlWert(CSaftmerk.bearbeiter.Value)
 
         psUrl += "&modelle=["
 
@@ -140,7 +140,7 @@ Partial Public Module erf706
                 psUrl += "blr_farbeaussen: " & Anfuehrungszeichen(sColorFrameInner(0)) & ","
                 psUrl += "flr_farbeinnen: " & Anfuehrungszeichen(sColorFrillInner(1)) & ","
                 psUrl += "flr_farbeaussen: " & Anfuehrungszeichen(sColorFrillInner(0)) & ","
-                psUrl += "posnr: " & Anfuehrungszeichen(ptBearb(i).sPos) & ","
+                psUrl += "posnr: " & Anfuehrungszeichen(FLLG_UrlWert(ptBearb(i).sPos)) & ","
                 psUrl += "oeffnungsrichtung: " & Anfuehrungszeichen(sOpenSide) & ","
                 psUrl += "din: " & Anfuehrungszeichen(sDin) & ","
 
@@ -309,7 +309,7 @@ Partial Public Module erf706
 
         psUrl += "?token=" & psToken & "&transkey=" & psTransKey & "&session_token=" & psSessionKey
 
-        psUrl += "&kommission=" & sKommission
+        psUrl += "&kommission=" & FLLG_UrlWert(sKommission)
 
         psUrl += "&logo=5"
 
@@ -318,7 +318,7 @@ Partial Public Module erf706
 
         psUrl += "&sw=TELBETRA"
 
-        psUrl += "&clerk=" & CSaftmerk.bearbeiter.Value
+        psUrl += "&clerk=" & FLLG_UrlWert(CSaftmerk.bearbeiter.Value)
 
         psUrl += "&profil=" & CSaftmerk.sHerstellerKunst
 
@@ -378,7 +378,7 @@ Partial Public Module erf706
                 End If
 
                 psUrl += "{modellid : " & Anfuehrungszeichen(sModellnr) & ","
-                psUrl += "pos : " & Anfuehrungszeichen(ptBearb(i).sPos) & ","
+                psUrl += "pos : " & Anfuehrungszeichen(FLLG_UrlWert(ptBearb(i).sPos)) & ","
                 psUrl += "din : " & Anfuehrungszeichen(sDin) & ","
 
                 If ptBearb(i).iFuellArt = EFuellungsArt.BEIDSEITIG Then
