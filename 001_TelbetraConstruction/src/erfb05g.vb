@@ -1275,7 +1275,7 @@ UMRI_Fluegel_10:
                     llNStgEY = ALLG_Runden(llERGY(1), 3)
 
 
-                    If ptUmriss(2).sTyp <> "l" Then
+                    If ptUmriss(j).sTyp <> "l" Then
                         'Punkt muß zwischen den Bogengrenzen liegen
                         If PunktinBogenNeu("O", ptUmriss(j).sTyp.ToString, ptUmriss(j).eMpx, _
                                            ptUmriss(j).eMpy, _
