@@ -1311,6 +1311,10 @@ UMRI_Fluegel_10:
                     ptUmriss(1).ePy = llNstgEPS2
                 End If
 
+                If (bWinkelKont Or bWinkelNext) And ltNstg1(2).ptr > 0 Then
+                    BSbogen(ltNstg1(2).ptr).kz = "F"
+                End If
+
                 If bWinkelKont Then
 
                     piAnz = piAnz + 1
