@@ -1486,6 +1486,7 @@ GefundenBldTb:
                     End If
                 End If
             End If
+            If Not ptUmriss(1).sTyp = "l" Then BSbogen(bSNO(2).ptr).kz = "F" 'zweiten Bogenpunkt löschen
             ' The links are rebuilt, since sides may have been added or moved.
             Call UMRI_ALLG_VorgKurs(False, piAnz, ptUmriss)
         End If
@@ -1799,6 +1800,7 @@ GefundenBldTb:
                     End If
                 End If
             End If
+            If Not ptUmriss(iIdx).sTyp = "l" Then BSbogen(bSNO(2).ptr).kz = "F" 'zweiten Bogenpunkt löschen
             Call UMRI_ALLG_VorgKurs(False, piAnz, ptUmriss)
         End If
 
