@@ -129,6 +129,7 @@ Public Module erfb06g
         End If
         iHigh = UBound(BS0iverb)
         For il2Seite = 1 To 2
+            sStrEck = String.Empty
             iVerb = BS0einl(piIdx).vbptr(il2Seite)
             ' An invalid connection pointer copies nothing, and that side keeps its initialised
             ' values.
