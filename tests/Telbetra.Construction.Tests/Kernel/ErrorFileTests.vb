@@ -61,6 +61,24 @@ Namespace Kernel
         End Sub
 
         <Fact>
+        Public Sub ExportFehlerOhneExportWiederholtNichtDieVorigeMeldung()
+            ' Fehler 5 bringt eine Zeile; der folgende Beschlagsexport-Fehler 5999 findet keinen
+            ' Export und bringt keine.
+            BSz.iBesExFlg = 0
+            Erfz28.ALLG_FEHL_aufnehmen(2, 1, 0, String.Empty, 5)
+            Erfz28.ALLG_FEHL_aufnehmen(2, 500, 1, String.Empty, 5999)
+            Try
+                erfz04.ALLG_FEHL_auswerten(0S)
+            Catch ex As Exception
+            End Try
+            erfz99.AUFT_close()
+
+            Dim ySatz() As Byte = File.ReadAllBytes(Fehlerdatei())
+            Assert.Equal(New errrecord(ySatz).SizeOf(), ySatz.Length)
+            File.Delete(Fehlerdatei())
+        End Sub
+
+        <Fact>
         Public Sub ObsoleterFehlerMachtFehlerAndererArtNichtZumDoppel()
             ' Aus der Erfassung: ein obsoleter 'X'-Fehler vor einem Dateifehler mit gleicher Klasse,
             ' Id und Nummer; eine Direktmeldung dazu ist ein neuer Fehler.
