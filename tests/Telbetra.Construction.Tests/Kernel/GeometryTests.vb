@@ -1,0 +1,80 @@
+Imports Telbetra.Construction
+Imports Telbetra.Construction.Types
+Imports Telbetra.Framework.ApplicationServices
+Imports Xunit
+
+Namespace Kernel
+
+    ''' <summary>
+    ''' Schnittpunkte, Formeln und Mausrechteck an kleinen Eingaben ohne Server geprüft.
+    ''' </summary>
+    ' The kernel keeps its state in module globals, so these classes never run in parallel.
+    <Collection("Kernel globals")>
+    Public Class GeometryTests
+
+        Public Sub New()
+            If ApplicationProxy.Current Is Nothing Then
+                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Schnittkreiskreis: berühren sich zwei Kreise und liegt der zweite links, liegt der
+        ''' Berührpunkt links vom ersten Mittelpunkt.
+        ''' </summary>
+        <Fact>
+        Public Sub BeruehrpunktLinksLiegenderKreis()
+            Dim x1, y1, x2, y2 As Single
+            ' Kreis 1 um (10|0), Kreis 2 um (0|0,2), beide Radius 5
+            Assert.Equal(1S, erfz13.Schnittkreiskreis(10, 0, 5, 0, 0.2, 5, x1, y1, x2, y2, 1, False, 0.5))
+            Assert.Equal(5.0F, x1)
+        End Sub
+
+        ''' <summary>
+        ''' Schnittkreislinie: eine senkrechte Linie knapp innerhalb des Kreisrands schneidet ihn zweimal.
+        ''' </summary>
+        <Fact>
+        Public Sub SenkrechteNahemRandSchneidetZweimal()
+            Dim x1, y1, x2, y2 As Single
+            ' Kreis um (0|0) mit Radius 5,05, Linie x = 5: halbe Sehne 0,71
+            Assert.Equal(2S, erfz13.Schnittkreislinie(5, -10, 5, 10, 0, 0, 5.05, x1, y1, x2, y2, 1, 0, 0, 0, 0, False, 0.01F))
+            Assert.Equal(0.709, y1, 2)
+        End Sub
+
+        ''' <summary>
+        ''' RechneFormel: Potenz vor Subtraktion, Exponentform einer Klammer und ein negativer
+        ''' Faktor hinter einer Subtraktion.
+        ''' </summary>
+        <Theory>
+        <InlineData("5-2^2", 1.0)>
+        <InlineData("(0.00001)+1", 1.00001)>
+        <InlineData("3-2*(0-4)", 11.0)>
+        Public Sub FormelRechnetVorzeichenRichtig(sFormel As String, dErwartet As Double)
+            erfz18.RechneFormel(sFormel)
+            Assert.Equal(dErwartet, Val(sFormel), 5)
+        End Sub
+
+        ''' <summary>
+        ''' GMR_mausrechteck: ein Quadrat von 17 x 17 bei Schweite 12 gibt ein Rechteck in seinem Inneren.
+        ''' </summary>
+        <Fact>
+        Public Sub KleinesQuadratGibtInneresRechteck()
+            Dim x() As Single = {100, 117, 117, 100}
+            Dim y() As Single = {100, 100, 117, 117}
+            Dim s(4) As mausrechteck
+            s(0) = New mausrechteck()
+            For i As Integer = 1 To 4
+                s(i) = New mausrechteck()
+                s(i).ken = "l"
+                s(i).koord.ax = x(i - 1) : s(i).koord.ay = y(i - 1)
+                s(i).koord.ex = x(i Mod 4) : s(i).koord.ey = y(i Mod 4)
+            Next
+            Dim koord As New echtkoord()
+            erfz14.GMR_mausrechteck(4S, s, 12S, koord)
+            Assert.InRange(koord.ax, 101.0F, 116.0F)
+            Assert.InRange(koord.ex, koord.ax + 1, 116.0F)
+        End Sub
+
+    End Class
+
+End Namespace
