@@ -219,6 +219,22 @@ Namespace Kernel
             Assert.Equal(1001S, BSteiltbl(2).iGetSeite)
         End Sub
 
+        ''' <summary>
+        ''' ALLG_PruefeBockVersetzt: ein Profil, das in drei Rahmen steht, ist kein Bock aus zwei Rahmen
+        ''' und gilt als nicht versetzt.
+        ''' </summary>
+        <Fact>
+        Public Sub ProfilInDreiRahmenIstKeinVersetzterBock()
+            BSiz.idpp = 0
+            BSiz.idbp = 3
+            ReDim BSidbp(3) : Utility.Initialize(BSidbp)
+            For i As Short = 1 To 3
+                BSidbp(i).pnr = 1 : BSidbp(i).bldnr = i
+            Next
+
+            Assert.False(erfz27.ALLG_PruefeBockVersetzt(1S))
+        End Sub
+
     End Class
 
 End Namespace
