@@ -235,6 +235,53 @@ Namespace Kernel
             Assert.False(erfz27.ALLG_PruefeBockVersetzt(1S))
         End Sub
 
+        ''' <summary>
+        ''' SPR_feldseitenptraufheben: eine Seite mit Winkelhalter am Anfang (kz Bit 8) gibt den
+        ''' Winkelhalter frei, nicht die Eckverbindung mit derselben Nummer.
+        ''' </summary>
+        <Fact>
+        Public Sub SeiteLoeschenGibtWinkelhalterFrei()
+            ReDim BS1averb(1) : Utility.Initialize(BS1averb)
+            ReDim BS1akverb(1) : Utility.Initialize(BS1akverb)
+            BS1averb(1).kz = Chr(0) : BS1akverb(1).kz = Chr(0)
+            ReDim BSvssprfeldseite(1) : Utility.Initialize(BSvssprfeldseite)
+            BSvssprfeldseite(1).kz = Chr(8)
+            BSvssprfeldseite(1).vbptr(1) = 1
+
+            erf660.SPR_feldseitenptraufheben(1)
+
+            Assert.Equal("F"c, BS1akverb(1).kz)
+            Assert.Equal(Chr(0), BS1averb(1).kz)
+        End Sub
+
+        ''' <summary>
+        ''' SPR_VSR_verbaufheben: ein aufgehobener Winkelhalter ist wieder frei.
+        ''' </summary>
+        <Fact>
+        Public Sub WinkelhalterAufhebenGibtSatzFrei()
+            ReDim BS1akverb(1) : Utility.Initialize(BS1akverb)
+            BS1akverb(1).kz = Chr(0)
+
+            erf660.SPR_VSR_verbaufheben(1, 8)
+
+            Assert.Equal("F"c, BS1akverb(1).kz)
+        End Sub
+
+        ''' <summary>
+        ''' FLLG_PruefeStatikProdukt_NachMapping: nach dem ersten gefundenen Produkt der Liste wird
+        ''' auch das zweite noch gefunden.
+        ''' </summary>
+        <Fact>
+        Public Sub ZweitesGemapptesProduktWirdGefunden()
+            ReDim gtGlasProdukt(2) : Utility.Initialize(gtGlasProdukt)
+            gtGlasProdukt(1).sLieferant = "L1" : gtGlasProdukt(1).sProdukt = "P1"
+            gtGlasProdukt(2).sLieferant = "L2" : gtGlasProdukt(2).sProdukt = "P2"
+            gsGemappteGlasprodukte = Chr(2) & "L1" & Chr(1) & "P1" & Chr(2) & "L2" & Chr(1) & "P2" & Chr(2) & "L3" & Chr(1) & "P3"
+
+            Assert.True(erf706.FLLG_PruefeStatikProdukt_NachMapping(1))
+            Assert.True(erf706.FLLG_PruefeStatikProdukt_NachMapping(2))
+        End Sub
+
     End Class
 
 End Namespace

@@ -6,7 +6,8 @@ Imports Xunit
 Namespace Kernel
 
     ''' <summary>
-    ''' Schnittpunkte, Formeln und Mausrechteck an kleinen Eingaben ohne Server geprüft.
+    ''' Schnittpunkte, Formeln, Mausrechteck, sichtbare Panzerstrecken zwischen Sprossen und die
+    ''' Parallelprüfung der Pfostenenden an kleinen Eingaben ohne Server geprüft.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
@@ -73,6 +74,37 @@ Namespace Kernel
             erfz14.GMR_mausrechteck(4S, s, 12S, koord)
             Assert.InRange(koord.ax, 101.0F, 116.0F)
             Assert.InRange(koord.ex, koord.ax + 1, 116.0F)
+        End Sub
+
+        Private Shared Function Koord(ByVal ax As Single, ByVal ay As Single, ByVal ex As Single, ByVal ey As Single) As echtkoord
+            Dim t As New echtkoord
+            t.ax = ax : t.ay = ay : t.ex = ex : t.ey = ey
+            Return t
+        End Function
+
+        <Fact>
+        Public Sub ZweiteSprosseVerdecktNurEineTeilstrecke()
+            ' Glas 0..1000; Sprosse 1 (400..450) teilt die Linie, Sprosse 2 (450..1000) verdeckt
+            ' das rechte Teilstück ganz: sichtbar bleibt 0..400.
+            Dim tGlas() As echtkoord = {Nothing, Koord(0, 0, 1000, 1000)}
+            Dim tSpr() As echtkoord = {Nothing, Koord(400, 0, 450, 1000), Koord(450, 0, 1000, 1000)}
+            Dim iAnz As Short = 0
+            Dim tStrecke(1) As echtkoord
+            Utility.Initialize(tStrecke)
+
+            erf805.MBRO_SkizzePanzer_ErmittleStrecke(500.0F, 1S, tGlas, 2S, tSpr, iAnz, tStrecke)
+
+            Assert.Equal(1S, iAnz)
+            Assert.Equal(0.0F, tStrecke(1).ax)
+            Assert.Equal(400.0F, tStrecke(1).ex)
+        End Sub
+
+        <Fact>
+        Public Sub PfostenendenMitSteigung1Und12SindNichtParallel()
+            ' Anfänge 0/0 und 100/100 (Steigung 1,0), Enden 0/0 und 100/120 (Steigung 1,2).
+            Dim tKoord() As echtkoord = {Nothing, Koord(0, 0, 0, 0), Koord(100, 100, 100, 120)}
+
+            Assert.True(erfb04g.UMRI_Pfosten_Daten_Drehen(tKoord))
         End Sub
 
     End Class
