@@ -666,8 +666,6 @@ Partial Module erf290
         ' Innenverbindung
         ' eck(2)
 
-        lsEckvb = ""
-
         For liI = 1 To 2
             lsEckvb = ""
 

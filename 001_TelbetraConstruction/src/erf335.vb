@@ -215,9 +215,6 @@ Partial Public Module erf335
                         Next c
                     End If
                 Next i
-                If i <= BSstpz(1).iAnzTbl Then
-                    Continue Do
-                End If
                 If iDurchNr = iVorher Then
                     Exit Do
                 End If
