@@ -614,55 +614,55 @@ Public NotInheritable Class TEinzelSprosse
         ' shares no array with this record. tNorm, typ and feldnr are cloned, and tKlinkpunkt and
         ' seiteLiRe go through Utility.Clone rather than Array.Copy. A field added to the class
         ' must also be copied here.
-        Dim obj2 As TEinzelSprosse = New TEinzelSprosse
-        obj2.kz = Me.kz
-        obj2.kztyp = Me.kztyp
-        obj2.typ = Me.typ.Clone
-        obj2.kurs = Me.kurs
+        Dim copy As TEinzelSprosse = New TEinzelSprosse
+        copy.kz = Me.kz
+        copy.kztyp = Me.kztyp
+        copy.typ = Me.typ.Clone
+        copy.kurs = Me.kurs
         ' The feldnr setter rebuilds the value at length 5 in any case, so the clone keeps that
         ' length.
-        obj2.feldnr = Me.feldnr.Clone
-        obj2.iLfdNrFS = Me.iLfdNrFS
-        obj2.ptrben = Me.ptrben
-        obj2.iPtrBenLz = Me.iPtrBenLz
-        obj2.iPtrBenAkt = Me.iPtrBenAkt
-        obj2.iIdx5 = Me.iIdx5
-        obj2.breite = Me.breite
-        obj2.eDicke = Me.eDicke
-        Array.Copy(Me.eGlasDicke, obj2.eGlasDicke, Me.eGlasDicke.Length)
-        Utility.Clone(Me.tKlinkpunkt, obj2.tKlinkpunkt)
-        Array.Copy(Me.iKnotenNr, obj2.iKnotenNr, Me.iKnotenNr.Length)
-        Array.Copy(Me.iAnkerNr, obj2.iAnkerNr, Me.iAnkerNr.Length)
-        Array.Copy(Me.iTeilVerbinden, obj2.iTeilVerbinden, Me.iTeilVerbinden.Length)
-        Array.Copy(Me.bAnkerPunkt, obj2.bAnkerPunkt, Me.bAnkerPunkt.Length)
-        Array.Copy(Me.bKlinkschnitt, obj2.bKlinkschnitt, Me.bKlinkschnitt.Length)
-        Array.Copy(Me.bSeite3InAnkerpunkt, obj2.bSeite3InAnkerpunkt, Me.bSeite3InAnkerpunkt.Length)
-        obj2.bLzAktionWurdeGedreht = Me.bLzAktionWurdeGedreht
-        obj2.tNorm = Me.tNorm.Clone
-        Utility.Clone(Me.seiteLiRe, obj2.seiteLiRe)
+        copy.feldnr = Me.feldnr.Clone
+        copy.iLfdNrFS = Me.iLfdNrFS
+        copy.ptrben = Me.ptrben
+        copy.iPtrBenLz = Me.iPtrBenLz
+        copy.iPtrBenAkt = Me.iPtrBenAkt
+        copy.iIdx5 = Me.iIdx5
+        copy.breite = Me.breite
+        copy.eDicke = Me.eDicke
+        Array.Copy(Me.eGlasDicke, copy.eGlasDicke, Me.eGlasDicke.Length)
+        Utility.Clone(Me.tKlinkpunkt, copy.tKlinkpunkt)
+        Array.Copy(Me.iKnotenNr, copy.iKnotenNr, Me.iKnotenNr.Length)
+        Array.Copy(Me.iAnkerNr, copy.iAnkerNr, Me.iAnkerNr.Length)
+        Array.Copy(Me.iTeilVerbinden, copy.iTeilVerbinden, Me.iTeilVerbinden.Length)
+        Array.Copy(Me.bAnkerPunkt, copy.bAnkerPunkt, Me.bAnkerPunkt.Length)
+        Array.Copy(Me.bKlinkschnitt, copy.bKlinkschnitt, Me.bKlinkschnitt.Length)
+        Array.Copy(Me.bSeite3InAnkerpunkt, copy.bSeite3InAnkerpunkt, Me.bSeite3InAnkerpunkt.Length)
+        copy.bLzAktionWurdeGedreht = Me.bLzAktionWurdeGedreht
+        copy.tNorm = Me.tNorm.Clone
+        Utility.Clone(Me.seiteLiRe, copy.seiteLiRe)
         ' Array.Copy treats both 3 by 3 arrays as nine elements in the same row-major order, so
         ' each element stays in its place.
-        Array.Copy(Me.verbindung, obj2.verbindung, Me.verbindung.Length)
-        Array.Copy(Me.ptrbogen, obj2.ptrbogen, Me.ptrbogen.Length)
-        obj2.gptr9 = Me.gptr9
-        obj2.iAnzA = Me.iAnzA
-        obj2.iPtrA = Me.iPtrA
-        obj2.iAnzI = Me.iAnzI
-        obj2.iPtrI = Me.iPtrI
-        obj2.iAnzV = Me.iAnzV
-        obj2.iPtrV = Me.iPtrV
-        obj2.iAnzAlu = Me.iAnzAlu
-        obj2.iPtrAlu = Me.iPtrAlu
-        Array.Copy(Me.iPtrEA, obj2.iPtrEA, Me.iPtrEA.Length)
-        Array.Copy(Me.iPtrDV, obj2.iPtrDV, Me.iPtrDV.Length)
-        Array.Copy(Me.iAnzEABG, obj2.iAnzEABG, Me.iAnzEABG.Length)
-        Array.Copy(Me.iPtrEABG, obj2.iPtrEABG, Me.iPtrEABG.Length)
-        Array.Copy(Me.iAnzDVBG, obj2.iAnzDVBG, Me.iAnzDVBG.Length)
-        Array.Copy(Me.iPtrDVBG, obj2.iPtrDVBG, Me.iPtrDVBG.Length)
-        Array.Copy(Me.iPtrZP, obj2.iPtrZP, Me.iPtrZP.Length)
-        obj2.iPtrWiener = Me.iPtrWiener
-        Array.Copy(Me.ySperreLose, obj2.ySperreLose, Me.ySperreLose.Length)
-        Return obj2
+        Array.Copy(Me.verbindung, copy.verbindung, Me.verbindung.Length)
+        Array.Copy(Me.ptrbogen, copy.ptrbogen, Me.ptrbogen.Length)
+        copy.gptr9 = Me.gptr9
+        copy.iAnzA = Me.iAnzA
+        copy.iPtrA = Me.iPtrA
+        copy.iAnzI = Me.iAnzI
+        copy.iPtrI = Me.iPtrI
+        copy.iAnzV = Me.iAnzV
+        copy.iPtrV = Me.iPtrV
+        copy.iAnzAlu = Me.iAnzAlu
+        copy.iPtrAlu = Me.iPtrAlu
+        Array.Copy(Me.iPtrEA, copy.iPtrEA, Me.iPtrEA.Length)
+        Array.Copy(Me.iPtrDV, copy.iPtrDV, Me.iPtrDV.Length)
+        Array.Copy(Me.iAnzEABG, copy.iAnzEABG, Me.iAnzEABG.Length)
+        Array.Copy(Me.iPtrEABG, copy.iPtrEABG, Me.iPtrEABG.Length)
+        Array.Copy(Me.iAnzDVBG, copy.iAnzDVBG, Me.iAnzDVBG.Length)
+        Array.Copy(Me.iPtrDVBG, copy.iPtrDVBG, Me.iPtrDVBG.Length)
+        Array.Copy(Me.iPtrZP, copy.iPtrZP, Me.iPtrZP.Length)
+        copy.iPtrWiener = Me.iPtrWiener
+        Array.Copy(Me.ySperreLose, copy.ySperreLose, Me.ySperreLose.Length)
+        Return copy
     End Function
 
 End Class

@@ -63,11 +63,11 @@ Public NotInheritable Class TEntwaesserungDuebelsystem
 
     ' Methods
     Public Function Clone() As TEntwaesserungDuebelsystem Implements ISimpleCloneable(Of TEntwaesserungDuebelsystem).Clone
-        Dim obj2 As TEntwaesserungDuebelsystem = New TEntwaesserungDuebelsystem
-        obj2.sEntwaesserung = Me.sEntwaesserung.Clone
-        obj2.sDuebel = Me.sDuebel.Clone
-        Array.Copy(Me.iPtr, obj2.iPtr, Me.iPtr.Length)
-        Return obj2
+        Dim copy As TEntwaesserungDuebelsystem = New TEntwaesserungDuebelsystem
+        copy.sEntwaesserung = Me.sEntwaesserung.Clone
+        copy.sDuebel = Me.sDuebel.Clone
+        Array.Copy(Me.iPtr, copy.iPtr, Me.iPtr.Length)
+        Return copy
     End Function
 
 End Class

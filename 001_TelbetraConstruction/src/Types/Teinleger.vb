@@ -450,47 +450,47 @@ Public NotInheritable Class Teinleger
         ' of sharing the originals. tNorm and eck are cloned for the same reason, and the value
         ' fields are copied directly. A field added to the class must also be copied here, or the
         ' clone keeps its default.
-        Dim obj2 As Teinleger = New Teinleger
-        obj2.bGeteilt = Me.bGeteilt
-        obj2.bAusgabeITF = Me.bAusgabeITF
-        obj2.kz = Me.kz
-        obj2.ebene = Me.ebene
-        obj2.rang = Me.rang
-        obj2.sEbeneBis = Me.sEbeneBis
-        obj2.sRangBis = Me.sRangBis
-        obj2.iChange = Me.iChange
-        obj2.zwnr = Me.zwnr
-        obj2.anfecke = Me.anfecke
-        obj2.endecke = Me.endecke
-        obj2.breite = Me.breite
-        obj2.eDicke = Me.eDicke
-        obj2.eSoAlu = Me.eSoAlu
-        obj2.eGlasDicke = Me.eGlasDicke
-        obj2.tNorm = Me.tNorm.Clone
-        obj2.iSprNr = Me.iSprNr
-        obj2.iUrIdx = Me.iUrIdx
-        obj2.iTeilNr = Me.iTeilNr
-        obj2.iVstWas = Me.iVstWas
-        obj2.iVstIdx = Me.iVstIdx
-        obj2.iNrER = Me.iNrER
-        obj2.stdptr = Me.stdptr
-        obj2.iStdA = Me.iStdA
-        obj2.iStdI = Me.iStdI
-        obj2.iStdB = Me.iStdB
-        obj2.iSchicht = Me.iSchicht
-        Array.Copy(Me.vbptr, obj2.vbptr, Me.vbptr.Length)
-        Array.Copy(Me.iEckNr, obj2.iEckNr, Me.iEckNr.Length)
-        obj2.eck = Me.eck.Clone
-        obj2.tptr = Me.tptr
-        obj2.iPtrEA = Me.iPtrEA
-        obj2.iPtrDV = Me.iPtrDV
-        obj2.iAnzEABG = Me.iAnzEABG
-        obj2.iPtrEABG = Me.iPtrEABG
-        obj2.iAnzDVBG = Me.iAnzDVBG
-        obj2.iPtrDVBG = Me.iPtrDVBG
-        obj2.iPtrZP = Me.iPtrZP
-        obj2.ySperreLose = Me.ySperreLose
-        Return obj2
+        Dim copy As Teinleger = New Teinleger
+        copy.bGeteilt = Me.bGeteilt
+        copy.bAusgabeITF = Me.bAusgabeITF
+        copy.kz = Me.kz
+        copy.ebene = Me.ebene
+        copy.rang = Me.rang
+        copy.sEbeneBis = Me.sEbeneBis
+        copy.sRangBis = Me.sRangBis
+        copy.iChange = Me.iChange
+        copy.zwnr = Me.zwnr
+        copy.anfecke = Me.anfecke
+        copy.endecke = Me.endecke
+        copy.breite = Me.breite
+        copy.eDicke = Me.eDicke
+        copy.eSoAlu = Me.eSoAlu
+        copy.eGlasDicke = Me.eGlasDicke
+        copy.tNorm = Me.tNorm.Clone
+        copy.iSprNr = Me.iSprNr
+        copy.iUrIdx = Me.iUrIdx
+        copy.iTeilNr = Me.iTeilNr
+        copy.iVstWas = Me.iVstWas
+        copy.iVstIdx = Me.iVstIdx
+        copy.iNrER = Me.iNrER
+        copy.stdptr = Me.stdptr
+        copy.iStdA = Me.iStdA
+        copy.iStdI = Me.iStdI
+        copy.iStdB = Me.iStdB
+        copy.iSchicht = Me.iSchicht
+        Array.Copy(Me.vbptr, copy.vbptr, Me.vbptr.Length)
+        Array.Copy(Me.iEckNr, copy.iEckNr, Me.iEckNr.Length)
+        copy.eck = Me.eck.Clone
+        copy.tptr = Me.tptr
+        copy.iPtrEA = Me.iPtrEA
+        copy.iPtrDV = Me.iPtrDV
+        copy.iAnzEABG = Me.iAnzEABG
+        copy.iPtrEABG = Me.iPtrEABG
+        copy.iAnzDVBG = Me.iAnzDVBG
+        copy.iPtrDVBG = Me.iPtrDVBG
+        copy.iPtrZP = Me.iPtrZP
+        copy.ySperreLose = Me.ySperreLose
+        Return copy
     End Function
 
 End Class
