@@ -24,10 +24,10 @@ Public NotInheritable Class Std2DGetEntwDuebsystemeService
         request.ParentWindowHandle = SingletonBase(Of SystemSettings).Instance.ParentWindowHandle.Handle
 
         ' The gateway call is outside any Collect scope.
-        Dim ausgabe67 = gateway.GetEntwDuebSysteme(request)
+        Dim entwDuebSysteme = gateway.GetEntwDuebSysteme(request)
 
 
-        Dim result = ausgabe67.GetEntwSysteme()
+        Dim result = entwDuebSysteme.GetEntwSysteme()
         Dim count As Short
         If result IsNot Nothing Then
             ' CShort throws OverflowException if a list holds more than 32767 entries.
@@ -50,7 +50,7 @@ Public NotInheritable Class Std2DGetEntwDuebsystemeService
         End If
 
 
-        Dim systems = ausgabe67.GetDuebSysteme()
+        Dim systems = entwDuebSysteme.GetDuebSysteme()
         If systems IsNot Nothing Then
             count = CShort(systems.Count)
 
