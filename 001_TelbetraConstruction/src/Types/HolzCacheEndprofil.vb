@@ -107,7 +107,7 @@ Namespace Types
       ''' </summary>
       Public Sub New()
          'initialize
-         Utility.Initialize(bWschiene, CBool(False))
+         Utility.Initialize(bWschiene, False)
          Utility.Initialize(sParam, String.Empty)
       End Sub
 

@@ -43,7 +43,7 @@ Public NotInheritable Class UMStaffelpreis
         End Get
         Set(ByVal value As Byte10)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_sKey = CType(value, Byte10)
+            m_sKey = value
         End Set
     End Property
 

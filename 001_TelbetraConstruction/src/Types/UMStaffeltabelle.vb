@@ -41,7 +41,7 @@ Public NotInheritable Class UMStaffeltabelle
         End Get
         Set(ByVal value As Byte4)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_eQm = CType(value, Byte4)
+            m_eQm = value
         End Set
     End Property
 
@@ -52,7 +52,7 @@ Public NotInheritable Class UMStaffeltabelle
         End Get
         Set(ByVal value As Byte4)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_ePreis = CType(value, Byte4)
+            m_ePreis = value
         End Set
     End Property
 #End Region
@@ -78,8 +78,8 @@ Public NotInheritable Class UMStaffeltabelle
     Public Function Clone() As UMStaffeltabelle Implements ISimpleCloneable(Of UMStaffeltabelle).Clone
         ' The object initializer assigns through the property setters, which reject Nothing.
         Return New UMStaffeltabelle With
-        {.eQm = CType(eQm.Clone(), Byte4),
-         .ePreis = CType(ePreis.Clone(), Byte4)
+        {.eQm = eQm.Clone(),
+         .ePreis = ePreis.Clone()
         }
     End Function
 #End Region

@@ -84,7 +84,7 @@ Public NotInheritable Class UMsprosseX
             If value Is Nothing Then Throw New ArgumentNullException("value")
             ' The setter keeps the caller's instance, and CType to the same type converts nothing.
             ' That is why Clone clones each field before assigning it.
-            m_typeingabe = CType(value, Byte2)
+            m_typeingabe = value
         End Set
     End Property
 
@@ -168,7 +168,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte5X)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_mitfeld = CType(value, Byte5X)
+            m_mitfeld = value
         End Set
     End Property
 
@@ -197,7 +197,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_segmanz = CType(value, Byte2)
+            m_segmanz = value
         End Set
     End Property
 
@@ -208,7 +208,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte5X)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_segmbreite = CType(value, Byte5X)
+            m_segmbreite = value
         End Set
     End Property
 
@@ -219,7 +219,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As UMsprosseneinzellageX)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_ezlage = CType(value, UMsprosseneinzellageX)
+            m_ezlage = value
         End Set
     End Property
 
@@ -233,7 +233,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte5X)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_feld = CType(value, Byte5X)
+            m_feld = value
         End Set
     End Property
 
@@ -244,7 +244,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_flgid = CType(value, Byte2)
+            m_flgid = value
         End Set
     End Property
 
@@ -255,7 +255,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_iEcke1Nr = CType(value, Byte2)
+            m_iEcke1Nr = value
         End Set
     End Property
 
@@ -266,7 +266,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_iEcke2Nr = CType(value, Byte2)
+            m_iEcke2Nr = value
         End Set
     End Property
 
@@ -277,7 +277,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_iSeite1Nr = CType(value, Byte2)
+            m_iSeite1Nr = value
         End Set
     End Property
 
@@ -288,7 +288,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_iSeite2Nr = CType(value, Byte2)
+            m_iSeite2Nr = value
         End Set
     End Property
 
@@ -299,7 +299,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_iVonseiteNr = CType(value, Byte2)
+            m_iVonseiteNr = value
         End Set
     End Property
 
@@ -402,24 +402,24 @@ Public NotInheritable Class UMsprosseX
     Public Function Clone() As UMsprosseX Implements ISimpleCloneable(Of UMsprosseX).Clone
         Dim output As New UMsprosseX
         output.kz = kz
-        output.typeingabe = CType(typeingabe.Clone(), Byte2)
+        output.typeingabe = typeingabe.Clone()
         Utility.Clone (anzahl, output.anzahl)
         Utility.Clone (variante, output.variante)
         Utility.Clone (breite, output.breite)
         Utility.Clone (profnr, output.profnr)
         Utility.Clone (eckvb, output.eckvb)
-        output.mitfeld = CType(mitfeld.Clone(), Byte5X)
+        output.mitfeld = mitfeld.Clone()
         Utility.Clone (mass, output.mass)
-        output.segmanz = CType(segmanz.Clone(), Byte2)
-        output.segmbreite = CType(segmbreite.Clone(), Byte5X)
-        output.ezlage = CType(ezlage.Clone(), UMsprosseneinzellageX)
-        output.feld = CType(feld.Clone(), Byte5X)
-        output.flgid = CType(flgid.Clone(), Byte2)
-        output.iEcke1Nr = CType(iEcke1Nr.Clone(), Byte2)
-        output.iEcke2Nr = CType(iEcke2Nr.Clone(), Byte2)
-        output.iSeite1Nr = CType(iSeite1Nr.Clone(), Byte2)
-        output.iSeite2Nr = CType(iSeite2Nr.Clone(), Byte2)
-        output.iVonseiteNr = CType(iVonseiteNr.Clone(), Byte2)
+        output.segmanz = segmanz.Clone()
+        output.segmbreite = segmbreite.Clone()
+        output.ezlage = ezlage.Clone()
+        output.feld = feld.Clone()
+        output.flgid = flgid.Clone()
+        output.iEcke1Nr = iEcke1Nr.Clone()
+        output.iEcke2Nr = iEcke2Nr.Clone()
+        output.iSeite1Nr = iSeite1Nr.Clone()
+        output.iSeite2Nr = iSeite2Nr.Clone()
+        output.iVonseiteNr = iVonseiteNr.Clone()
         Utility.Clone (tPos, output.tPos)
         Utility.Clone (iSitz, output.iSitz)
         Utility.Clone (sEckvb, output.sEckvb)

@@ -43,7 +43,7 @@ Public NotInheritable Class UmStandard
         End Get
         Set(ByVal value As FuellungsEingabe)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_tFuEin = CType(value, FuellungsEingabe)
+            m_tFuEin = value
         End Set
     End Property
 
@@ -81,7 +81,7 @@ Public NotInheritable Class UmStandard
         End Get
         Set(ByVal value As FuellungsEingabeZusatz)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            m_tSprosse = CType(value, FuellungsEingabeZusatz)
+            m_tSprosse = value
         End Set
     End Property
 
@@ -121,12 +121,12 @@ Public NotInheritable Class UmStandard
 #Region "ISimpleCloneable(Of UmStandard)"
     Public Function Clone() As UmStandard Implements ISimpleCloneable(Of UmStandard).Clone
         Dim output As New UmStandard
-        output.tFuEin = CType(tFuEin.Clone(), FuellungsEingabe)
+        output.tFuEin = tFuEin.Clone()
         ' Short and Char are value types, so Array.Copy gives the clone arrays that are
         ' independent of this object.
         Array.Copy (iSzr, output.iSzr, iSzr.Length)
         output.sSonder = sSonder.Clone()
-        output.tSprosse = CType(tSprosse.Clone(), FuellungsEingabeZusatz)
+        output.tSprosse = tSprosse.Clone()
         Array.Copy(sStrukSch, output.sStrukSch, sStrukSch.Length)
         Return output
     End Function

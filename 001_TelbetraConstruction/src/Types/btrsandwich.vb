@@ -264,7 +264,7 @@ Namespace Types
             ' when they are filled here.
             Utility.Initialize(Me.iDicke, CType(0, Int16))
             Utility.Initialize(Me.iDeckBreite, CType(0, Int16))
-            Utility.Initialize(Me.ePreis, CType(0.0F, Single))
+            Utility.Initialize(Me.ePreis, 0.0F)
             Utility.Initialize(Me.iStueck, CType(0, Int16))
         End Sub
 

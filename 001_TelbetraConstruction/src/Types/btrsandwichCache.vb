@@ -237,7 +237,7 @@ Namespace Types
         Public Sub New()
             Utility.Initialize(Me.iDicke, CType(0, Int16))
             Utility.Initialize(Me.iDeckBreite, CType(0, Int16))
-            Utility.Initialize(Me.ePreis, CType(0.0F, Single))
+            Utility.Initialize(Me.ePreis, 0.0F)
             Utility.Initialize(Me.iStueck, CType(0, Int16))
             ' Without this, a new record's print lines would be Nothing rather than empty strings.
             Utility.Initialize(Me.sDruckText, String.Empty)
