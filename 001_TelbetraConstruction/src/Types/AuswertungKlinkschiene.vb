@@ -119,7 +119,7 @@ Namespace Types
 
             Finally
                 reader.Flush()
-                DirectCast(reader, System.IO.Stream).Close()
+                reader.Close()
             End Try
 
         End Sub
@@ -165,7 +165,7 @@ Namespace Types
 
             Finally
                 writer.Flush()
-                DirectCast(writer, System.IO.Stream).Close()
+                writer.Close()
             End Try
 
         End Function

@@ -191,7 +191,7 @@ Public NotInheritable Class BS0datei
             ' Flush and Close run even if a read throws, and fields read before the failure keep
             ' their new values.
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -254,7 +254,7 @@ Public NotInheritable Class BS0datei
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result
@@ -329,7 +329,7 @@ Public NotInheritable Class BS0dateiSatz1
 
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -362,7 +362,7 @@ Public NotInheritable Class BS0dateiSatz1
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result

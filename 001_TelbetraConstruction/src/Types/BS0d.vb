@@ -110,7 +110,7 @@ Public NotInheritable Class BlockClass
             ' Flush and Close run even when a read fails. The exception still reaches the caller,
             ' and fields read before the failure keep their new values.
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -153,7 +153,7 @@ Public NotInheritable Class BlockClass
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result
@@ -257,7 +257,7 @@ Public NotInheritable Class BlockDaten
 
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -293,7 +293,7 @@ Public NotInheritable Class BlockDaten
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result
@@ -365,7 +365,7 @@ Public NotInheritable Class BlockEnde
 
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -395,7 +395,7 @@ Public NotInheritable Class BlockEnde
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result
@@ -482,7 +482,7 @@ Public NotInheritable Class BlockSequence
 
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -515,7 +515,7 @@ Public NotInheritable Class BlockSequence
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result

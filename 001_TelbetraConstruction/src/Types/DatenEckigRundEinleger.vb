@@ -52,7 +52,7 @@ Namespace Types
                 Utility.Deserialize(stream, iIdx)
             Finally
                 stream.Flush()
-                DirectCast(stream, Stream).Close()
+                stream.Close()
             End Try
         End Sub
 #End Region
@@ -91,7 +91,7 @@ Namespace Types
                 obj = stream.ToArray()
             Finally
                 stream.Flush()
-                DirectCast(stream, Stream).Close()
+                stream.Close()
             End Try
             Return obj
         End Function

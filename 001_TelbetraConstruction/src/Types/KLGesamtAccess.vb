@@ -64,7 +64,7 @@ Namespace Types
                 ' This runs even when a read throws. The exception still propagates after the
                 ' stream is closed.
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -93,7 +93,7 @@ Namespace Types
                 transformation = stream.ToArray
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return transformation
         End Function
@@ -174,7 +174,7 @@ Namespace Types
                 Utility.Deserialize(stream, eKoppl)
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -215,7 +215,7 @@ Namespace Types
                 transformation = stream.ToArray
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return transformation
         End Function
@@ -282,7 +282,7 @@ Namespace Types
                 Utility.Deserialize(stream, eKoordR)
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -301,7 +301,7 @@ Namespace Types
                 transformation = stream.ToArray
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return transformation
         End Function
@@ -382,7 +382,7 @@ Namespace Types
                 Utility.Deserialize(stream, CType(tKey, ITransformable))
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -419,7 +419,7 @@ Namespace Types
                 transformation = stream.ToArray
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return transformation
         End Function
@@ -824,7 +824,7 @@ Namespace Types
                 Utility.Deserialize(Of Short)(stream, yschnitt)
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -862,7 +862,7 @@ Namespace Types
                 transformation = stream.ToArray
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return transformation
         End Function

@@ -44,7 +44,7 @@ Namespace Types
                 Utility.Deserialize(ar, iBlau)
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
         End Sub
 
@@ -78,7 +78,7 @@ Namespace Types
                 returnValue = ar.ToArray
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
 
             Return returnValue

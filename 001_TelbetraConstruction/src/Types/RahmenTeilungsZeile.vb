@@ -51,7 +51,7 @@ Namespace Types
                 Utility.Deserialize(ar, iNenner)
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
         End Sub
 
@@ -87,7 +87,7 @@ Namespace Types
                 returnValue = ar.ToArray
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
 
             Return returnValue

@@ -79,7 +79,7 @@ Namespace Types
                 Utility.Deserialize(ar, iLieferArtPanzer)
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
         End Sub
 
@@ -128,7 +128,7 @@ Namespace Types
                 returnValue = ar.ToArray
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
 
             Return returnValue

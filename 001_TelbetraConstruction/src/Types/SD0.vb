@@ -635,7 +635,7 @@ Namespace Types
                 arc.Flush()
                 ' Close is called through the Stream type. A Close that ArchiveStream declares
                 ' with Shadows would be bypassed, while an Overrides one still runs.
-                DirectCast(arc, System.IO.Stream).Close()
+                arc.Close()
             End Try
 
         End Sub
@@ -744,7 +744,7 @@ Namespace Types
                 retVal = arc.ToArray()
             Finally
                 arc.Flush()
-                DirectCast(arc, System.IO.Stream).Close()
+                arc.Close()
             End Try
 
             ' This line is reached only when every write succeeded. On a failure the exception

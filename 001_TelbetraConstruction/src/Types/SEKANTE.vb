@@ -147,7 +147,7 @@ Namespace Types
                 source.Deserialize(Me.radius)
             Finally
                 source.Flush()
-                DirectCast(source, Stream).Close()
+                source.Close()
             End Try
         End Sub
 
@@ -167,7 +167,7 @@ Namespace Types
                 Serialize = destination.ToArray
             Finally
                 destination.Flush()
-                DirectCast(destination, Stream).Close()
+                destination.Close()
             End Try
         End Function
 

@@ -109,7 +109,7 @@ Namespace Types
                 source.Deserialize(Me.wink)
             Finally
                 source.Flush()
-                DirectCast(source, Stream).Close()
+                source.Close()
             End Try
         End Sub
 
@@ -151,7 +151,7 @@ Namespace Types
                 Serialize = destination.ToArray
             Finally
                 destination.Flush()
-                DirectCast(destination, Stream).Close()
+                destination.Close()
             End Try
         End Function
     End Class

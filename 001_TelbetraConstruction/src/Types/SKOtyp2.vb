@@ -127,7 +127,7 @@ Namespace Types
                 source.Deserialize(Me.text)
             Finally
                 source.Flush()
-                DirectCast(source, Stream).Close()
+                source.Close()
             End Try
         End Sub
 
@@ -178,7 +178,7 @@ Namespace Types
                 Serialize = destination.ToArray
             Finally
                 destination.Flush()
-                DirectCast(destination, Stream).Close()
+                destination.Close()
             End Try
         End Function
     End Class

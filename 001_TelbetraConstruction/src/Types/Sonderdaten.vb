@@ -145,7 +145,7 @@ Namespace Types
                 source.Deserialize(Me.iDicke)
             Finally
                 source.Flush()
-                DirectCast(source, Stream).Close()
+                source.Close()
             End Try
         End Sub
 
@@ -193,7 +193,7 @@ Namespace Types
                 Serialize = destination.ToArray
             Finally
                 destination.Flush()
-                DirectCast(destination, Stream).Close()
+                destination.Close()
             End Try
         End Function
     End Class

@@ -228,7 +228,7 @@ Namespace Types
             Finally
                 ' Runs even when a read throws, so the reader is always closed.
                 _reader.Flush()
-                CType(_reader, Global.System.IO.Stream).Close()
+                _reader.Close()
             End Try
         End Sub
 
@@ -312,7 +312,7 @@ Namespace Types
                 retval = _writer.ToArray
             Finally
                 _writer.Flush()
-                CType(_writer, Global.System.IO.Stream).Close()
+                _writer.Close()
             End Try
             Return retval
         End Function

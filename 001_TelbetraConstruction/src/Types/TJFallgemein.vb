@@ -77,7 +77,7 @@ Public NotInheritable Class TJFallgemein
         Finally
             ' Closing happens in Finally, so a failed read still releases the stream.
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
     End Sub
 
@@ -131,7 +131,7 @@ Public NotInheritable Class TJFallgemein
             resultData = archiveStream.ToArray
         Finally
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
         Return resultData
     End Function

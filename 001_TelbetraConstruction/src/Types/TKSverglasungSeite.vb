@@ -56,7 +56,7 @@ Namespace Types
                 stream.Deserialize(Me.ySperreLose)
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
         End Sub
 
@@ -108,7 +108,7 @@ Namespace Types
                 res = stream.ToArray()
             Finally
                 stream.Flush()
-                DirectCast(stream, System.IO.Stream).Close()
+                stream.Close()
             End Try
             Return res
         End Function

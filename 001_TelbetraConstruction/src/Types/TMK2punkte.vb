@@ -146,7 +146,7 @@ Namespace Types
             Finally
                 ' Runs even when a read fails, and the exception still reaches the caller.
                 arch.Flush()
-                DirectCast(arch, System.IO.Stream).Close()
+                arch.Close()
             End Try
         End Sub
 
@@ -209,7 +209,7 @@ Namespace Types
                 End With 'arch
             Finally
                 arch.Flush()
-                DirectCast(arch, System.IO.Stream).Close()
+                arch.Close()
             End Try
 
             Return (returnValue)

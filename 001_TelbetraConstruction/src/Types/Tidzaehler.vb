@@ -59,7 +59,7 @@ Public NotInheritable Class Tidzaehler
         Finally
             ' This runs in Finally, so the stream is closed even when reading fails part way.
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
     End Sub
 
@@ -97,7 +97,7 @@ Public NotInheritable Class Tidzaehler
             resultData = archiveStream.ToArray
         Finally
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
         Return resultData
     End Function

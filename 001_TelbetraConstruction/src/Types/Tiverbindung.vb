@@ -115,7 +115,7 @@ Public NotInheritable Class Tiverbindung
             Utility.Deserialize(archiveStream, Me.y)
         Finally
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
     End Sub
 
@@ -156,7 +156,7 @@ Public NotInheritable Class Tiverbindung
             resultData = archiveStream.ToArray
         Finally
             archiveStream.Flush()
-            CType(archiveStream, IO.Stream).Close()
+            archiveStream.Close()
         End Try
         Return resultData
     End Function

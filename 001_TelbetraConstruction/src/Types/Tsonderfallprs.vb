@@ -70,7 +70,7 @@ Public NotInheritable Class Tsonderfallprs
             ' The Finally closes the archive even when a read throws. The exception still reaches
             ' the caller.
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
     End Sub
 
@@ -117,7 +117,7 @@ Public NotInheritable Class Tsonderfallprs
             bytes = archive.ToArray
         Finally
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
         Return bytes
     End Function

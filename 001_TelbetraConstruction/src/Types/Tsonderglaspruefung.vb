@@ -59,7 +59,7 @@ Public NotInheritable Class Tsonderglaspruefung
         Finally
             ' The archive is flushed and closed even when a read throws.
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
     End Sub
 
@@ -91,7 +91,7 @@ Public NotInheritable Class Tsonderglaspruefung
             bytes = archive.ToArray
         Finally
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
         Return bytes
     End Function

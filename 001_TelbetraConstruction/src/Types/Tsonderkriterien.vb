@@ -87,7 +87,7 @@ Public NotInheritable Class Tsonderkriterien
         Finally
             ' The archive is flushed and closed whether or not a read fails.
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
     End Sub
 
@@ -150,7 +150,7 @@ Public NotInheritable Class Tsonderkriterien
             bytes = archive.ToArray
         Finally
             archive.Flush()
-            CType(archive, Stream).Close()
+            archive.Close()
         End Try
         Return bytes
     End Function

@@ -442,7 +442,7 @@ Namespace Types
             ' The Finally closes the stream on success and on failure alike. Any exception still
             ' reaches the caller.
             stream.Flush()
-            DirectCast(stream, System.IO.Stream).Close()
+            stream.Close()
          End Try
       End Sub
 
@@ -562,7 +562,7 @@ Namespace Types
             transformation = tstream.ToArray
          Finally
             tstream.Flush()
-            DirectCast(tstream, System.IO.Stream).Close()
+            tstream.Close()
          End Try
 
          Return transformation

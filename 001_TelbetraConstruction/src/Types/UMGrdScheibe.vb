@@ -100,7 +100,7 @@ Namespace Types
             Utility.Deserialize(stream, Me.bGedreht)
          Finally
             stream.Flush()
-            DirectCast(stream, System.IO.Stream).Close()
+            stream.Close()
          End Try
       End Sub
 
@@ -139,7 +139,7 @@ Namespace Types
             transformation = tstream.ToArray
          Finally
             tstream.Flush()
-            DirectCast(tstream, System.IO.Stream).Close()
+            tstream.Close()
          End Try
 
          Return transformation

@@ -257,7 +257,7 @@ Namespace Types
             Utility.Deserialize(stream, Me.sSystemFarbeInnenKey)
          Finally
             stream.Flush()
-            DirectCast(stream, System.IO.Stream).Close()
+            stream.Close()
          End Try
       End Sub
 
@@ -331,7 +331,7 @@ Namespace Types
             transformation = tstream.ToArray
          Finally
             tstream.Flush()
-            DirectCast(tstream, System.IO.Stream).Close()
+            tstream.Close()
          End Try
 
          Return transformation

@@ -85,7 +85,7 @@ Namespace Types
             Utility.Deserialize(stream, Me.dDicke)
          Finally
             stream.Flush()
-            DirectCast(stream, System.IO.Stream).Close()
+            stream.Close()
          End Try
       End Sub
 
@@ -121,7 +121,7 @@ Namespace Types
             transformation = tstream.ToArray
          Finally
             tstream.Flush()
-            DirectCast(tstream, System.IO.Stream).Close()
+            tstream.Close()
          End Try
 
          Return transformation

@@ -165,7 +165,7 @@ Namespace Types
                 Utility.Deserialize(strm, eFalz)
             Finally
                 strm.Flush()
-                DirectCast(strm, IO.Stream).Close()
+                strm.Close()
             End Try
         End Sub
 
@@ -240,7 +240,7 @@ Namespace Types
                 ret = ms.ToArray
             Finally
                 ms.Flush()
-                DirectCast(ms, IO.Stream).Close()
+                ms.Close()
             End Try
             Return ret
         End Function

@@ -141,7 +141,7 @@ Namespace Types
                 Utility.Deserialize(strm, lspnr)
             Finally
                 strm.Flush()
-                DirectCast(strm, IO.Stream).Close()
+                strm.Close()
             End Try
         End Sub
 
@@ -210,7 +210,7 @@ Namespace Types
                 ret = ms.ToArray
             Finally
                 ms.Flush()
-                DirectCast(ms, IO.Stream).Close()
+                ms.Close()
             End Try
             Return ret
         End Function

@@ -182,7 +182,7 @@ Namespace Types
                 Utility.Deserialize(strm, frei)
             Finally
                 strm.Flush()
-                DirectCast(strm, IO.Stream).Close()
+                strm.Close()
             End Try
         End Sub
 
@@ -262,7 +262,7 @@ Namespace Types
                 ret = ms.ToArray
             Finally
                 ms.Flush()
-                DirectCast(ms, IO.Stream).Close()
+                ms.Close()
             End Try
             Return ret
         End Function

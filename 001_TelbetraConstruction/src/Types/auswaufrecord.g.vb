@@ -2113,7 +2113,7 @@ Namespace Types
       Utility.Deserialize(stream, sFrei)
     Finally
       stream.Flush()
-      DirectCast(stream, System.IO.Stream).Close()
+      stream.Close()
     End Try
   End Sub
 
@@ -2666,7 +2666,7 @@ Namespace Types
       Return stream.ToArray()
     Finally
       stream.Flush()
-      DirectCast(stream, System.IO.Stream).Close()
+      stream.Close()
     End Try
   End Function
 

@@ -304,7 +304,7 @@ Namespace Types
                 Utility.Deserialize(reader, Me.iAusfFlg)
             Finally
                 reader.Flush()
-                DirectCast(reader, System.IO.Stream).Close()
+                reader.Close()
             End Try
         End Sub
 
@@ -390,7 +390,7 @@ Namespace Types
                 Return writer.ToArray
             Finally
                 writer.Flush()
-                DirectCast(writer, System.IO.Stream).Close()
+                writer.Close()
             End Try
         End Function
     End Class

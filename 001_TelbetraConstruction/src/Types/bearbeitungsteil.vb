@@ -181,7 +181,7 @@ Namespace Types
 
             Finally
                 reader.Flush()
-                DirectCast(reader, System.IO.Stream).Close()
+                reader.Close()
             End Try
 
         End Sub
@@ -248,7 +248,7 @@ Namespace Types
 
             Finally
                 writer.Flush()
-                DirectCast(writer, System.IO.Stream).Close()
+                writer.Close()
             End Try
 
         End Function

@@ -230,7 +230,7 @@ Public NotInheritable Class bogeneingabe
 
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
     End Sub
 #End Region ' Methods
@@ -292,7 +292,7 @@ Public NotInheritable Class bogeneingabe
             result = ar.ToArray()
         Finally
             ar.Flush()
-            CType(ar, Stream).Close()
+            ar.Close()
         End Try
 
         Return result

@@ -56,7 +56,7 @@ Namespace Types
                 Utility.Deserialize(stream, Me.folge)
             Finally
                 stream.Flush()
-                DirectCast(stream, Stream).Close()
+                stream.Close()
             End Try
         End Sub
 #End Region
@@ -99,7 +99,7 @@ Namespace Types
                 obj = stream.ToArray()
             Finally
                 stream.Flush()
-                DirectCast(stream, Stream).Close()
+                stream.Close()
             End Try
             Return obj
         End Function

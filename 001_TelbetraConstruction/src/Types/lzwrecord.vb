@@ -1668,7 +1668,7 @@ Namespace Types
                 ' record holds a mix of both.
                 If s IsNot Nothing Then
                     s.Flush()
-                    CType(s, IO.Stream).Close()
+                    s.Close()
                 End If
             End Try
         End Sub
@@ -2128,7 +2128,7 @@ Namespace Types
                 ' Flush and Close run on every path, after ToArray on success.
                 If s IsNot Nothing Then
                     s.Flush()
-                    CType(s, IO.Stream).Close()
+                    s.Close()
                 End If
             End Try
 

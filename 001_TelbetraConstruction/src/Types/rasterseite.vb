@@ -96,7 +96,7 @@ Namespace Types
                 Utility.Deserialize(ar, sTypTgUeb)
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
         End Sub
 
@@ -166,7 +166,7 @@ Namespace Types
                 returnValue = ar.ToArray
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
 
             Return returnValue

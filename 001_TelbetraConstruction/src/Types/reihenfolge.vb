@@ -52,7 +52,7 @@ Namespace Types
                 Utility.Deserialize(ar, snr)
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
         End Sub
 
@@ -86,7 +86,7 @@ Namespace Types
                 returnValue = ar.ToArray
             Finally
                 ar.Flush()
-                CType(ar, System.IO.Stream).Close()
+                ar.Close()
             End Try
 
             Return returnValue

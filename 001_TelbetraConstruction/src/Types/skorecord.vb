@@ -57,7 +57,7 @@ Namespace Types
                 source.Deserialize(Me.daten)
             Finally
                 source.Flush()
-                DirectCast(source, Stream).Close()
+                source.Close()
             End Try
         End Sub
 
@@ -87,7 +87,7 @@ Namespace Types
                 Serialize = destination.ToArray
             Finally
                 destination.Flush()
-                DirectCast(destination, Stream).Close()
+                destination.Close()
             End Try
         End Function
     End Class
