@@ -9,7 +9,7 @@ Imports Xunit
 Namespace Partners
 
     ''' <summary>
-    ''' Fetch, copy and delete of door-leaf configurations (J25) against the partner stand-in that .ci/run
+    ''' Fetch, copy and delete of door-leaf configurations against the partner stand-in that .ci/run
     ''' starts, one partner of each protocol: Norvivex (WCF), Dormenia (SOAP 1.1), DPI (XmlSerializer SOAP).
     ''' One class, so the module tables the jobs fill are never used by two tests at once.
     ''' </summary>
