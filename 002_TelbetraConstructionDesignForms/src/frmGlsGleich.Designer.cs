@@ -62,14 +62,12 @@ namespace Telbetra.Construction.Design.Forms
             this.miGlasTyp = erfz27.AllgClassCopy(piGlasTyp);
             this.miGlasTypen = piGlasTypen;
             base.ShowDialog();
-            bool result;
             if (this.mbAuswahl)
             {
                 piAuswahl = Convert.ToInt16(this.miAuswahl);
                 psAuswahl = this.msAuswahl;
             }
-            result = this.mbAuswahl;
-            return result;
+            return this.mbAuswahl;
         }
 
         private void comGlsGleich_Enter(object eventSender, EventArgs eventArgs)
@@ -88,8 +86,7 @@ namespace Telbetra.Construction.Design.Forms
             this.Top = location.Y - 20;
             this.Left = DesignPanel.conFuellungen.Right;
             this.ComboboxFuellen();
-            bool flag = (this.miAuswahl & 8) > 0;
-            if (flag)
+            if ((this.miAuswahl & 8) > 0)
             {
                 this.optGlsGleichWo[0].Checked = true;
             }
@@ -101,39 +98,33 @@ namespace Telbetra.Construction.Design.Forms
 
         private void ComboboxFuellen()
         {
-            int num = 0;
-            int num2 = 0;
-            num2 = 1;
-            num = 1;
-            int num3 = this.miAnz;
-            for (int i = num; i <= num3; i++)
+            int iAuswahl = 1;
+            for (int i = 1; i <= this.miAnz; i++)
             {
-                bool flag = (string)this.msAuswahl == (string)this.msGlasArt[i];
-                if (flag)
+                if (this.msAuswahl == this.msGlasArt[i])
                 {
-                    num2 = i;
+                    iAuswahl = i;
                 }
                 this.comGlsGleich.Items.Add(this.msGlasArt[i]);
             }
-            this.comGlsGleich.SelectedIndex = num2 - 1;
+            this.comGlsGleich.SelectedIndex = iAuswahl - 1;
         }
 
         private void OnOkClick(object sender, EventArgs e)
         {
-            short num = 0;
+            short iAuswahl = 0;
             this.mbAuswahl = true;
             this.msAuswahl = this.comGlsGleich.Text;
-            num = this.miGlasTyp[this.comGlsGleich.SelectedIndex + 1];
-            bool @checked = this.optGlsGleichWo[0].Checked;
-            if (@checked)
+            iAuswahl = this.miGlasTyp[this.comGlsGleich.SelectedIndex + 1];
+            if (this.optGlsGleichWo[0].Checked)
             {
-                num |= 8;
+                iAuswahl |= 8;
             }
             else
             {
-                num |= 16;
+                iAuswahl |= 16;
             }
-            this.miAuswahl = (int)num;
+            this.miAuswahl = (int)iAuswahl;
             this.Close();
         }
 
@@ -152,8 +143,7 @@ namespace Telbetra.Construction.Design.Forms
         [DebuggerNonUserCode]
         protected override void Dispose(bool Disposing)
         {
-            bool flag = Disposing && this.components != null;
-            if (flag)
+            if (Disposing && this.components != null)
             {
                 this.components.Dispose();
             }

@@ -61,8 +61,7 @@ namespace Telbetra.Construction.Design.Forms
             location = DesignPanel.conFuellungen.PointToScreen(location);
             this.Top = location.Y + 30;
             this.Left = DesignPanel.conFuellungen.Right;
-            bool flag = Publicg.gtBenutzer.iAnzeigeSprGlas == 0;
-            if (flag)
+            if (Publicg.gtBenutzer.iAnzeigeSprGlas == 0)
             {
                 this.optGlsOption[0].Checked = true;
             }
@@ -70,8 +69,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 this.optGlsOption[1].Checked = true;
             }
-            bool flag2 = Publicg.gtBenutzer.bF1GlasSortiert;
-            if (flag2)
+            if (Publicg.gtBenutzer.bF1GlasSortiert)
             {
                 this.optGlsSort[1].Checked = true;
             }
@@ -79,8 +77,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 this.optGlsSort[0].Checked = true;
             }
-            bool flag3 = Publicg.gtBenutzer.iOptGlasVermZoomFeld == 0;
-            if (flag3)
+            if (Publicg.gtBenutzer.iOptGlasVermZoomFeld == 0)
             {
                 this.optGlsVerm[0].Checked = true;
             }
@@ -92,8 +89,7 @@ namespace Telbetra.Construction.Design.Forms
 
         private void OnOkClick(object sender, EventArgs e)
         {
-            bool @checked = this.optGlsOption[0].Checked;
-            if (@checked)
+            if (this.optGlsOption[0].Checked)
             {
                 Publicg.gtBenutzer.iAnzeigeSprGlas = 0;
             }
@@ -101,8 +97,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 Publicg.gtBenutzer.iAnzeigeSprGlas = 1;
             }
-            bool checked2 = this.optGlsSort[0].Checked;
-            if (checked2)
+            if (this.optGlsSort[0].Checked)
             {
                 Publicg.gtBenutzer.bF1GlasSortiert = false;
             }
@@ -110,8 +105,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 Publicg.gtBenutzer.bF1GlasSortiert = true;
             }
-            bool checked3 = this.optGlsVerm[0].Checked;
-            if (checked3)
+            if (this.optGlsVerm[0].Checked)
             {
                 Publicg.gtBenutzer.iOptGlasVermZoomFeld = 0;
             }
@@ -136,8 +130,7 @@ namespace Telbetra.Construction.Design.Forms
         [DebuggerNonUserCode]
         protected override void Dispose(bool Disposing)
         {
-            bool flag = Disposing && this.components != null;
-            if (flag)
+            if (Disposing && this.components != null)
             {
                 this.components.Dispose();
             }
