@@ -80,21 +80,21 @@ namespace Telbetra.Construction.Design.Forms
         {
             // Each rejection path leaves this at 0, and the form still closes.
             this.miIdx = 0;
-            bool flag = false;
-            flag = true;
+            bool bSpeichern = false;
+            bSpeichern = true;
             string name = Strings.Trim(this.comFarbSave.Text);
             short msgno = 0;
             if (name == string.Empty)
             {
                 Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x241, false);
                 erfz04.ALLG_FEHL_auswerten(ref msgno);
-                flag = false;
+                bSpeichern = false;
             }
             else if ((name == Public60.gsStandardFarbSchema) | (name == (Public60.gsStandardFarbSchema + " 256")) | (name == Public60.gsStandardFarbSchemaRG))
             {
                 Erfz28.ALLG_FEHL_aufnehmen(2, 500, 0, string.Empty, 0x23f, false);
                 erfz04.ALLG_FEHL_auswerten(ref msgno);
-                flag = false;
+                bSpeichern = false;
             }
             else
             {
@@ -109,7 +109,7 @@ namespace Telbetra.Construction.Design.Forms
                         // existing slot is reused.
                         if (GuiCallbacks.ALLG_AktionAbbrechen.Invoke(ref objInfoModul))
                         {
-                            flag = false;
+                            bSpeichern = false;
                             break;
                         }
                         this.miIdx = i;
@@ -117,7 +117,7 @@ namespace Telbetra.Construction.Design.Forms
                     }
                 }
             }
-            if (flag)
+            if (bSpeichern)
             {
                 if (this.miIdx == 0)
                 {
