@@ -1311,7 +1311,7 @@ namespace Telbetra.Construction.Design.Forms
 
         public void InitDimensioning()
         {
-            Commands.ExecuteCommand((int)EnuCommandTelbetra3dInterface.Bemassung, (bool)false, (bool)false);
+            Commands.ExecuteCommand((int)EnuCommandTelbetra3dInterface.Bemassung, false, false);
         }
 
         /// <summary>
@@ -3841,7 +3841,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				return ((double)textStyle.dHoehe) * ((double)text.Length);
+				return textStyle.dHoehe * ((double)text.Length);
 			}
 			catch (Exception) { }
 			return 80;

@@ -190,7 +190,7 @@ namespace Telbetra.Construction.Design.Forms
             bool shouldScroll = true;
 
             //don't scroll to list views
-            if (typeof(System.Windows.Forms.ListView).IsInstanceOfType((Object)activeControl))
+            if (typeof(System.Windows.Forms.ListView).IsInstanceOfType(activeControl))
             {
                 shouldScroll = false;
             }

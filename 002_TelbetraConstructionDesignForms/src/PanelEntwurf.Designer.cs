@@ -19,7 +19,7 @@ namespace Telbetra.Construction.Design.Forms
             }
             private set
             {
-                if ((((object)value) == null))
+                if (value == null)
                 {
                     throw new System.ArgumentNullException("value");
                 }
@@ -42,7 +42,7 @@ namespace Telbetra.Construction.Design.Forms
             {
                 base.Text = value;
 
-                if ((object)this.NativeUserInterface != null)
+                if (this.NativeUserInterface != null)
                 {
                     this.NativeUserInterface.PanelContainer.Text = value;
                 }

@@ -345,7 +345,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			// GetIndex gives the position within the control array. The module uses it to tell
 			// which window had F1 pressed.
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 
 			try
 			{
@@ -361,7 +361,7 @@ namespace Telbetra.Construction.Design.Forms
 
 		private void cmdSitzEckeEcke_Click(Object eventSender, EventArgs eventArgs)
 		{
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 			// The buttons act like keys with no modifier held. bSpeichern is passed by ref, but
 			// its result is not read here.
 			short ShiftKey = 0;
@@ -389,7 +389,7 @@ namespace Telbetra.Construction.Design.Forms
 
 		private void cmdSitzEckeLage_Click(Object eventSender, EventArgs eventArgs)
 		{
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 			short ShiftKey = 0;
 			bool bSpeichern = false;
 
@@ -420,7 +420,7 @@ namespace Telbetra.Construction.Design.Forms
 
 		private void cmdEntwurfOk_Click(Object eventSender, EventArgs eventArgs)
 		{
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 
 			try
 			{
@@ -457,7 +457,7 @@ namespace Telbetra.Construction.Design.Forms
 												Callbacks.Modul_Initialisiert.Invoke(ModulConstants.SECK_Bildfeld_Sitz_Hilfsfeld))
 				return; // ignorieren unter folgender Voraussetzung ...
 
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 
 			try
 			{
@@ -485,7 +485,7 @@ namespace Telbetra.Construction.Design.Forms
 			// The module may change KeyAscii through ref. Its result replaces or suppresses the
 			// typed character below.
 			int KeyAscii = Convert.ToInt32(eventArgs.KeyChar);
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 			try
 			{
 				// While an F1 picture or list is open and the page size differs from the stored
@@ -513,7 +513,7 @@ namespace Telbetra.Construction.Design.Forms
 				// Codes above 255 keep the original character, because only values up to 255 are
 				// turned back into a char.
 				if (KeyAscii <= 255)
-					eventArgs.KeyChar = (char)Microsoft.VisualBasic.Strings.Chr(KeyAscii);
+					eventArgs.KeyChar = Microsoft.VisualBasic.Strings.Chr(KeyAscii);
 				// A result of 0 means the module has swallowed the key, so the TextBox does not
 				// get it.
 				if (KeyAscii == 0)
@@ -533,7 +533,7 @@ namespace Telbetra.Construction.Design.Forms
 
 			int KeyCode = Convert.ToInt32(eventArgs.KeyCode);
 			short ShiftKey = DesignPanel.Zusatztaste(eventArgs);
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 
 			try
 			{
@@ -637,7 +637,7 @@ namespace Telbetra.Construction.Design.Forms
 
 		private void picEntwurf_Paint(Object eventSender, PaintEventArgs eventArgs)
 		{
-			short Index = (short)((Control)eventSender).GetIndex();
+			short Index = ((Control)eventSender).GetIndex();
 
 			// bKeinPaint stops the module from painting during phases in which drawing is switched
 			// off.

@@ -171,7 +171,7 @@ namespace Telbetra.Construction.Design.Forms
 					else
 					{
 						offset = 4;
-						GuiCallbacks.Konbez_Auswahl((int) (column + offset) - 1);
+						GuiCallbacks.Konbez_Auswahl((column + offset) - 1);
 					}
 				}
 			}

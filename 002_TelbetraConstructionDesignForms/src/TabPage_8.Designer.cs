@@ -693,7 +693,7 @@ namespace Telbetra.Construction.Design.Forms
     {
       if (((RadioButton)eventSender).Checked)
       {
-        Int16 index = (Int16)((Control)eventSender).GetIndex();
+        Int16 index = ((Control)eventSender).GetIndex();
         try
         {
           if (!Publicg.gtSchalter.bBemCheckAus)

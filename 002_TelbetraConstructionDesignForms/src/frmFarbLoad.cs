@@ -67,7 +67,7 @@ namespace Telbetra.Construction.Design.Forms
                 // so "user_Erf_Far_abc.ini" gives "ABC".
                 short punkt = Conversions.ToShort(Strings.InStr(datei, ".", CompareMethod.Binary));
                 short unterstrich = Conversions.ToShort(Strings.InStrRev(datei, "_", -1, CompareMethod.Binary));
-                benutzer = StringTools.UCase(Strings.Mid(datei, (int) (unterstrich + 1), punkt - unterstrich - 1));
+                benutzer = StringTools.UCase(Strings.Mid(datei, unterstrich + 1, punkt - unterstrich - 1));
                 this.miAnzBen = (short) (this.miAnzBen + 1);
                 Array.Resize<string>(ref this.msBenutzer, this.miAnzBen + 1);
                 Utility.Initialize<string>(this.msBenutzer, string.Empty);
@@ -90,7 +90,7 @@ namespace Telbetra.Construction.Design.Forms
             short satz = 0;
             // Random-file records are 1-based, so list entry 0 is record 1 of file 2, which the
             // user handler opened.
-            satz = Conversions.ToShort((int) (this.comFarbLoad.SelectedIndex + 1));
+            satz = Conversions.ToShort(this.comFarbLoad.SelectedIndex + 1);
             byte[] puffer = new byte[this.mtFarbschema.SizeOf()];
             FileManager.FileGet(2, ref puffer, (long) satz, false, false);
             this.mtFarbschema.Deserialize(puffer);
@@ -212,7 +212,7 @@ namespace Telbetra.Construction.Design.Forms
         private void OnOkClick(object sender, EventArgs e)
         {
             // With nothing selected, SelectedIndex is -1, which yields 0, the same as Cancel.
-            this.miIdx = Conversions.ToShort((int) (this.comFarbLoad.SelectedIndex + 1));
+            this.miIdx = Conversions.ToShort(this.comFarbLoad.SelectedIndex + 1);
             base.Close();
         }
     }

@@ -34,10 +34,10 @@ namespace Telbetra.Construction.Design.Forms
             this.miSchemaGel = piSchemaGel;
             this.msSchemaGel = psSchemaGel;
             this.miAnzSchema = piAnzSchema;
-            this.msSchema = (string[]) erfz27.AllgClassCopy(psSchema);
+            this.msSchema = erfz27.AllgClassCopy(psSchema);
             this.ShowDialog();
             piAnzSchema = this.miAnzSchema;
-            psSchema = (string[]) erfz27.AllgClassCopy(this.msSchema);
+            psSchema = erfz27.AllgClassCopy(this.msSchema);
             return this.miIdx;
         }
 

@@ -51,7 +51,7 @@ namespace Telbetra.Construction.Design.Forms
 
         private void chkFlgOptFeld_CheckStateChanged(System.Object eventSender, System.EventArgs eventArgs)
         {
-            short Index = (short)chkFlgOptFeld.GetIndex((CheckBox)eventSender);
+            short Index = chkFlgOptFeld.GetIndex((CheckBox)eventSender);
             short i = 0;
             if (Index == 2)
             {

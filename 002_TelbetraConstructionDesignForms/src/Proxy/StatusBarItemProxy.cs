@@ -15,7 +15,7 @@ namespace Telbetra.Construction.Design.Forms.Proxy
         /// </summary>
         public Enu_ImageNrProg Image
         {
-            get { return (Enu_ImageNrProg)GetImageNrProgram(); }
+            get { return GetImageNrProgram(); }
             set { SetImageIndex(Enu_CmdImageType.Program, (int)value); }
         }
 
