@@ -1302,9 +1302,9 @@ namespace Telbetra.Construction.Design.Forms
                 // its toolbar buttons.
                 if (category == 6 /*Sprossen*/ & enable)
                 {
-                    SetUiElemEnabled(new CmdUiElement(8354), true);
-                    SetUiElemEnabled(new CmdUiElement(8355), true);
-                    SetUiElemEnabled(new CmdUiElement(8356), true);
+                    SetUiElemEnabled(new CmdUiElement((int)EnuCommandSashbar.DimensionReference_Side), true);
+                    SetUiElemEnabled(new CmdUiElement((int)EnuCommandSashbar.DimensionReference_SashClearance), true);
+                    SetUiElemEnabled(new CmdUiElement((int)EnuCommandSashbar.DimensionReference_Frame), true);
                 }               
             }
         }
@@ -1401,8 +1401,8 @@ namespace Telbetra.Construction.Design.Forms
 
                 if (Public60.giWorkModus != 2 && !m_bRibbonCommandVisibilityStateChangedWhileF1Modus)
                     F1ListActivated(false); // Aktionsbutton nur anzeigen, sofern F1 Liste geschlossen ist
-                SetCommandVisible(8002, false);
-                SetCommandVisible(8003, false);
+                SetCommandVisible((int)EnuCommandOverview.DefineClipping, false);
+                SetCommandVisible((int)EnuCommandOverview.FullScreen, false);
             }
         }
 
@@ -3464,7 +3464,7 @@ namespace Telbetra.Construction.Design.Forms
 							m_bInChangeTabPageTo3DAuswertung = true;
 							Publicg.gtSchalter.bCADAuswertungUpdateExisting = true;
 							Publicg.gtSchalter.bAuswertungBereitsDa = false;
-							Instance.DoCommand(8005, EnuCommandOverview.CadAnalysis.ToString(), false, false);
+							Instance.DoCommand((int)EnuCommandOverview.CadAnalysis, EnuCommandOverview.CadAnalysis.ToString(), false, false);
 							DoSelectCategory(12); // K3Tec3D
 							Publicg.gtSchalter.bCADAuswertungUpdateExisting = false;
 							Publicg.gtSchalter.b3DAuswertungBereitsDa = true;
@@ -3515,8 +3515,8 @@ namespace Telbetra.Construction.Design.Forms
                         this.EnableDisableCommands(lastTabIndex, false);
                         if (newTabIndex == 0) // Übersicht
                         {
-                            this.SetCommandVisible(8002, false);
-                            this.SetCommandVisible(8003, false);
+                            this.SetCommandVisible((int)EnuCommandOverview.DefineClipping, false);
+                            this.SetCommandVisible((int)EnuCommandOverview.FullScreen, false);
                             this.SetConstrViewInsideOutsideCommands();
                         }
                     }

@@ -310,7 +310,7 @@ namespace Telbetra.Construction.Design.Forms
 				// On tabs 1, 2, 11 and 12, command 8613 is not switched visible.
 				if (iIndex != 1 && iIndex != 2 && iIndex != 11 && iIndex != 12)
 				{
-					DesignPanel.Instance.SetCommandVisible(8613, true, false);
+					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandCAD.DeleteUserElems, true, false);
 				}
 
 			}
@@ -534,30 +534,30 @@ namespace Telbetra.Construction.Design.Forms
 				{
 					// 8392 and 8393 are shown only in part 0 and only with gbTestSyscon. The
 					// switch below hides 8392 again for all other parts.
-					DesignPanel.Instance.SetCommandVisible(8392, Public50.gbTestSyscon, Public50.gbTestSyscon);
-					DesignPanel.Instance.SetCommandVisible(8393, Public50.gbTestSyscon, Public50.gbTestSyscon);
+					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, Public50.gbTestSyscon, Public50.gbTestSyscon);
+					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Export, Public50.gbTestSyscon, Public50.gbTestSyscon);
 				} else
 				{
-					DesignPanel.Instance.SetCommandVisible(8392, false, false);
-					DesignPanel.Instance.SetCommandVisible(8393, false, false);
+					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, false, false);
+					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Export, false, false);
 				}
 
 				switch (Public60.giProgrammTeil)
 				{
 					case 0:
-						DesignPanel.Instance.SetCommandVisible(8392, Public50.gbTestSyscon, Public50.gbTestSyscon);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, Public50.gbTestSyscon, Public50.gbTestSyscon);
 						break;
 
 					case 100:
 					case 200:
-						DesignPanel.Instance.SetCommandVisible(8386, false, false);
-						DesignPanel.Instance.SetCommandVisible(8387, false, false);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOptions.CADLeftToolbarVisible, false, false);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOptions.CADBottomToolbarVisible, false, false);
 						break;
 
 					default:
-						DesignPanel.Instance.SetCommandVisible(8386, true, false);
-						DesignPanel.Instance.SetCommandVisible(8387, true, false);
-						DesignPanel.Instance.SetCommandVisible(8392, false, false);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOptions.CADLeftToolbarVisible, true, false);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOptions.CADBottomToolbarVisible, true, false);
+						DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, false, false);
 						break;
 				}
 
@@ -664,7 +664,7 @@ namespace Telbetra.Construction.Design.Forms
 							if (bNeu3dDarstellung)
 							{
 								Publicg.gtSchalter.bCADAuswertungUpdateExisting = true;
-								DesignPanel.Instance.DoCommand(8005, Command.EnuCommandOverview.CadAnalysis.ToString(), false, false);
+								DesignPanel.Instance.DoCommand((int)Command.EnuCommandOverview.CadAnalysis, Command.EnuCommandOverview.CadAnalysis.ToString(), false, false);
 								Publicg.gtSchalter.bCADAuswertungUpdateExisting = false;
 								// The flag is reset after the analysis so that the question is not
 								// asked on every switch.
@@ -2210,16 +2210,16 @@ namespace Telbetra.Construction.Design.Forms
                     // there.
                     Publicg.gtDarstPar.eUserSkfaktor = 1;
 
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_5", 8016);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_6", 8017);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_7", 8015);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_8", 8018);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_9", 8019);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_10", 8020);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_11", 8021);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_13", 8022);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_14", 8023);
-                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_16", 8026);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_5", (int)Command.EnuCommandLayout.Line);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_6", (int)Command.EnuCommandLayout.Arc);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_7", (int)Command.EnuCommandLayout.Rectangle);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_8", (int)Command.EnuCommandLayout.Circle);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_9", (int)Command.EnuCommandLayout.BasketArc);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_10", (int)Command.EnuCommandLayout.Mullion);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_11", (int)Command.EnuCommandLayout.Transom);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_13", (int)Command.EnuCommandLayout.FalseMullionVertical);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_14", (int)Command.EnuCommandLayout.FalseMullionHorizontal);
+                    DesignPanel.Instance.SetAcceleratorFromOldMenuText("KLAESWOR_ERFASSNG.M2200_16", (int)Command.EnuCommandLayout.DeleteInternalParts);
 
                     iVar = GlobalShared.giIndexMain;
                     // The index is set to -1 so that the following selection counts as a new tab.
@@ -2236,12 +2236,12 @@ namespace Telbetra.Construction.Design.Forms
                         // clear, command 20738 runs and tab 1 is selected.
                         if ((Public50.CSaftmerk.gstatus & 3) == 0)
                         {
-                            DesignPanel.Instance.DoCommand(20738, string.Empty, false, false);
+                            DesignPanel.Instance.DoCommand((int)Command.EnuCommandCategory.Design, string.Empty, false, false);
                             iVar = 1;
                         }
                         else
                         {
-                            DesignPanel.Instance.DoCommand(20731, string.Empty, false, false);
+                            DesignPanel.Instance.DoCommand((int)Command.EnuCommandCategory.Overview, string.Empty, false, false);
                         }
                     }
 
@@ -2283,12 +2283,12 @@ namespace Telbetra.Construction.Design.Forms
                             DesignPanel.Instance.DoSetCategoryName(3, Telbetra.Framework.ApplicationServices.Resources.ResourceManager.Default.GetString("ERFASSNG.BESCHLAGVOLLBLATT"));
                         }
 
-                        DesignPanel.Instance.SetCommandVisible(8305, false, false);
-                        DesignPanel.Instance.SetCommandVisible(8002, false, false);
-                        DesignPanel.Instance.SetCommandVisible(8003, false, false);
+                        DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOptions.MeasureFontFormat, false, false);
+                        DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.DefineClipping, false, false);
+                        DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.FullScreen, false, false);
 
-                        DesignPanel.Instance.SetCommandVisible(8392, Public50.gbTestSyscon, false);
-                        DesignPanel.Instance.SetCommandVisible(8393, Public50.gbTestSyscon, false);
+                        DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, Public50.gbTestSyscon, false);
+                        DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Export, Public50.gbTestSyscon, false);
 
                     }
 

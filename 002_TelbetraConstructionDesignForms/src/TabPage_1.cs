@@ -888,7 +888,7 @@ namespace Telbetra.Construction.Design.Forms
 			}
 			else
 			{
-				DesignPanel.Instance.DoCommand(8376, string.Empty, false, false);
+				DesignPanel.Instance.DoCommand((int)Command.EnuCommandLayout.FocusChange, string.Empty, false, false);
 				return true;
 			}
 		}
