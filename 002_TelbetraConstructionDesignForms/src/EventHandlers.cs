@@ -161,7 +161,7 @@ namespace Telbetra.Construction.Design.Forms
 						}
 					case MouseEventEnums.AT_Type.AT_DOWN:
 						{
-							if (Callbacks.Modul_Initialisiert(600))
+							if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 							{
 								DesignPanel.conSprossen.Canvas.SetFocus();
 							}
@@ -704,7 +704,7 @@ namespace Telbetra.Construction.Design.Forms
 		{
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600)) // Sprosse
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN)) // Sprosse
 				{
 					GuiCallbacks.ESP_Rahmen_MouseMove();
 				}
@@ -910,7 +910,7 @@ namespace Telbetra.Construction.Design.Forms
 							}
 						}
 					}
-					if (Callbacks.Modul_Initialisiert(600) == true)
+					if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) == true)
 					{ // Sprosse
 						if (DesignPanel.conSprossen.Canvas.DrawingArea != null)
 						{
@@ -999,7 +999,7 @@ namespace Telbetra.Construction.Design.Forms
                
 				if (b == false)
 				{
-					if (Callbacks.Modul_Initialisiert(600))
+					if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 					{
 						ScrollableControl rahMain = DesignPanel.Instance.rahMain(GlobalShared.giIndexMain);
 						if (rahMain != null && rahMain.GetType() == typeof(PanelSprossen))
@@ -1223,14 +1223,14 @@ namespace Telbetra.Construction.Design.Forms
 				{
 					if (DesignPanel.Instance.picMassbildPBoxOrK3Tec().Tag.ToString() == "S")
 					{
-						if (Callbacks.Modul_Initialisiert(600) == true)
+						if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN) == true)
 						{
 							GuiCallbacks.ESP_Weiterleitung_Grafik();
 						}
 					}
 					else if (DesignPanel.Instance.picMassbildPBoxOrK3Tec().Tag.ToString() != "N")
 					{
-						if (Callbacks.Modul_Initialisiert(600))
+						if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 						{
 							GuiCallbacks.ESP_Grafik_GotFokus();
 						}
@@ -1254,7 +1254,7 @@ namespace Telbetra.Construction.Design.Forms
 		
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_Change(Index);
 				}
@@ -1277,7 +1277,7 @@ namespace Telbetra.Construction.Design.Forms
 		
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					DesignPanel.s_StayTime = DateAndTime.Timer;
 					GuiCallbacks.ESP_EditBem_GotFokus(Index);
@@ -1303,7 +1303,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_KeyDown(ref Shift, ref KeyCode);
 				}
@@ -1326,7 +1326,7 @@ namespace Telbetra.Construction.Design.Forms
 		
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_KeyPress(ref KeyAscii);
 				}
@@ -1361,7 +1361,7 @@ namespace Telbetra.Construction.Design.Forms
 		
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_LostFokus();
 				}
@@ -1388,7 +1388,7 @@ namespace Telbetra.Construction.Design.Forms
 				{
 					GuiCallbacks.BEM_EDIT_MouseDown((Shift));
 				}
-				else if (Callbacks.Modul_Initialisiert(600))
+				else if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_MouseDown(Shift);
 				}
@@ -1410,7 +1410,7 @@ namespace Telbetra.Construction.Design.Forms
 				{
 					GuiCallbacks.BEM_EDIT_MouseMove(Index);
 				}
-				else if (Callbacks.Modul_Initialisiert(600))
+				else if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 					GuiCallbacks.ESP_EditBem_MouseMove(Index);
 				}
@@ -1436,7 +1436,7 @@ namespace Telbetra.Construction.Design.Forms
 					{
 						GuiCallbacks.BEM_EDIT_MouseUp(ref X, ref Y);
 					}
-					else if (Callbacks.Modul_Initialisiert(600))
+					else if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 					{ // P3-Sprosse
 						GuiCallbacks.ESP_EditBem_MouseUp(ref X, ref Y);
 					}
@@ -1458,7 +1458,7 @@ namespace Telbetra.Construction.Design.Forms
 			
 			try
 			{
-				if (Callbacks.Modul_Initialisiert(600))
+				if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
 				{ // P3-Sprosse
 
 					// In the glazing bar module, validation within 0.1 s after Enter cancels the
@@ -2023,7 +2023,7 @@ namespace Telbetra.Construction.Design.Forms
 
             try
             {
-                if (Callbacks.Modul_Initialisiert(600))
+                if (Callbacks.Modul_Initialisiert((short)Modul.SPROSSEN))
                 { // P3-Sprosse
                     GuiCallbacks.ESP_Toolbar_ButtonDropDown(Index);
                 }
