@@ -34,9 +34,9 @@ namespace Telbetra.Construction.Design.Forms.Proxy
                 }
                 // An unknown position gives null rather than an exception; only a negative
                 // position throws.
-                MenuItemProxy ret2 = null;
-                m_Dict.TryGetValue(index, out ret2);
-                return ret2;
+                MenuItemProxy item = null;
+                m_Dict.TryGetValue(index, out item);
+                return item;
             }
         }
         #endregion

@@ -64,10 +64,10 @@ namespace Telbetra.Construction.Design.Forms.Proxy
             get
             {
                 // A missing key returns null.
-                T ret2;
-                ret2 = null;
-                m_Dict.TryGetValue(index, out ret2);
-                return ret2;
+                T item;
+                item = null;
+                m_Dict.TryGetValue(index, out item);
+                return item;
             }
         }
 

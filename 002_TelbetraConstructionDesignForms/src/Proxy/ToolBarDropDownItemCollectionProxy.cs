@@ -31,9 +31,9 @@ namespace Telbetra.Construction.Design.Forms.Proxy
             get
             {
                 // An unknown or negative position returns null.
-                ToolBarButtonProxy ret2 = null;
-                m_Dict.TryGetValue(index, out ret2);
-                return ret2;
+                ToolBarButtonProxy item = null;
+                m_Dict.TryGetValue(index, out item);
+                return item;
             }
             set
             {

@@ -26,10 +26,10 @@ namespace Telbetra.Construction.Design.Forms.Proxy
 
         public T GetItemWithOrigIndex(int index)
         {
-            T ret2;
-            ret2 = null;
-            m_Dict.TryGetValue(index, out ret2);
-            return ret2;
+            T item;
+            item = null;
+            m_Dict.TryGetValue(index, out item);
+            return item;
         }
 
 
@@ -41,10 +41,10 @@ namespace Telbetra.Construction.Design.Forms.Proxy
         {
             get
             {
-                T ret2;
-                ret2 = null;
-                m_Dict.TryGetValue(index - 2, out ret2);
-                return ret2;
+                T item;
+                item = null;
+                m_Dict.TryGetValue(index - 2, out item);
+                return item;
             }
         }
 
@@ -53,10 +53,10 @@ namespace Telbetra.Construction.Design.Forms.Proxy
         {
             get
             {
-                T ret2;
-                ret2 = null;
-                m_DictName.TryGetValue(name, out ret2);
-                return ret2;
+                T item;
+                item = null;
+                m_DictName.TryGetValue(name, out item);
+                return item;
             }
         }
 
