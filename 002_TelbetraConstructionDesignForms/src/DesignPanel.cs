@@ -328,8 +328,7 @@ namespace Telbetra.Construction.Design.Forms
 							K3TecInitializer.InitTelbetra3dInterface();
 							m_bTelbetra3dInterfaceInitialized = true;
 							byte[] sKonstokooBlockName = zeichnungsdaten.Data;
-							List<ZElement> zElemente = Canvas.GetAdditionalElementsForSketch(sKonstokooBlockName, bytes);
-							return zElemente;
+							return Canvas.GetAdditionalElementsForSketch(sKonstokooBlockName, bytes);
 						}
 					}
 				}
