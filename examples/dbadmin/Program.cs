@@ -3,7 +3,7 @@
 //   dbadmin <instance> <user|""> <password> restore  <file.bkp> <targetDir> <targetFileName> <db> [replace] [relocate]
 //   dbadmin <instance> <user|""> <password> validate <db> DataOnly|DataAndIndexes|PhysicalOnly
 //   dbadmin <instance> <user|""> <password> exec     <db> <sql> [columnHeader]
-//   dbadmin bridge <instance> <db> <file.bkp>   (native layout -> Module1 -> callback adapter)
+//   dbadmin bridge <instance> <db> <file.bkp>   (native layout -> NativeConverter -> callback adapter)
 // An empty user means a Windows (integrated) login. Exit code 0 on success, 1 on failure.
 
 using System;
@@ -75,7 +75,7 @@ static unsafe class Program
     }
 
     /// <summary>
-    /// Lays out the native string, login and backup implementation as the native host did, converts them through Module1
+    /// Lays out the native string, login and backup implementation as the native host did, converts them through NativeConverter
     /// and backs up and validates the database, receiving the backup's notices through the native thunks.
     /// </summary>
     static void Bridge(string instance, string db, string file)
@@ -89,7 +89,7 @@ static unsafe class Program
         var nativeLogin = new K_DatabaseServerLogin();
         nativeLogin.Impl = (byte*)loginImpl;
 
-        var backup = new DatabaseBackup(Module1.ToManagedServerLogin(&nativeLogin));
+        var backup = new DatabaseBackup(NativeConverter.ToManagedServerLogin(&nativeLogin));
         GCHandle backupHandle = GCHandle.Alloc(backup);
         var nativeBackup = new K_DatabaseBackupImpl();
         nativeBackup.Root.Handle = GCHandle.ToIntPtr(backupHandle).ToInt32();
@@ -102,10 +102,10 @@ static unsafe class Program
         };
         using (new DatabaseBackupCallbackAdapter(&nativeBackup))
         {
-            backup.Execute(Module1.ToManagedString(&name), file);
+            backup.Execute(NativeConverter.ToManagedString(&name), file);
         }
-        var mode = Module1.ToManagedValidationMode(AT_DatabaseValidationMode.PhysicalOnly);
-        Console.WriteLine(mode + ": " + new DatabaseValidation(backup.Login).Execute(Module1.ToManagedString(&name), mode).Count + " error(s)");
+        var mode = NativeConverter.ToManagedValidationMode(AT_DatabaseValidationMode.PhysicalOnly);
+        Console.WriteLine(mode + ": " + new DatabaseValidation(backup.Login).Execute(NativeConverter.ToManagedString(&name), mode).Count + " error(s)");
         backupHandle.Free();
         loginHandle.Free();
         Marshal.FreeHGlobal(loginImpl);

@@ -1,5 +1,5 @@
 // Stand-in for the native half of part 003's mixed-mode assembly and its native (32-bit C++) host: the native types
-// that Module1 and the two callback adapters use, laid out as they read them. Compiled into part 003's assembly.
+// that NativeConverter and the two callback adapters use, laid out as they read them. Compiled into part 003's assembly.
 // A host (examples/dbadmin, "bridge") lays these blocks out in unmanaged memory and receives the thunks' calls
 // through ClassStatics.NativeCallback.
 

@@ -109,7 +109,7 @@ namespace Telbetra.Tests.Management
             Marshal.WriteInt32(loginImpl, 4, GCHandle.ToIntPtr(loginHandle).ToInt32());
             var nativeLogin = new K_DatabaseServerLogin();
             nativeLogin.Impl = (byte*)loginImpl;
-            var backup = new DatabaseBackup(Module1.ToManagedServerLogin(&nativeLogin));
+            var backup = new DatabaseBackup(NativeConverter.ToManagedServerLogin(&nativeLogin));
             GCHandle backupHandle = GCHandle.Alloc(backup);
             var nativeBackup = new K_DatabaseBackupImpl();
             nativeBackup.Root.Handle = GCHandle.ToIntPtr(backupHandle).ToInt32();
@@ -118,12 +118,12 @@ namespace Telbetra.Tests.Management
 
             using (new DatabaseBackupCallbackAdapter(&nativeBackup))
             {
-                backup.Execute(Module1.ToManagedString(&name), Path.Combine(m_Store, "Sales.bkp"));
+                backup.Execute(NativeConverter.ToManagedString(&name), Path.Combine(m_Store, "Sales.bkp"));
             }
             backup.Execute("Sales", Path.Combine(m_Store, "Sales.bkp"));
             Assert.Equal(101, calls.Count);
             Assert.Equal("OnComplete", calls[100]);
-            Assert.Equal(DatabaseValidationMode.PhysicalOnly, Module1.ToManagedValidationMode(AT_DatabaseValidationMode.PhysicalOnly));
+            Assert.Equal(DatabaseValidationMode.PhysicalOnly, NativeConverter.ToManagedValidationMode(AT_DatabaseValidationMode.PhysicalOnly));
             backupHandle.Free();
             loginHandle.Free();
             Marshal.FreeHGlobal(loginImpl);

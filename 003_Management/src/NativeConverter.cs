@@ -5,7 +5,7 @@ using System.Security;
 using Telbetra.Framework.Data.Management;
 
 
-sealed unsafe class Module1
+sealed unsafe class NativeConverter
 {
 	[SuppressUnmanagedCodeSecurity]
 	internal static char* GetStringBuffer(dl* p0) => p0->Buffer;
