@@ -8,7 +8,7 @@ using Telbetra.Framework.Data.Management;
 sealed unsafe class NativeConverter
 {
 	[SuppressUnmanagedCodeSecurity]
-	internal static char* GetStringBuffer(dl* p0) => p0->Buffer;
+	internal static char* GetStringBuffer(dl* pString) => pString->Buffer;
 
 	[SecuritySafeCritical]
 	internal static DatabaseServerLogin GetManagedServerLogin(void* root)
