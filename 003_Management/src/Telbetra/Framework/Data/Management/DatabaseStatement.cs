@@ -66,18 +66,18 @@ namespace Telbetra.Framework.Data.Management
 
             m_Messages.Clear();
 
-            var serverValidationParams = new ServerConnection(Login.ServerInstance, Login.UserName, Login.Password);
-            serverValidationParams.LoginSecure = Login.LoginSecure;
-            serverValidationParams.ConnectTimeout = Login.ConnectionTimeout;
+            var serverConnection = new ServerConnection(Login.ServerInstance, Login.UserName, Login.Password);
+            serverConnection.LoginSecure = Login.LoginSecure;
+            serverConnection.ConnectTimeout = Login.ConnectionTimeout;
             // Zero means no time limit, so a long administrator statement is not cut off.
-            serverValidationParams.StatementTimeout = 0;
+            serverConnection.StatementTimeout = 0;
 
-            var server = new Microsoft.SqlServer.Management.Smo.Server(serverValidationParams);
+            var server = new Microsoft.SqlServer.Management.Smo.Server(serverConnection);
             var result = new StringBuilder();
 
             // Subscribed before the statement runs, so messages raised during execution reach
             // m_Messages.
-            serverValidationParams.InfoMessage += new SqlInfoMessageEventHandler(InfoMessageEventHandlerCallback);
+            serverConnection.InfoMessage += new SqlInfoMessageEventHandler(InfoMessageEventHandlerCallback);
 
             foreach (DataTable table in new Microsoft.SqlServer.Management.Smo.Database(server, logicalDatabaseName).ExecuteWithResults(sqlCommand).Tables)
             {

@@ -55,14 +55,14 @@ namespace Telbetra.Framework.Data.Management
             if (null == logicalDatabaseName)
                 throw new System.ArgumentNullException("logicalDatabaseName");
 
-            var serverValidationParams = new ServerConnection(Login.ServerInstance, Login.UserName, Login.Password);
-            serverValidationParams.LoginSecure = Login.LoginSecure;
-            serverValidationParams.ConnectTimeout = Login.ConnectionTimeout;
+            var serverConnection = new ServerConnection(Login.ServerInstance, Login.UserName, Login.Password);
+            serverConnection.LoginSecure = Login.LoginSecure;
+            serverConnection.ConnectTimeout = Login.ConnectionTimeout;
             // Zero means no time limit, because consistency checks on large databases can run for
             // a long time.
-            serverValidationParams.StatementTimeout = 0;
+            serverConnection.StatementTimeout = 0;
 
-            var databaseValidationParams = new Microsoft.SqlServer.Management.Smo.Database(new Microsoft.SqlServer.Management.Smo.Server(serverValidationParams), logicalDatabaseName);
+            var database = new Microsoft.SqlServer.Management.Smo.Database(new Microsoft.SqlServer.Management.Smo.Server(serverConnection), logicalDatabaseName);
             // If mode matches no case, this empty collection is what Execute returns.
             var result = new StringCollection();
 
@@ -73,7 +73,7 @@ namespace Telbetra.Framework.Data.Management
                         // With RepairStructure.None the check only reports. The database is never
                         // modified. AllErrorMessages reports every error, while
                         // NoInformationMessages drops the informational lines.
-                        result = databaseValidationParams.CheckTablesDataOnly(
+                        result = database.CheckTablesDataOnly(
                             RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
                             RepairStructure.None);
 
@@ -83,7 +83,7 @@ namespace Telbetra.Framework.Data.Management
                     {
                         // RepairType.None together with RepairStructure.None keeps this a
                         // read-only check of both table data and indexes.
-                        result = databaseValidationParams.CheckTables(
+                        result = database.CheckTables(
                             RepairType.None,
                             RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
                             RepairStructure.None);
@@ -92,7 +92,7 @@ namespace Telbetra.Framework.Data.Management
                     }
                 case DatabaseValidationMode.PhysicalOnly:
                     {
-                        result = databaseValidationParams.CheckTables(
+                        result = database.CheckTables(
                             RepairType.None,
                             RepairOptions.AllErrorMessages | RepairOptions.NoInformationMessages,
                             RepairStructure.PhysicalOnly);
