@@ -205,10 +205,10 @@ private void internal_dispose() { }
 			string 
 			// * The log file name logical name
 			logFileLogical_Name = string.Empty,
-			// * The database file extension
-			dataFileExtension = string.Empty,
-			// * The log extension
-			logFileExtension = string.Empty;
+			// * The database file physical name
+			dataFilePhysicalName = string.Empty,
+			// * The log file physical name
+			logFilePhysicalName = string.Empty;
 
 			// Read the file list from the backup file.
 			foreach (System.Data.DataRow row in restore.ReadFileList(server).Rows)
@@ -224,19 +224,19 @@ private void internal_dispose() { }
 				// protect restore in a case of any backuped file type other than D or L
 				if (type.StartsWith("D", System.StringComparison.OrdinalIgnoreCase) == doRestore)
 				{
-					// dataFileExtension actually holds the full physical path from the backup.
+					// dataFilePhysicalName holds the full physical path from the backup.
 					// Path.GetExtension is applied to it later to take only the extension.
 					dataFileLogical_Name = dataRow[0].ToString();
 
-					// Get database .mdf extension
-					dataFileExtension = dataRow[1].ToString();
+					// Get database .mdf physical name
+					dataFilePhysicalName = dataRow[1].ToString();
 				}
 				else if (type.StartsWith("L", System.StringComparison.OrdinalIgnoreCase) == doRestore)
 				{
 					logFileLogical_Name = dataRow[0].ToString();
 
-					// get log .ldf extension
-					logFileExtension = dataRow[1].ToString();
+					// get log .ldf physical name
+					logFilePhysicalName = dataRow[1].ToString();
 				}
 			}
 
@@ -254,14 +254,14 @@ private void internal_dispose() { }
 				dataFilePath = System.IO.Path.Combine(
           targetDirectory, 
           targetFileName + System.IO.Path.GetExtension(
-            dataFileExtension
+            dataFilePhysicalName
             ));
 
 				// get database .ldf new path
 				logFilePath = System.IO.Path.Combine(
           targetDirectory, 
           targetFileName + System.IO.Path.GetExtension(
-          logFileExtension
+          logFilePhysicalName
           ));
 
 				// The logical names must match those in the backup for the move to apply. If no D
