@@ -189,10 +189,6 @@ private void internal_dispose() { }
 			//
 			Restore 
         restore = new Restore();
-			// The file list from ReadFileList is read by column position: 0 is the logical name, 1
-			// is the physical name, and 2 is the type, where D is data and L is log.
-			System.Data.DataRow 
-			  dataRow;
 
       // Use the backup file as the restore source.
       restore.Devices.Add(new BackupDeviceItem(backupFileName, DeviceType.File));
@@ -211,32 +207,31 @@ private void internal_dispose() { }
 			logFilePhysicalName = string.Empty;
 
 			// Read the file list from the backup file.
+			// The file list from ReadFileList is read by column position: 0 is the logical name, 1
+			// is the physical name, and 2 is the type, where D is data and L is log.
 			foreach (System.Data.DataRow row in restore.ReadFileList(server).Rows)
 			{
-				// The file in the list.
-				dataRow = row;
-
 				// Rows whose type starts with neither D nor L are skipped. If a backup holds
 				// several data or log files, only the last of each kind is kept.
 				string type = 
-                dataRow[2].ToString();
+                row[2].ToString();
 
 				// protect restore in a case of any backuped file type other than D or L
 				if (type.StartsWith("D", System.StringComparison.OrdinalIgnoreCase) == doRestore)
 				{
 					// dataFilePhysicalName holds the full physical path from the backup.
 					// Path.GetExtension is applied to it later to take only the extension.
-					dataFileLogical_Name = dataRow[0].ToString();
+					dataFileLogical_Name = row[0].ToString();
 
 					// Get database .mdf physical name
-					dataFilePhysicalName = dataRow[1].ToString();
+					dataFilePhysicalName = row[1].ToString();
 				}
 				else if (type.StartsWith("L", System.StringComparison.OrdinalIgnoreCase) == doRestore)
 				{
-					logFileLogical_Name = dataRow[0].ToString();
+					logFileLogical_Name = row[0].ToString();
 
 					// get log .ldf physical name
-					logFilePhysicalName = dataRow[1].ToString();
+					logFilePhysicalName = row[1].ToString();
 				}
 			}
 
