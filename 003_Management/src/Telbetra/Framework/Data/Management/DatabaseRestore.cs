@@ -128,11 +128,6 @@ private void internal_dispose() { }
 			bool relocateDatabase
 			)
 		{
-			// doRestore is always true, so the comparisons against it below behave like plain
-			// boolean tests.
-			bool 
-        doRestore = true;
-
 			Debug.Assert(
         backupFileName != null, 
         "backupFileName != nullptr"
@@ -217,7 +212,7 @@ private void internal_dispose() { }
                 row[2].ToString();
 
 				// protect restore in a case of any backuped file type other than D or L
-				if (type.StartsWith("D", System.StringComparison.OrdinalIgnoreCase) == doRestore)
+				if (type.StartsWith("D", System.StringComparison.OrdinalIgnoreCase))
 				{
 					// dataFilePhysicalName holds the full physical path from the backup.
 					// Path.GetExtension is applied to it later to take only the extension.
@@ -226,7 +221,7 @@ private void internal_dispose() { }
 					// Get database .mdf physical name
 					dataFilePhysicalName = row[1].ToString();
 				}
-				else if (type.StartsWith("L", System.StringComparison.OrdinalIgnoreCase) == doRestore)
+				else if (type.StartsWith("L", System.StringComparison.OrdinalIgnoreCase))
 				{
 					logFileLogical_Name = row[0].ToString();
 
@@ -236,7 +231,7 @@ private void internal_dispose() { }
 			}
 
 			// Relocate the database files
-			if (relocateDatabase == doRestore)
+			if (relocateDatabase)
 			{
 				// Both files get targetFileName plus their original extension. For example,
 				// "Sales" in "C:\Data" with source "x.mdf" and "x_log.ldf" gives
