@@ -187,7 +187,7 @@ namespace Telbetra.STS.Client.Notification
         /// <param name="request"></param>
         /// <param name="workAsync"></param>
         /// <returns></returns>
-        private ServiceResult ExecuteService1(string SvcName, ServiceRequest request, bool workAsync)
+        private ServiceResult ExecuteOneService(string SvcName, ServiceRequest request, bool workAsync)
         {
             ServiceResult result = null;
 
@@ -241,12 +241,12 @@ namespace Telbetra.STS.Client.Notification
 
                     foreach (string svcname1 in svcparts)
                     {
-                        result = ExecuteService1(svcname1, request, workAsync);
+                        result = ExecuteOneService(svcname1, request, workAsync);
                     }
                 }
                 else
                 {
-                    result = ExecuteService1(request.ServiceName, request, workAsync);
+                    result = ExecuteOneService(request.ServiceName, request, workAsync);
                 }
             }
             catch (Exception ex)
