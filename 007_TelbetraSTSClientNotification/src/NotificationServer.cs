@@ -164,9 +164,9 @@ namespace Telbetra.STS.Client.Notification
             {
                 string[] svcparts = svcname.Split(@"&".ToCharArray());
 
-                foreach (string svcname1 in svcparts)
+                foreach (string svcpart in svcparts)
                 {
-                    result = TryGetAsyncExecuteResultForOneService(svcname1, request);
+                    result = TryGetAsyncExecuteResultForOneService(svcpart, request);
                     if (result != null)
                     {
                         return result;
@@ -239,9 +239,9 @@ namespace Telbetra.STS.Client.Notification
                 {
                     string[] svcparts = svcname.Split(@"&".ToCharArray());
 
-                    foreach (string svcname1 in svcparts)
+                    foreach (string svcpart in svcparts)
                     {
-                        result = ExecuteOneService(svcname1, request, workAsync);
+                        result = ExecuteOneService(svcpart, request, workAsync);
                     }
                 }
                 else
