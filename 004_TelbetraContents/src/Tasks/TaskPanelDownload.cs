@@ -74,7 +74,7 @@ namespace Telbetra.Contents.Tasks
             // is raised on the thread that made the panel once it is free, so the task window has
             // subscribed even when the download ended before.
             SynchronizationContext context = SynchronizationContext.Current;
-            Action<Task> botContinuation = (Task task) =>
+            Action<Task> contDownloadCompleted = (Task task) =>
             {
                 if (task.IsFaulted)
                 {
@@ -97,7 +97,7 @@ namespace Telbetra.Contents.Tasks
 				}
 			};
 
-            // ContinueWhenAny over a single task runs botContinuation once, whatever state that
+            // ContinueWhenAny over a single task runs contDownloadCompleted once, whatever state that
             // task ends in.
             m_Task = Task.Factory.ContinueWhenAny(
                 new Task[] { Task.Run(async () =>
@@ -109,7 +109,7 @@ namespace Telbetra.Contents.Tasks
 					    contentLock.EnterWriteLock();
                         await SchemaEndpoint.DownloadContentAsync(contentReleaseInfo, tag, m_CancellationTokenSource.Token);
 				    }
-                }) }, botContinuation);
+                }) }, contDownloadCompleted);
 
 		}
 
