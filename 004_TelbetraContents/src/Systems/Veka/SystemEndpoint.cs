@@ -79,8 +79,8 @@ namespace Telbetra.Contents.Systems.Veka
 				}
 			}
 
-            Version futureLocal = MasterDataDownloadConfiguration.ReadInstalledPacketVersion("Kunststoff_Veka");
-			return new ContentStatus(new VersionSequenceElement(new Version(dbVersion, futureLocal.Minor, futureLocal.Build, futureLocal.Revision)), languageId);
+            Version installedPacketVersion = MasterDataDownloadConfiguration.ReadInstalledPacketVersion("Kunststoff_Veka");
+			return new ContentStatus(new VersionSequenceElement(new Version(dbVersion, installedPacketVersion.Minor, installedPacketVersion.Build, installedPacketVersion.Revision)), languageId);
 		}
 
 		public ContentStatus GetStatus()
