@@ -148,7 +148,7 @@ namespace Telbetra.Contents.Systems.Veka
                 {
                     string masterdataProgId = "Kunststoff_Veka";
 
-                    VersionSequenceElement progId = null;
+                    VersionSequenceElement packageStatus = null;
 
                     ContentLocalInfo info = localContent.Info;
 					ContentAppendix appendix = SchemaEndpoint.GetAppendix(info.ContentId);
@@ -194,14 +194,14 @@ namespace Telbetra.Contents.Systems.Veka
 					}
 
 					// Read before the local content is deleted below.
-					progId = (VersionSequenceElement)localContent.Info.Status.Value;
+					packageStatus = (VersionSequenceElement)localContent.Info.Status.Value;
 
 					SchemaEndpoint.DeleteLocalContent(info.ContentId);
 
 					// The statuses are written last, so a failure earlier leaves the previously
 					// recorded package version in place.
 					MasterDataDownloadConfiguration.WriteDiffStatus(masterdataProgId);
-					MasterDataDownloadConfiguration.WritePackageStatus(masterdataProgId, progId.Value);
+					MasterDataDownloadConfiguration.WritePackageStatus(masterdataProgId, packageStatus.Value);
                 }
             };
 		}
