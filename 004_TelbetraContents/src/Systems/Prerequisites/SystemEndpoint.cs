@@ -245,8 +245,8 @@ namespace Telbetra.Contents.Systems.Prerequisites
 
                         // The cast requires the updates schema to be backed by the updates
                         // SystemEndpoint; any other type throws InvalidCastException.
-                        var schemaEndpointSettings = ClientSchemaHost.Instance.GetEndpoint(SchemaId.Updates);
-                        var systemEndpointUpdates = (Telbetra.Contents.Systems.Updates.SystemEndpoint)schemaEndpointSettings.SystemEndpoint;
+                        var schemaEndpointUpdates = ClientSchemaHost.Instance.GetEndpoint(SchemaId.Updates);
+                        var systemEndpointUpdates = (Telbetra.Contents.Systems.Updates.SystemEndpoint)schemaEndpointUpdates.SystemEndpoint;
                         var status = (VersionSequenceElement)systemEndpointUpdates.GetStatus().Value;
 
                         var prerequisitesDownloadPath = Path.Combine(DownloadConfiguration.GetDownloadDirectory(status.Value), "prerequisites");
