@@ -237,13 +237,13 @@ namespace Telbetra.Contents.Systems.Updates
         {
             PrerequisitesContentReleaseInfo result = null;
 
-            var schemaEndpointPrerequisites = (Telbetra.Contents.Systems.Prerequisites.SystemEndpoint)schemaEndpoint.SystemEndpoint;
+            var systemEndpointPrerequisites = (Telbetra.Contents.Systems.Prerequisites.SystemEndpoint)schemaEndpoint.SystemEndpoint;
 
             var releasedPrerequisites = schemaEndpoint.GetReleasedContents(schemaEndpoint.SystemEndpoint.GetApplicableLanguages(), tag);
 
             if (releasedPrerequisites.Length != 0)
             {
-                result = new PrerequisitesContentReleaseInfo(releasedPrerequisites[0], schemaEndpointPrerequisites.GetDownloadContinuation(tag, releasedInvariant));
+                result = new PrerequisitesContentReleaseInfo(releasedPrerequisites[0], systemEndpointPrerequisites.GetDownloadContinuation(tag, releasedInvariant));
             }
 
             return result;
