@@ -147,22 +147,22 @@ namespace Telbetra.Contents.Systems.Messaging.Services
             }
 
             contentsLocal = this.GetLocalContents();
-            var contentLocal = default(ContentLocalInfo);
+            var contentLocalInfo = default(ContentLocalInfo);
 
             var appendix = default(ContentAppendix);
 
             ContentStatus lastStatus = null;
             foreach(var content in contentsLocal)
             {
-              contentLocal = content.Info;
+              contentLocalInfo = content.Info;
 
-              appendix = this.SchemaEndpoint.GetAppendix(contentLocal.ContentId);
+              appendix = this.SchemaEndpoint.GetAppendix(contentLocalInfo.ContentId);
               // index.htm marks an already unpacked message, so each cabinet is extracted only
               // once.
               if(!appendix.FileExists("index.htm"))
               {
                 // Only the first file of the content is treated as the cabinet to extract.
-                string sourceFilePath = content.GetContentFilePath(contentLocal.GetFiles()[0]);
+                string sourceFilePath = content.GetContentFilePath(contentLocalInfo.GetFiles()[0]);
                 string targetDirectory = appendix.FilePath;
 
                 Exception extractionException = null;
@@ -193,14 +193,14 @@ namespace Telbetra.Contents.Systems.Messaging.Services
               // newest one among the local messages.
               if(lastStatus != null)
               {
-                if(lastStatus < contentLocal.Status)
+                if(lastStatus < contentLocalInfo.Status)
                 {
-                  lastStatus = contentLocal.Status;
+                  lastStatus = contentLocalInfo.Status;
                 }
               }
               else
               {
-                lastStatus = contentLocal.Status;
+                lastStatus = contentLocalInfo.Status;
               }
 
               // SetStatus runs on every pass, so the status stored last is the highest one over
