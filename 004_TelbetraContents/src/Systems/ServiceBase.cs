@@ -82,9 +82,8 @@ namespace Telbetra.Contents.Systems
 		{
 			var sb = new StringBuilder(100);
 			User32.GetWindowText(windowHandle, sb, 100);
-			string caption = sb.ToString();
 
-			return caption;
+			return sb.ToString();
 		}
 
 		protected static SpecialCulture GetCurrentCulture()
