@@ -109,8 +109,7 @@ namespace Telbetra.Contents.Systems.Prerequisites
 
         public ContentStatus GetStatus()
         {
-            var result = this.GetStatus(new LanguageId(CultureInfo.InvariantCulture.LCID));
-            return result;
+            return this.GetStatus(new LanguageId(CultureInfo.InvariantCulture.LCID));
         }
 
         public override void SetStatus(ContentStatus status)
@@ -119,12 +118,10 @@ namespace Telbetra.Contents.Systems.Prerequisites
 
         public override LanguageId[] GetApplicableLanguages()
         {
-            var result = new LanguageId[]
+            return new LanguageId[]
             {
                 new LanguageId(CultureInfo.InvariantCulture.LCID),
             };
-
-            return result;
         }
 #endregion
 
@@ -179,7 +176,7 @@ namespace Telbetra.Contents.Systems.Prerequisites
         /// </summary>
         public Action<Task> GetDownloadContinuation()
         {
-            var result = new Action<Task>(antecedent =>
+            return new Action<Task>(antecedent =>
             {
                 var localContent = this.GetLatestLocalContent(ContentTag.Empty);
 
@@ -209,8 +206,6 @@ namespace Telbetra.Contents.Systems.Prerequisites
                     this.SchemaEndpoint.DeleteLocalContent(localContentInfo.ContentId);
                 }
             });
-
-            return result;
         }
 
         /// <summary>
@@ -230,7 +225,7 @@ namespace Telbetra.Contents.Systems.Prerequisites
                 throw new ArgumentNullException("releaseInfoUpdate");
             }
 
-            var result = new Action<Task>(antecedent =>
+            return new Action<Task>(antecedent =>
                 {
                     var localContent = this.GetLatestLocalContent(tag);
 
@@ -267,8 +262,6 @@ namespace Telbetra.Contents.Systems.Prerequisites
                         this.SchemaEndpoint.DeleteLocalContent(localContentInfo.ContentId);
                     }
                 });
-
-            return result;
         }
     }
 }
