@@ -91,14 +91,12 @@ namespace Telbetra.Contents.Systems.Updates
             }
 
             var version = Telbetra.Framework.ApplicationServices.ProductVersion.GetComplete();
-            var status = new ContentStatus(new VersionSequenceElement(version), languageId);
-            return status;
+            return new ContentStatus(new VersionSequenceElement(version), languageId);
         }
 
         public ContentStatus GetStatus()
         {
-            var result = this.GetStatus(new LanguageId(CultureInfo.InvariantCulture.LCID));
-            return result;
+            return this.GetStatus(new LanguageId(CultureInfo.InvariantCulture.LCID));
         }
 
         /// <summary>
@@ -148,9 +146,7 @@ namespace Telbetra.Contents.Systems.Updates
             var schemaEndpointPrerequisites = ClientSchemaHost.Instance.GetEndpoint(SchemaId.Prerequisites);
             var schemaEndpointEControl = ClientSchemaHost.Instance.GetEndpoint(SchemaId.EControl);
 
-            var result = this.GetReleasedContents(schemaEndpointUpdates, schemaEndpointPrerequisites, schemaEndpointEControl);
-
-            return result;
+            return this.GetReleasedContents(schemaEndpointUpdates, schemaEndpointPrerequisites, schemaEndpointEControl);
         }
 
         /// <summary>

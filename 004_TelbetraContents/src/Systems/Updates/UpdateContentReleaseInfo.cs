@@ -118,8 +118,7 @@ namespace Telbetra.Contents.Systems.Updates
                 size = size + (ulong)resource.TotalSize;
             }
 
-            var result = new ContentSize(size);
-            return result;
+            return new ContentSize(size);
         }
     }
 }
