@@ -388,9 +388,7 @@ namespace Telbetra.Contents.Systems.Global
                 listViewGroup = m_ListViewGroupLicenses;
             }
 
-            ListViewItem listViewItem = new ListViewItem(stringBuilder.ToString(), listViewGroup) { Tag = releasedContent };
-
-            return listViewItem;
+            return new ListViewItem(stringBuilder.ToString(), listViewGroup) { Tag = releasedContent };
         }
 
         /// <summary>
