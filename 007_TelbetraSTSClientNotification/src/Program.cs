@@ -51,8 +51,7 @@ namespace Telbetra.STS.Client.Notification
 
             try
             {
-                NotificationApplication current = new NotificationApplication(isStandalone);
-                current.Run();
+                new NotificationApplication(isStandalone).Run();
             }
             catch (Exception ex)
             {
