@@ -23,10 +23,9 @@ namespace Telbetra.Tests.Framework
             {
                 try
                 {
-                    // The host is asked until it listens, instead of reading its "ready" line: under Mono that read
-                    // now and then ended at once (null) while the other tests of this process ran, and once in CI
-                    // HasExited was true after 81 ms; so only the time ends the wait, and a host that did end
-                    // shows its exit code and error output.
+                    // The host is asked until it listens; only the time ends the wait (under Mono a read of the
+                    // host's output or HasExited can end it early while the other tests of this process run), and a
+                    // host that did end shows its exit code and error output.
                     process.ErrorDataReceived += (sender, e) => errors.AppendLine(e.Data);
                     process.BeginErrorReadLine();
                     var data = new ExchangeItemDictionary("service_data");
