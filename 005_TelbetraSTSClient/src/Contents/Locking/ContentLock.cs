@@ -36,33 +36,33 @@ namespace Telbetra.STS.Client.Contents.Locking
             if (splitted[4].Equals("w", StringComparison.OrdinalIgnoreCase)) { lockType = ContentLockType.Write; }
             else if (splitted[4].Equals("r", StringComparison.OrdinalIgnoreCase)) { lockType = ContentLockType.Read; }
             else { throw new FormatException("Invalid lock type."); }
-            var m_MachineName = splitted[2];
-            var m_OperatingSystemUserName = String.Empty;
-            var m_OperatingSystemUserDomainName = String.Empty;
-            var m_StartInfoUserName = String.Empty;
-            var m_StartInfoMandator = String.Empty;
+            var machineName = splitted[2];
+            var operatingSystemUserName = String.Empty;
+            var operatingSystemUserDomainName = String.Empty;
+            var startInfoUserName = String.Empty;
+            var startInfoMandator = String.Empty;
             // The domain part is optional because ToString omits it when empty; the domain then
             // stays empty. Only the first two backslash segments are kept.
             if (splitted[1].Contains("\\"))
             {
                 var split3 = splitted[1].Split("\\".ToCharArray());
-                m_OperatingSystemUserDomainName = split3[0];
-                m_OperatingSystemUserName = split3[1];
+                operatingSystemUserDomainName = split3[0];
+                operatingSystemUserName = split3[1];
             }
-            else { m_OperatingSystemUserName = splitted[1]; }
+            else { operatingSystemUserName = splitted[1]; }
             // The fourth field must contain a backslash; without one split4[1] throws
             // IndexOutOfRangeException rather than FormatException. Text after a second backslash
             // is dropped.
             var split4 = splitted[3].Split("\\".ToCharArray());
-            m_StartInfoMandator = split4[0];
-            m_StartInfoUserName = split4[1];
+            startInfoMandator = split4[0];
+            startInfoUserName = split4[1];
             // Parsed with the invariant culture to match ToString. That format holds whole seconds
             // only, so a read-back timestamp can be up to just under a second earlier than the
             // written one.
             var timestamp = DateTime.Parse(splitted[5], CultureInfo.InvariantCulture);
 
-            return new ContentLock(schemaId, contentId, lockType, m_MachineName, m_OperatingSystemUserName,
-                m_OperatingSystemUserDomainName, m_StartInfoUserName, m_StartInfoMandator, timestamp);
+            return new ContentLock(schemaId, contentId, lockType, machineName, operatingSystemUserName,
+                operatingSystemUserDomainName, startInfoUserName, startInfoMandator, timestamp);
         }
 
         /// <summary>
@@ -96,28 +96,28 @@ namespace Telbetra.STS.Client.Contents.Locking
                         else if (splitted[4].Equals("r", StringComparison.OrdinalIgnoreCase)) { lockType = ContentLockType.Read; }
                         if (lockType == ContentLockType.Read || lockType == ContentLockType.Write)
                         {
-                            var m_MachineName = splitted[2];
-                            var m_OperatingSystemUserName = String.Empty;
-                            var m_OperatingSystemUserDomainName = String.Empty;
-                            var m_StartInfoUserName = String.Empty;
-                            var m_StartInfoMandator = String.Empty;
+                            var machineName = splitted[2];
+                            var operatingSystemUserName = String.Empty;
+                            var operatingSystemUserDomainName = String.Empty;
+                            var startInfoUserName = String.Empty;
+                            var startInfoMandator = String.Empty;
                             if (splitted[1].Contains("\\"))
                             {
                                 var split3 = splitted[1].Split("\\".ToCharArray());
-                                m_OperatingSystemUserDomainName = split3[0];
-                                m_OperatingSystemUserName = split3[1];
+                                operatingSystemUserDomainName = split3[0];
+                                operatingSystemUserName = split3[1];
                             }
-                            else { m_OperatingSystemUserName = splitted[1]; }
+                            else { operatingSystemUserName = splitted[1]; }
                             var split4 = splitted[3].Split("\\".ToCharArray());
-                            m_StartInfoMandator = split4[0];
-                            m_StartInfoUserName = split4[1];
+                            startInfoMandator = split4[0];
+                            startInfoUserName = split4[1];
                             var timestamp = DateTime.Now;
                             // If the timestamp does not parse, nothing is constructed and result
                             // stays null.
                             if (DateTime.TryParse(splitted[5], CultureInfo.InvariantCulture, DateTimeStyles.None, out timestamp))
                             {
-                                result = new ContentLock(schemaId, contentId, lockType, m_MachineName, m_OperatingSystemUserName,
-                                        m_OperatingSystemUserDomainName, m_StartInfoUserName, m_StartInfoMandator, timestamp);
+                                result = new ContentLock(schemaId, contentId, lockType, machineName, operatingSystemUserName,
+                                        operatingSystemUserDomainName, startInfoUserName, startInfoMandator, timestamp);
                                 flag = true;
                             }
                         }
