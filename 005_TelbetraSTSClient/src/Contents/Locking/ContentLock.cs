@@ -25,11 +25,11 @@ namespace Telbetra.STS.Client.Contents.Locking
             if (splitted.Length != 6) { throw new FormatException("Unexpected count of lock entry elements."); }
 
             // load values from parts
-            var split1 = splitted[0].Split("@".ToCharArray());
-            // A first field without '@' makes split1[1] throw IndexOutOfRangeException; text after
+            var idParts = splitted[0].Split("@".ToCharArray());
+            // A first field without '@' makes idParts[1] throw IndexOutOfRangeException; text after
             // a second '@' is dropped.
-            var schemaId = new SchemaId(split1[0]);
-            var contentId = new ContentId(split1[1]);
+            var schemaId = new SchemaId(idParts[0]);
+            var contentId = new ContentId(idParts[1]);
             var lockType = ContentLockType.None;
             // The letter is matched ignoring case and only r or w is accepted, so a parsed lock
             // never has type None.
@@ -45,17 +45,17 @@ namespace Telbetra.STS.Client.Contents.Locking
             // stays empty. Only the first two backslash segments are kept.
             if (splitted[1].Contains("\\"))
             {
-                var split3 = splitted[1].Split("\\".ToCharArray());
-                operatingSystemUserDomainName = split3[0];
-                operatingSystemUserName = split3[1];
+                var userParts = splitted[1].Split("\\".ToCharArray());
+                operatingSystemUserDomainName = userParts[0];
+                operatingSystemUserName = userParts[1];
             }
             else { operatingSystemUserName = splitted[1]; }
-            // The fourth field must contain a backslash; without one split4[1] throws
+            // The fourth field must contain a backslash; without one startInfoParts[1] throws
             // IndexOutOfRangeException rather than FormatException. Text after a second backslash
             // is dropped.
-            var split4 = splitted[3].Split("\\".ToCharArray());
-            startInfoMandator = split4[0];
-            startInfoUserName = split4[1];
+            var startInfoParts = splitted[3].Split("\\".ToCharArray());
+            startInfoMandator = startInfoParts[0];
+            startInfoUserName = startInfoParts[1];
             // Parsed with the invariant culture to match ToString. That format holds whole seconds
             // only, so a read-back timestamp can be up to just under a second earlier than the
             // written one.
@@ -76,7 +76,7 @@ namespace Telbetra.STS.Client.Contents.Locking
             // EnterWriteLock relies on null input, as from an empty lock file, returning false
             // here rather than throwing.
             result = null;
-            bool flag = false;
+            bool success = false;
 
             // Same steps as Parse, but any exception along the way, such as a missing '@' or
             // backslash, ends as false with result null.
@@ -88,9 +88,9 @@ namespace Telbetra.STS.Client.Contents.Locking
                     if (splitted.Length == 6)
                     {
                         // load values from parts
-                        var split1 = splitted[0].Split("@".ToCharArray());
-                        var schemaId = new SchemaId(split1[0]);
-                        var contentId = new ContentId(split1[1]);
+                        var idParts = splitted[0].Split("@".ToCharArray());
+                        var schemaId = new SchemaId(idParts[0]);
+                        var contentId = new ContentId(idParts[1]);
                         var lockType = ContentLockType.None;
                         if (splitted[4].Equals("w", StringComparison.OrdinalIgnoreCase)) { lockType = ContentLockType.Write; }
                         else if (splitted[4].Equals("r", StringComparison.OrdinalIgnoreCase)) { lockType = ContentLockType.Read; }
@@ -103,14 +103,14 @@ namespace Telbetra.STS.Client.Contents.Locking
                             var startInfoMandator = String.Empty;
                             if (splitted[1].Contains("\\"))
                             {
-                                var split3 = splitted[1].Split("\\".ToCharArray());
-                                operatingSystemUserDomainName = split3[0];
-                                operatingSystemUserName = split3[1];
+                                var userParts = splitted[1].Split("\\".ToCharArray());
+                                operatingSystemUserDomainName = userParts[0];
+                                operatingSystemUserName = userParts[1];
                             }
                             else { operatingSystemUserName = splitted[1]; }
-                            var split4 = splitted[3].Split("\\".ToCharArray());
-                            startInfoMandator = split4[0];
-                            startInfoUserName = split4[1];
+                            var startInfoParts = splitted[3].Split("\\".ToCharArray());
+                            startInfoMandator = startInfoParts[0];
+                            startInfoUserName = startInfoParts[1];
                             var timestamp = DateTime.Now;
                             // If the timestamp does not parse, nothing is constructed and result
                             // stays null.
@@ -118,7 +118,7 @@ namespace Telbetra.STS.Client.Contents.Locking
                             {
                                 result = new ContentLock(schemaId, contentId, lockType, machineName, operatingSystemUserName,
                                         operatingSystemUserDomainName, startInfoUserName, startInfoMandator, timestamp);
-                                flag = true;
+                                success = true;
                             }
                         }
                     }
@@ -126,7 +126,7 @@ namespace Telbetra.STS.Client.Contents.Locking
             }
             catch { }
 
-            return flag;
+            return success;
         }
 
         /// <summary>
