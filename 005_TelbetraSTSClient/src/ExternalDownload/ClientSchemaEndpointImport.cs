@@ -287,11 +287,11 @@ namespace Telbetra.STS.Client.ExternalDownload
 				// Descending by status value: for statuses 3, 5 and 4 the result is 5, 4, 3.
 				contents.Sort(delegate(ContentLocal first, ContentLocal second)
 				{
-					var firstInfo = first.Info.Status;
-					var secondInfo = second.Info.Status;
+					var firstStatus = first.Info.Status;
+					var secondStatus = second.Info.Status;
 
-					var firstValue = firstInfo.Value;
-					var secondValue = secondInfo.Value;
+					var firstValue = firstStatus.Value;
+					var secondValue = secondStatus.Value;
 
 					int result = secondValue.CompareTo(firstValue);
 
@@ -413,11 +413,11 @@ namespace Telbetra.STS.Client.ExternalDownload
 				// Sorted newest status first, matching the order of GetLocalContents.
 				contents.Sort(delegate(ContentReleaseInfo first, ContentReleaseInfo second)
 				{
-					var firstInfo = first.Status;
-					var secondInfo = second.Status;
+					var firstStatus = first.Status;
+					var secondStatus = second.Status;
 
-					var firstValue = firstInfo.Value;
-					var secondValue = secondInfo.Value;
+					var firstValue = firstStatus.Value;
+					var secondValue = secondStatus.Value;
 
 					int result = secondValue.CompareTo(firstValue);
 
