@@ -31,7 +31,7 @@ namespace Telbetra.STS.Client.UI.Contents
         /// </summary>
         private void InitializeComponent()
         {
-            this.m_GroupBoxPublishedContents = new System.Windows.Forms.GroupBox();
+            this.m_GroupBoxLocalStorage = new System.Windows.Forms.GroupBox();
             this.m_ButtonRefresh = new System.Windows.Forms.Button();
             this.m_ButtonValidate = new System.Windows.Forms.Button();
             this.m_ButtonOpen = new System.Windows.Forms.Button();
@@ -39,26 +39,26 @@ namespace Telbetra.STS.Client.UI.Contents
             this.m_ButtonDelete = new System.Windows.Forms.Button();
             this.m_ContentLocalInfoDetailsView = new ContentLocalInfoExtendedView();
             this.m_ContentLocalInfoListView = new ContentLocalInfoListView();
-            this.m_GroupBoxPublishedContents.SuspendLayout();
+            this.m_GroupBoxLocalStorage.SuspendLayout();
             this.SuspendLayout();
             // 
-            // m_GroupBoxPublishedContents
+            // m_GroupBoxLocalStorage
             // 
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ButtonRefresh );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ButtonValidate );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ButtonOpen );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ButtonSave );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ButtonDelete );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ContentLocalInfoDetailsView );
-            this.m_GroupBoxPublishedContents.Controls.Add( this.m_ContentLocalInfoListView );
-            this.m_GroupBoxPublishedContents.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.m_GroupBoxPublishedContents.Location = new System.Drawing.Point( 0, 0 );
-            this.m_GroupBoxPublishedContents.Name = "m_GroupBoxPublishedContents";
-            this.m_GroupBoxPublishedContents.Size = new System.Drawing.Size( 868, 531 );
-            this.m_GroupBoxPublishedContents.TabIndex = 0;
-            this.m_GroupBoxPublishedContents.TabStop = false;
-            this.m_GroupBoxPublishedContents.Tag = "sts.shared.content.local_storage.caption";
-            this.m_GroupBoxPublishedContents.Text = "&Local Storage";
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ButtonRefresh );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ButtonValidate );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ButtonOpen );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ButtonSave );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ButtonDelete );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ContentLocalInfoDetailsView );
+            this.m_GroupBoxLocalStorage.Controls.Add( this.m_ContentLocalInfoListView );
+            this.m_GroupBoxLocalStorage.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.m_GroupBoxLocalStorage.Location = new System.Drawing.Point( 0, 0 );
+            this.m_GroupBoxLocalStorage.Name = "m_GroupBoxLocalStorage";
+            this.m_GroupBoxLocalStorage.Size = new System.Drawing.Size( 868, 531 );
+            this.m_GroupBoxLocalStorage.TabIndex = 0;
+            this.m_GroupBoxLocalStorage.TabStop = false;
+            this.m_GroupBoxLocalStorage.Tag = "sts.shared.content.local_storage.caption";
+            this.m_GroupBoxLocalStorage.Text = "&Local Storage";
             // 
             // m_ButtonRefresh
             // 
@@ -141,18 +141,18 @@ namespace Telbetra.STS.Client.UI.Contents
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF( 6F, 13F );
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.Controls.Add( this.m_GroupBoxPublishedContents );
+            this.Controls.Add( this.m_GroupBoxLocalStorage );
             this.Name = "ContentLocalStorageView";
             this.Size = new System.Drawing.Size( 868, 531 );
             this.Load += new System.EventHandler( this.ContentView_Load );
-            this.m_GroupBoxPublishedContents.ResumeLayout( false );
+            this.m_GroupBoxLocalStorage.ResumeLayout( false );
             this.ResumeLayout( false );
 
         }
 
         #endregion
 
-        private System.Windows.Forms.GroupBox m_GroupBoxPublishedContents;
+        private System.Windows.Forms.GroupBox m_GroupBoxLocalStorage;
         private ContentLocalInfoListView m_ContentLocalInfoListView;
         private ContentLocalInfoExtendedView m_ContentLocalInfoDetailsView;
         private System.Windows.Forms.Button m_ButtonSave;
