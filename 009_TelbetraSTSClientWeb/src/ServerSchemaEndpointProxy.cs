@@ -61,9 +61,7 @@ namespace Telbetra.STS.Client.Web
             {
                 contentAccessInfoContract = proxy.GetContentAccess(clientHostInfoContract, contentIdContract);
             }
-            // The cast to ContentInfoContract<ContentAccessInfo> makes the call use the
-            // GetDataObject that base type defines, which returns a ContentAccessInfo.
-            return ((Shared.Web.Contracts.ContentInfoContract<ContentAccessInfo>)contentAccessInfoContract).GetDataObject();
+            return contentAccessInfoContract.GetDataObject();
         }
 
         public ContentReleaseInfo[] GetReleasedContents(ClientHostInfo clientHostInfo)
