@@ -257,8 +257,7 @@ namespace Telbetra.STS.Client.ExternalDownload
                             // The certificate is fetched before any content file. Wait makes every
                             // download strictly sequential, which the shared byte counter depends
                             // on.
-                            var task1 = downloadManager.DownloadAsync(contentReleaseInfo.CertificateLink.ToUri(contentServer), fileName, contentReleaseInfo.CertificateSize.Value, contentReleaseInfo.Released);
-                            task1.Wait();
+                            downloadManager.DownloadAsync(contentReleaseInfo.CertificateLink.ToUri(contentServer), fileName, contentReleaseInfo.CertificateSize.Value, contentReleaseInfo.Released).Wait();
 
                             // content files
                             var files = contentReleaseInfo.GetFiles();
@@ -270,13 +269,11 @@ namespace Telbetra.STS.Client.ExternalDownload
 
                                 // content file
                                 fileName = Storage.GetContentFileName(contentId, contentFileId);
-                                var task2 = downloadManager.DownloadAsync(file.FileLink.ToUri(contentServer), fileName, file.FileSize.Value, contentReleaseInfo.Released);
-                                task2.Wait();
+                                downloadManager.DownloadAsync(file.FileLink.ToUri(contentServer), fileName, file.FileSize.Value, contentReleaseInfo.Released).Wait();
 
                                 // signature file
                                 fileName = Storage.GetSignatureFileName(contentId, contentFileId);
-                                var task3 = downloadManager.DownloadAsync(file.SignatureLink.ToUri(contentServer), fileName, file.SignatureSize.Value, contentReleaseInfo.Released);
-                                task3.Wait();
+                                downloadManager.DownloadAsync(file.SignatureLink.ToUri(contentServer), fileName, file.SignatureSize.Value, contentReleaseInfo.Released).Wait();
                             }
                         }
                         catch (Exception ex)
