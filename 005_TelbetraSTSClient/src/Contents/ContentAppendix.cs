@@ -48,9 +48,7 @@ namespace Telbetra.STS.Client.Contents
 		public Boolean FileExists(String fileName)
 		{
 			fileName = Path.GetFileName(fileName);
-			Boolean result = File.Exists(this.CombineWithRoot(fileName));
-
-			return result;
+			return File.Exists(this.CombineWithRoot(fileName));
 		}
 
 		public void Clear()
@@ -70,9 +68,7 @@ namespace Telbetra.STS.Client.Contents
 
 		public String CombineWithRoot(String fileName)
 		{
-			String filePath = Path.Combine(this.FilePath, fileName);
-
-			return filePath;
+			return Path.Combine(this.FilePath, fileName);
 		}
 
 		public override String ToString()

@@ -46,8 +46,7 @@ namespace Telbetra.STS.Client.Contents
 
 		public override String ToString()
 		{
-			var str = this.Info.ToString();
-			return str;
+			return this.Info.ToString();
 		}
 	}
 }

@@ -87,7 +87,7 @@ namespace Telbetra.STS.Client.Contents
 				Directory.CreateDirectory(targetDirectory);
 			}
 
-			var task = Task.Run(async delegate()
+			return Task.Run(async delegate()
             {
                 var maxRetries = NumRetries;
                 if (maxRetries < 3)
@@ -226,8 +226,6 @@ namespace Telbetra.STS.Client.Contents
                     downloadPart.Publish();
                 }
 			}, cancellationToken);
-		
-			return task;
 		}
 	}
 }

@@ -14,14 +14,12 @@ namespace Telbetra.STS.Client.Contents
 
 		public static String GetPartFileName(String contentFileName, ContentDateTime expectedTimestamp)
 		{
-			String partFileName = contentFileName + "-" + expectedTimestamp.ToString("yyyy_MM_dd_HH_mm_ss_fffZ", CultureInfo.InvariantCulture) + ".part";
-			return partFileName;
+			return contentFileName + "-" + expectedTimestamp.ToString("yyyy_MM_dd_HH_mm_ss_fffZ", CultureInfo.InvariantCulture) + ".part";
 		}
 
 		public static ContentDownloadPart New(String targetFileName, UInt64 expectedSize, ContentDateTime expectedTimestamp)
 		{
-			var part = new ContentDownloadPart(targetFileName, expectedSize, expectedTimestamp);
-			return part;
+			return new ContentDownloadPart(targetFileName, expectedSize, expectedTimestamp);
 		}
 
 		private ContentDownloadPart(String targetFileName, UInt64 expectedSize, ContentDateTime expectedTimestamp)
@@ -52,8 +50,7 @@ namespace Telbetra.STS.Client.Contents
 		{
 			get
 			{
-				var fileName = GetPartFileName(this.TargetFileName, this.ExpectedTimestamp);
-				return fileName;
+				return GetPartFileName(this.TargetFileName, this.ExpectedTimestamp);
 			}
 		}
 
