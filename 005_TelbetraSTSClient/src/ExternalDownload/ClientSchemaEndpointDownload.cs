@@ -193,7 +193,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         {
             // All work runs on a thread-pool task, so argument and server errors surface through
             // the returned task rather than from this call.
-            var task = Task.Run(delegate
+            return Task.Run(delegate
             {
                 if (contentReleaseInfo == null) { throw new ArgumentNullException("contentReleaseInfo"); }
                 var contentId = contentReleaseInfo.ContentId;
@@ -322,8 +322,6 @@ namespace Telbetra.STS.Client.ExternalDownload
                     this.ContentDownloadCompleted(this, new ContentDownloadCompletedEventArgs(contentBytesReceived, contentReleaseInfo));
                 }
             });
-
-            return task;
         }
 
         /// <summary>
@@ -472,9 +470,7 @@ namespace Telbetra.STS.Client.ExternalDownload
             // Listing local contents queries the server for supported languages, so it needs a
             // reachable schema server.
             var languageIds = GetSupportedLanguages();
-            var contents = GetLocalContents(languageIds, false);
-
-            return contents;
+            return GetLocalContents(languageIds, false);
         }
 
         /// <summary>
@@ -485,9 +481,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         public ContentLocal[] GetLocalContents(bool ignoreStatus)
         {
             var languageIds = GetSupportedLanguages();
-            var contents = GetLocalContents(languageIds, ignoreStatus);
-
-            return contents;
+            return GetLocalContents(languageIds, ignoreStatus);
         }
 
         /// <summary>
@@ -533,9 +527,7 @@ namespace Telbetra.STS.Client.ExternalDownload
                     var secondStatus = second.Info.Status;
                     var firstSequence = firstStatus.Value;
                     var secondSequence = secondStatus.Value;
-                    var result = secondSequence.CompareTo(firstSequence);
-
-                    return result;
+                    return secondSequence.CompareTo(firstSequence);
                 });
             }
             catch (Exception ex)
@@ -597,9 +589,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         {
             // An empty language array is passed. It only matters when local contents are excluded,
             // and this overload never excludes them.
-            var contents = GetReleasedContents(new LanguageId[0], tag, false);
-
-            return contents;
+            return GetReleasedContents(new LanguageId[0], tag, false);
         }
 
         /// <summary>
@@ -610,9 +600,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         /// <returns>An array of <see cref="ContentReleaseInfo" />.</returns>
         public ContentReleaseInfo[] GetReleasedContents(LanguageId[] languageIds, ContentTag tag)
         {
-            var contents = GetReleasedContents(languageIds, tag, false);
-
-            return contents;
+            return GetReleasedContents(languageIds, tag, false);
         }
 
         /// <summary>
@@ -659,9 +647,7 @@ namespace Telbetra.STS.Client.ExternalDownload
                         var secondStatus = second.Status;
                         var firstSequence = firstStatus.Value;
                         var secondSequence = secondStatus.Value;
-                        var result = secondSequence.CompareTo(firstSequence);
-
-                        return result;
+                        return secondSequence.CompareTo(firstSequence);
                     });
                 }
                 catch (Exception ex)
@@ -682,9 +668,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         public ContentAvailabilityInfo CheckContentAvailability(LanguageId[] languageIds, ContentTag tag)
         {
             var clientInfo = GetClientHostInfo(tag);
-            var result = ServerSchemaEndpoint.CheckContentAvailability(clientInfo);
-
-            return result;
+            return ServerSchemaEndpoint.CheckContentAvailability(clientInfo);
         }
 
         /// <summary>
@@ -754,9 +738,7 @@ namespace Telbetra.STS.Client.ExternalDownload
         private ClientHostInfo GetClientHostInfo(ContentTag tag)
         {
             var info = this.ExternalDownloadInfo.ClientHostInfo;
-            var result = new ClientHostInfo(info.SchemaId, info.LicenseInfo, info.OperatingSystemInfo, info.SystemInfo, tag);
-
-            return result;
+            return new ClientHostInfo(info.SchemaId, info.LicenseInfo, info.OperatingSystemInfo, info.SystemInfo, tag);
         }
 
         #endregion

@@ -293,9 +293,7 @@ namespace Telbetra.STS.Client.ExternalDownload
 					var firstValue = firstStatus.Value;
 					var secondValue = secondStatus.Value;
 
-					int result = secondValue.CompareTo(firstValue);
-
-					return result;
+					return secondValue.CompareTo(firstValue);
 				});
 			}
 			catch(Exception e)
@@ -419,9 +417,7 @@ namespace Telbetra.STS.Client.ExternalDownload
 					var firstValue = firstStatus.Value;
 					var secondValue = secondStatus.Value;
 
-					int result = secondValue.CompareTo(firstValue);
-
-					return result;
+					return secondValue.CompareTo(firstValue);
 				});
 			}
 			catch(Exception e)

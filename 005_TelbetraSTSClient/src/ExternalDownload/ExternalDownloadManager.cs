@@ -66,15 +66,13 @@ namespace Telbetra.STS.Client.ExternalDownload
 		{
 			ExternalDownloadInfo downloadInfo = this.GetDownloadInfo(directory, schemaId);
 			string workingDirectory = Path.Combine(directory, schemaId.ToString());
-			ClientSchemaEndpointDownload endpoint = new ClientSchemaEndpointDownload(workingDirectory, downloadInfo);
-			return endpoint;
+			return new ClientSchemaEndpointDownload(workingDirectory, downloadInfo);
 		}
 
 		public ClientSchemaEndpointImport GetSchemaEndpointForImport(string directory, string name, SchemaId schemaId, IClientSystemEndpoint systemEndpoint)
 		{
 			var workingDirectory = Path.Combine(directory, schemaId.ToString());
-			var endpoint = new ClientSchemaEndpointImport(schemaId, name, workingDirectory, systemEndpoint);
-			return endpoint;
+			return new ClientSchemaEndpointImport(schemaId, name, workingDirectory, systemEndpoint);
 		}
 
 		private String[] GetRequiredFiles()
@@ -198,8 +196,7 @@ namespace Telbetra.STS.Client.ExternalDownload
 
 		public Task PrepareAsync(string targetDirectory, CancellationToken cancellationToken)
 		{
-			var task = Task.Run(() => { this.Prepare(targetDirectory); }, cancellationToken);
-			return task;
+			return Task.Run(() => { this.Prepare(targetDirectory); }, cancellationToken);
 		}
 
 		private ContentReleaseInfo[] GetReleasedContents(string directory, SchemaId schemaId, ContentTag tag)
@@ -314,7 +311,7 @@ namespace Telbetra.STS.Client.ExternalDownload
 
 		public Task ExecuteAsync(string directory, ContentReleaseInfo[] releasedContents, CancellationToken cancellationToken)
 		{
-			Task task = Task.Run(async delegate ()
+			return Task.Run(async delegate ()
 			{
 				ClientSchemaEndpointDownload endpoint = null;
 				foreach (ContentReleaseInfo releasedContent in releasedContents)
@@ -330,8 +327,6 @@ namespace Telbetra.STS.Client.ExternalDownload
 					await endpoint.DownloadContentAsync(releasedContent);
 				}
 			}, cancellationToken);
-
-			return task;
 		}
 	}
 }
