@@ -178,7 +178,7 @@ namespace Telbetra.STS.Client
         /// <param name="cancellationToken">Token that can be used for signaling the cancellation.</param>
         public Task DownloadContentAsync(ContentReleaseInfo contentReleaseInfo, ContentTag tag, ContentFile[] contentFiles, CancellationToken cancellationToken)
         {
-            var task = Task.Run(delegate
+            return Task.Run(delegate
             {
                 if (contentReleaseInfo == null) { throw new ArgumentNullException("contentReleaseInfo"); }
                 var contentId = contentReleaseInfo.ContentId;
@@ -272,8 +272,6 @@ namespace Telbetra.STS.Client
                     this.ContentDownloadCompleted(this, new ContentDownloadCompletedEventArgs(contentBytesReceived, contentReleaseInfo));
                 }
             }, cancellationToken);
-
-            return task;
         }
 
         public void DeleteLocalContents(ContentId[] contentIds)
