@@ -203,9 +203,7 @@ namespace Telbetra.STS.Client.Download
                 externalDownloadManager.ExecuteCompleted += (eventSender, args) =>
                 {
                     var fileName = args.Info.GetFiles()[0].Name;
-                    var downloadSize = args.TotalBytesReceived;
                     var contentId = args.Info.ContentId;
-                    var status = args.Info.Status;
                     Invoke(new MethodInvoker(() =>
                     {
                         // Resets the progress display between contents, so the next content's
