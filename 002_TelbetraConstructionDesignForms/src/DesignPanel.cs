@@ -1297,7 +1297,7 @@ namespace Telbetra.Construction.Design.Forms
 
                 foreach (var tb in MainWindowProxy.Instance.ToolBars[category].Buttons)
                     tb.Enabled = enable;
-                // The sashbar tab additionally enables commands 8354 to 8356, which are not among
+                // The sashbar tab additionally enables the three DimensionReference commands, which are not among
                 // its toolbar buttons.
                 if (category == 6 /*Sprossen*/ & enable)
                 {
@@ -3453,7 +3453,7 @@ namespace Telbetra.Construction.Design.Forms
                     else
                         mainpanelactions.ShowDockablePane(true);
 
-                    // Entering the 3D tab re-runs the CAD evaluation (command 8005) when there is
+                    // Entering the 3D tab re-runs the CAD evaluation (CadAnalysis) when there is
                     // no 3D construction yet or when the flags ask for it. The guard flag stops
                     // that evaluation's own category switch from re-entering this block.
                     if (newTabIndex == 12 && !m_bInChangeTabPageTo3DAuswertung) // K3Tec3D

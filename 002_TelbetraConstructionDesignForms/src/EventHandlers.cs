@@ -307,7 +307,7 @@ namespace Telbetra.Construction.Design.Forms
 				}
 
 				int iIndex = MainWindowProxy.Instance.TabControl.SelectedIndex;
-				// On tabs 1, 2, 11 and 12, command 8613 is not switched visible.
+				// On tabs 1, 2, 11 and 12, DeleteUserElems is not switched visible.
 				if (iIndex != 1 && iIndex != 2 && iIndex != 11 && iIndex != 12)
 				{
 					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandCAD.DeleteUserElems, true, false);
@@ -532,8 +532,8 @@ namespace Telbetra.Construction.Design.Forms
 
 				if (Public60.giProgrammTeil == 0)
 				{
-					// 8392 and 8393 are shown only in part 0 and only with gbTestSyscon. The
-					// switch below hides 8392 again for all other parts.
+					// Import and Export are shown only in part 0 and only with gbTestSyscon. The
+					// switch below hides Import again for all other parts.
 					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Import, Public50.gbTestSyscon, Public50.gbTestSyscon);
 					DesignPanel.Instance.SetCommandVisible((int)Command.EnuCommandOverview.Export, Public50.gbTestSyscon, Public50.gbTestSyscon);
 				} else

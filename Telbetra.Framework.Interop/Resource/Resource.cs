@@ -39,7 +39,7 @@ namespace Telbetra.Framework.Interop.Resource
         }
 
         /// <summary>
-        /// The full path of the module beside the program (a ".dll" is added unless the extension is ignored).
+        /// The full path of the module beside the program (a ".dll" is added when the name is given without one, IgnoreExtension).
         /// </summary>
         public string FullName
         {

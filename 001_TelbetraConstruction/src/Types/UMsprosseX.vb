@@ -82,8 +82,7 @@ Public NotInheritable Class UMsprosseX
         End Get
         Set(ByVal value As Byte2)
             If value Is Nothing Then Throw New ArgumentNullException("value")
-            ' The setter keeps the caller's instance, and CType to the same type converts nothing.
-            ' That is why Clone clones each field before assigning it.
+            ' The setter keeps the caller's instance. That is why Clone clones each field before assigning it.
             m_typeingabe = value
         End Set
     End Property
