@@ -80,7 +80,7 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(gd.sBeschlagsGruppe.y, "DK1");
             if (Public50.CSaftmerk.posnr == "2")
             {
-                // Position 2's insect screen system (J14): system FG-ALU, design SP (the tension frame), no operation,
+                // Position 2's insect screen system: system FG-ALU, design SP (the tension frame), no operation,
                 // white fabric and rails.
                 Text(gd.sSystemF.y, "FG-ALU");
                 Text(gd.sSystemAusfF.y, "SP");
@@ -218,7 +218,7 @@ namespace Telbetra.Examples.ConstructionDesign
             Text(sprosse.flgid.y, "A1");
             sprosse.feld.y[0] = 1;
             Block(kd, 33, sprosse.Serialize());
-            // An insect screen (J14, block 59) of design SP, measured on its field (basis 1): the first field, which part 001
+            // An insect screen (block 59) of design SP, measured on its field (basis 1): the first field, which part 001
             // numbers level 1, rank 1.
             UManbauteJF gitter = new UManbauteJF();
             gitter.iMassBasis.y = BitConverter.GetBytes((short)1);

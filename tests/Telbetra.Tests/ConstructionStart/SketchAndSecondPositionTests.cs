@@ -78,7 +78,7 @@ namespace Telbetra.Tests.ConstructionStart
                 Assert.Equal(1, Public50.BS1z.AUFD);
                 // The glazing bar of the first field (bar variant 1, profile S26) is in part 001's bar table.
                 Assert.Equal(1, Public50.BSz.sprosse);
-                // The insect screen (J14) is one screen area, on the first field: up to the mullion's axis at 500.
+                // The insect screen is one screen area, on the first field: up to the mullion's axis at 500.
                 Assert.Equal(1, Public50.BSallgF[0].iBer);
                 Assert.Equal(new[] { 0f, 500f }, new[] { Public50.BSbereichF[1].tUmriss.ax, Public50.BSbereichF[1].tUmriss.ex });
                 List<object> saetze = Skizze.Erstellen();
