@@ -215,7 +215,7 @@ Partial Public Module Erf102X
                     ' following header is still found at the right place.
                     Case 13 To 16
                         'Sparte 02 = Poly
-                        qdpuf.zeiger = qdpuf.zeiger + CShort(wd)
+                        qdpuf.zeiger = qdpuf.zeiger + wd
                 End Select
                 ' Each record is an 8-byte header followed by its data. The fill routines have
                 ' already moved zeiger past the data, so zeiger+1 is the 1-based start of the next
@@ -245,10 +245,10 @@ Ldatenneu_NaechsterEinlese: ' Übriges einlesen
             ' With no add-on profiles on either side, the previous control characters are put
             ' back. Otherwise a difference only sets gbVermBasisAufdChanged.
             If (BS1z.AUFD = 0) And (BS2z.AUFD = 0) Then
-                CSaftmerk.steuaufdH = CStr(Versionsname).Chars(0)
-                CSaftmerk.steuaufdK = CStr(Aktion).Chars(0)
+                CSaftmerk.steuaufdH = Versionsname.Chars(0)
+                CSaftmerk.steuaufdK = Aktion.Chars(0)
             Else
-                If (CSaftmerk.steuaufdH <> CStr(Versionsname).Chars(0)) Or (CSaftmerk.steuaufdK <> CStr(Aktion).Chars(0)) Then
+                If (CSaftmerk.steuaufdH <> Versionsname.Chars(0)) Or (CSaftmerk.steuaufdK <> Aktion.Chars(0)) Then
                     gbVermBasisAufdChanged = True
                 End If
             End If

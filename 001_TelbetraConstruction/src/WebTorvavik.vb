@@ -386,7 +386,7 @@ Public Module WebTorvavik
             RegistryKeyPermissionCheck.ReadWriteSubTree)
             ' The value is a DWORD named after the executable file name, as
             ' FEATURE_BROWSER_EMULATION expects.
-            key.SetValue(appName, CType(value, Object), RegistryValueKind.DWord)
+            key.SetValue(appName, value, RegistryValueKind.DWord)
         End Using
     End Sub
 

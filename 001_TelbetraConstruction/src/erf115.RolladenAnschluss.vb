@@ -144,7 +144,7 @@ Partial Public Module erf115
             TPoffen(13) = True
         Else           'Fehler
             ' The Btrieve status is reported plus 100, so status 4 is logged as 104.
-            Call ALLG_FEHL_aufnehmen(2, 101, 18, System.IO.Path.GetFileName(sDateiname), iStatus + CInt(100), False)
+            Call ALLG_FEHL_aufnehmen(2, 101, 18, System.IO.Path.GetFileName(sDateiname), iStatus + 100, False)
             Dim siErg As Short = 0
             ALLG_FEHL_auswerten(siErg)
         End If
@@ -251,9 +251,9 @@ Partial Public Module erf115
         Else
             ' The error is logged with kind 2, and again with kind 4 when xiProgramm is 1 and
             ' xbLesenPos is set.
-            Call ALLG_FEHL_aufnehmen(2, 1013, 18, psPanzersystem, iStatus + CInt(100), False)
+            Call ALLG_FEHL_aufnehmen(2, 1013, 18, psPanzersystem, iStatus + 100, False)
             If xiProgramm = 1 And xbLesenPos = True Then
-                Call ALLG_FEHL_aufnehmen(4, 1013, 18, psPanzersystem, iStatus + CInt(100), False)
+                Call ALLG_FEHL_aufnehmen(4, 1013, 18, psPanzersystem, iStatus + 100, False)
             End If
         End If
 
@@ -415,9 +415,9 @@ Partial Public Module erf115
         Else
             ' With pbMeldung False nothing is logged, but the result is still 0.
             If pbMeldung = True Then
-                Call ALLG_FEHL_aufnehmen(2, 1010, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + CInt(100), False)
+                Call ALLG_FEHL_aufnehmen(2, 1010, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + 100, False)
                 If xiProgramm = 1 And xbLesenPos = True Then
-                    Call ALLG_FEHL_aufnehmen(4, 1010, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + CInt(100), False)
+                    Call ALLG_FEHL_aufnehmen(4, 1010, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + 100, False)
                 End If
             End If
         End If
@@ -529,9 +529,9 @@ Partial Public Module erf115
             STDR_RolladenAnschlussUnten = SRSz.iAnsU
         Else
             If pbMeldung = True Then
-                Call ALLG_FEHL_aufnehmen(2, 1011, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + CInt(100), False)
+                Call ALLG_FEHL_aufnehmen(2, 1011, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + 100, False)
                 If xiProgramm = 1 And xbLesenPos = True Then
-                    Call ALLG_FEHL_aufnehmen(4, 1011, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + CInt(100), False)
+                    Call ALLG_FEHL_aufnehmen(4, 1011, 18, SRSsys(1).sKbez & "/" & sSchluessel, iStatus + 100, False)
                 End If
             End If
         End If

@@ -201,14 +201,14 @@ Partial Module erf167
         For i = 1s To BS0zaufdf                        ' Schleife über die Anzahl der Aufdoppllungen
             ' An entry of 0 in BS0aufdf means there is no panel, so it is skipped. Bit 8 of kz
             ' also excludes the panel.
-            If BS0aufdf(CShort(i)) > 0 Then
-                If (Asc_C(BS0aufd(BS0aufdf(CShort(i))).kz) And 8) = 0 Then
+            If BS0aufdf(i) > 0 Then
+                If (Asc_C(BS0aufd(BS0aufdf(i)).kz) And 8) = 0 Then
                     ' zugehörige Verbindungen ermitteln
-                    piNr = BS0aufd(BS0aufdf(CShort(i))).vbptr(1)
+                    piNr = BS0aufd(BS0aufdf(i)).vbptr(1)
                     ' Bit 1 of kz means the first connection is read from BS0zkverb, otherwise
                     ' from BS0iverb. Bit 128 selects the table the same way for the second
                     ' connection.
-                    If (Asc_C(BS0aufd(BS0aufdf(CShort(i))).kz) And 1) = 1 Then
+                    If (Asc_C(BS0aufd(BS0aufdf(i)).kz) And 1) = 1 Then
                         For Griff = 1s To 2s
                             XP(Griff) = BS0zkverb(piNr).x(Griff)
                             YP(Griff) = BS0zkverb(piNr).y(Griff)
@@ -232,8 +232,8 @@ Partial Module erf167
                             End If
                         Next Griff
                     End If
-                    piNr = BS0aufd(BS0aufdf(CShort(i))).vbptr(2)
-                    If (Asc_C(BS0aufd(BS0aufdf(CShort(i))).kz) And 128) = 128 Then
+                    piNr = BS0aufd(BS0aufdf(i)).vbptr(2)
+                    If (Asc_C(BS0aufd(BS0aufdf(i)).kz) And 128) = 128 Then
                         For Griff = 1s To 2s
                             ' The second connection fills slots 3 and 4, so XP(1..2) and XP(3..4)
                             ' stay separate.
@@ -381,10 +381,10 @@ Partial Module erf167
             For zaehl = 1s To 2s
                 If BS0aufd(i).iEckNr(zaehl) > 0s Then
 
-                    ptecke.ax = BS0iverb(BS0aufd(i).vbptr(CShort(zaehl))).x(1)
-                    ptecke.ay = BS0iverb(BS0aufd(i).vbptr(CShort(zaehl))).y(1)
-                    ptecke.ex = BS0iverb(BS0aufd(i).vbptr(CShort(zaehl))).x(2)
-                    ptecke.ey = BS0iverb(BS0aufd(i).vbptr(CShort(zaehl))).y(2)
+                    ptecke.ax = BS0iverb(BS0aufd(i).vbptr(zaehl)).x(1)
+                    ptecke.ay = BS0iverb(BS0aufd(i).vbptr(zaehl)).y(1)
+                    ptecke.ex = BS0iverb(BS0aufd(i).vbptr(zaehl)).x(2)
+                    ptecke.ey = BS0iverb(BS0aufd(i).vbptr(zaehl)).y(2)
                     SKO_LinieBogenKreis(ptGesamt, peUmdreh, 1, PosLaufNr, 0, "l", 0s, ptecke, 0, ptPkopf, 0)
 
                 End If

@@ -94,8 +94,8 @@ Partial Public Module erf167
 									Initialize( Of echtkoord)(akoord)
                                     akoord(iAnzPkte).ax = CSng(ptKoord.ax)
                                     akoord(iAnzPkte).ay = CSng(ptKoord.ay)
-                                    akoord(iAnzPkte).ex = CSng(eMPX)
-                                    akoord(iAnzPkte).ey = CSng(eMPY)
+                                    akoord(iAnzPkte).ex = eMPX
+                                    akoord(iAnzPkte).ey = eMPY
 								End If
 							End If
 							'Startpunkt rechts der rechten kante
@@ -108,8 +108,8 @@ Partial Public Module erf167
 									'UPGRADE_WARNING: Feld Preserve wurde hinzugefügt. Klicken Sie hier für weitere Informationen: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="97B9AD4C-E58B-49AB-BDF4-9D9E19CC4B12"'
 									ReDim Preserve akoord(iAnzPkte)
 									Initialize( Of echtkoord)(akoord)
-                                    akoord(iAnzPkte).ax = CSng(eMPX)
-                                    akoord(iAnzPkte).ay = CSng(eMPY)
+                                    akoord(iAnzPkte).ax = eMPX
+                                    akoord(iAnzPkte).ay = eMPY
                                     akoord(iAnzPkte).ex = CSng(ptKoord.ex)
                                     akoord(iAnzPkte).ey = CSng(ptKoord.ey)
 								End If
@@ -290,7 +290,7 @@ Partial Public Module erf167
 		End If
 		mpey = (BSfeldueb(piFeldNr).klick(piDurchlauf).ay + BSfeldueb(piFeldNr).klick(piDurchlauf).ey * 5) / 6
 		SKO_text(3, ptGesamt, peUmdreh, iElement,  _
-			0, 0, CSng(mpex), CSng(mpey), piFeldNr, ptPkopf)
+			0, 0, mpex, mpey, piFeldNr, ptPkopf)
 
 		csFehlerzeile = iAltFehlerzeile
 	End Sub

@@ -423,34 +423,34 @@ L_999999:
                     Select Case peFeld(6)
                         Case 1        'Ecke rechts oben
                             pfx = -1S : pfy = -1S
-                            pfnx = CShort(-ipixb)
-                            pfny = CShort(-ipixb)
-                            pfnx2 = CShort(-ipixb)
-                            pfny2 = CShort(-ipixb)
+                            pfnx = -ipixb
+                            pfny = -ipixb
+                            pfnx2 = -ipixb
+                            pfny2 = -ipixb
                             pfwa = 270S
                             pfwe = 359S
                         Case 2        'Ecke links oben
                             pfx = 1S : pfy = -1S
-                            pfnx = CShort(+ipixb)
-                            pfny = CShort(-ipixb)
-                            pfnx2 = CShort(+ipixb)
-                            pfny2 = CShort(-ipixb)
+                            pfnx = +ipixb
+                            pfny = -ipixb
+                            pfnx2 = +ipixb
+                            pfny2 = -ipixb
                             pfwa = 180S
                             pfwe = 270S
                         Case 3        'Ecke rechts unten
                             pfx = -1S : pfy = 1S
-                            pfnx = CShort(-ipixb)
-                            pfny = CShort(ipixb)
-                            pfnx2 = CShort(-ipixb)
-                            pfny2 = CShort(ipixb)
+                            pfnx = -ipixb
+                            pfny = ipixb
+                            pfnx2 = -ipixb
+                            pfny2 = ipixb
                             pfwa = 0S
                             pfwe = 90S
                         Case 4        'Ecke links unten
                             pfx = 1S : pfy = 1S
-                            pfnx = CShort(+ipixb)
-                            pfny = CShort(+ipixb)
-                            pfnx2 = CShort(+ipixb)
-                            pfny2 = CShort(+ipixb)
+                            pfnx = +ipixb
+                            pfny = +ipixb
+                            pfnx2 = +ipixb
+                            pfny2 = +ipixb
                             pfwa = 90S
                             pfwe = 180S
                     End Select
@@ -462,32 +462,32 @@ L_999999:
                             pfx = -1S : pfy = -1S
                             pfnx = 0S
                             pfny = 0S
-                            pfnx2 = CShort(-ipixb)
-                            pfny2 = CShort(-ipixb)
+                            pfnx2 = -ipixb
+                            pfny2 = -ipixb
                             pfwa = 90S
                             pfwe = 180S
                         Case 2        'Ecke links oben
                             pfx = 1S : pfy = -1S
                             pfnx = 0S
                             pfny = 0S
-                            pfnx2 = CShort(ipixb)
-                            pfny2 = CShort(-ipixb)
+                            pfnx2 = ipixb
+                            pfny2 = -ipixb
                             pfwa = 0S
                             pfwe = 90S
                         Case 3        'Ecke rechts unten
                             pfx = -1S : pfy = 1S
                             pfnx = 0S
                             pfny = 0S
-                            pfnx2 = CShort(-ipixb)
-                            pfny2 = CShort(ipixb)
+                            pfnx2 = -ipixb
+                            pfny2 = ipixb
                             pfwa = 180S
                             pfwe = 270S
                         Case 4        'Ecke links unten
                             pfx = 1S : pfy = 1S
                             pfnx = 0S
                             pfny = 0S
-                            pfnx2 = CShort(ipixb)
-                            pfny2 = CShort(ipixb)
+                            pfnx2 = ipixb
+                            pfny2 = ipixb
                             pfwa = 270S
                             pfwe = 359S
                     End Select

@@ -397,7 +397,7 @@ Module erf180
             ' piLage 1 fills ptEckVb(0) and piLage 2 fills ptEckVb(1), so piLage must be 1 or 2.
             ptEckVb(piLage - 1).iAnzStirn = 1
             ' iFormel is 31, 32 or 33, depending on the calculation type.
-            ptEckVb(piLage - 1).iFormel = 30 + CShort(piBerArt) ' Multiplikation der Anzahl der Stirnflächen
+            ptEckVb(piLage - 1).iFormel = 30 + piBerArt ' Multiplikation der Anzahl der Stirnflächen
 
             iBldMax = 0
             If piBerArt = kiBLM3 Then

@@ -641,30 +641,30 @@ Public Module erf237
             For ifB = 1 To btz
 
                 If bldraster(ifB).iIdxBogen > 0 Then
-                    If CStr(bogentab(bldraster(ifB).iIdxBogen).sSperre) <> CStr("S") Then
+                    If CStr(bogentab(bldraster(ifB).iIdxBogen).sSperre) <> "S" Then
                         ifV = Vorgaengerbldraster(ifB)
                         braus1 = False
                         If bldraster(ifV).iIdxBogen > 0 Then
-                            If CStr(bogentab(bldraster(ifV).iIdxBogen).sSperre) = CStr("S") Then
+                            If CStr(bogentab(bldraster(ifV).iIdxBogen).sSperre) = "S" Then
                                 braus1 = True
                             End If
                         End If
                         ifN = Nachfolgerbldraster(ifB)
                         braus2 = False
                         If bldraster(ifN).iIdxBogen > 0 Then
-                            If CStr(bogentab(bldraster(ifN).iIdxBogen).sSperre) = CStr("S") Then
+                            If CStr(bogentab(bldraster(ifN).iIdxBogen).sSperre) = "S" Then
                                 braus2 = True
                             End If
                         End If
                         If (Asc_C(bldraster(ifV).vorrang) And 192) = 192 _
                           And _
-                          (CStr(bldraster(ifV).sTypTgUeb) = CStr("l") _
+                          (CStr(bldraster(ifV).sTypTgUeb) = "l" _
                             Or braus1 = True) Then
                             bunver = True
                             bogentab(bldraster(ifB).iIdxBogen).sSperre = "S"c
                         ElseIf (Asc_C(bldraster(ifB).vorrang) And 192) = 192 _
                           And _
-                          (CStr(bldraster(ifN).sTypTgUeb) = CStr("l") _
+                          (CStr(bldraster(ifN).sTypTgUeb) = "l" _
                             Or braus2 = True) Then
                             bunver = True
                             bogentab(bldraster(ifB).iIdxBogen).sSperre = "S"c
@@ -677,7 +677,7 @@ Public Module erf237
         Loop While bunver
 
         For li = 1 To CSanzb
-            If CStr(bogentab(li).sSperre) <> CStr("S") Then
+            If CStr(bogentab(li).sSperre) <> "S" Then
                 If UMR_EingabeBogentab(li) Then
                     bogentab(li).sSperre = "E"c
                 End If

@@ -231,7 +231,7 @@ Partial Public Module erf250
                                 lagez = 12
                             End If
                             If (idef And lagez) > 0 And (idef And liefart) > 0 Then
-                                KonBezug_Aufnehmen(piIdx, 10, CType(i2, Short), iWerte, 0)
+                                KonBezug_Aufnehmen(piIdx, 10, i2, iWerte, 0)
                             End If
                         Else ' Sf
                             If (Asc_C(BS1prs(iWerte(0)).kz) And 64) > 0 Then ' Passprofil 
@@ -240,7 +240,7 @@ Partial Public Module erf250
                                 lagez = 4
                             End If
                             If (idef And lagez) > 0 And (idef And liefart) > 0 Then
-                                KonBezug_Aufnehmen(piIdx, 10, CType(i2, Short), iWerte, lagez)
+                                KonBezug_Aufnehmen(piIdx, 10, i2, iWerte, lagez)
                             End If
                             If (Asc_C(BS1prs(iWerte(0)).kz) And 64) > 0 Then ' Passprofil 
                                 lagez = 2
@@ -248,7 +248,7 @@ Partial Public Module erf250
                                 lagez = 8
                             End If
                             If (idef And lagez) > 0 And (idef And liefart) > 0 Then
-                                KonBezug_Aufnehmen(piIdx, 10, CType(i2, Short), iWerte, lagez)
+                                KonBezug_Aufnehmen(piIdx, 10, i2, iWerte, lagez)
                             End If
                         End If
                     Next

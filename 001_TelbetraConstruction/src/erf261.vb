@@ -1536,7 +1536,7 @@ MBUF_korrektureinfuegen_k2:
                                     BSurfelds(i).aussen.ey = BSurfelds(k).aussen.ey
                                     ' After stretching, side i takes the mullion that covers more
                                     ' of it, as chosen by MBUF_PruefeObKorrekturSonder_Snr.
-                                    BSurfelds(i).snr = MBUF_PruefeObKorrekturSonder_Snr(CShort(i), CShort(k))
+                                    BSurfelds(i).snr = MBUF_PruefeObKorrekturSonder_Snr(i, k)
                                     'Verdeckt- und Verbaufeldkz löschen bei Behandlung Seite k
                                     ALLG_SetzeBit(BSurfelds(k).kz, 6, 1)
 

@@ -317,7 +317,7 @@ Public Module erf265
         If piFanz = 1 Then
             BS1felds(piIdx).abzglas = MBGL_AbzugGlas(pbHolz, pbFib, piFeldNr, piIdx, piVerbund, BS1felds(piIdx).sAnlFalz)
             leBreit1 = BS1felds(piIdx).eBreiteER - BS1felds(piIdx).abzglas
-            BS1felds(piIdx).gptr = MBGL_bogenzeiger(BS1felds(piIdx).sTypiER.ToString, BS1felds(piIdx).iPtrI, CSng(leBreit1))   '17.12.2009 26.3
+            BS1felds(piIdx).gptr = MBGL_bogenzeiger(BS1felds(piIdx).sTypiER.ToString, BS1felds(piIdx).iPtrI, leBreit1)   '17.12.2009 26.3
             csFehlerzeile = lintMerkFehlerzeile
             Exit Sub
         End If
@@ -373,7 +373,7 @@ Public Module erf265
 
             ' Straight sides keep their gptr. Only arcs get a new arc with the offset radius.
             If Not BS1felds(liFd1).sTypiER = "l" Then
-                BS1felds(liFd1).gptr = MBGL_bogenzeiger(BS1felds(liFd1).sTypiER.ToString, BS1felds(liFd1).iPtrI, CSng(leBreit1))   '17.12.2009 26.3
+                BS1felds(liFd1).gptr = MBGL_bogenzeiger(BS1felds(liFd1).sTypiER.ToString, BS1felds(liFd1).iPtrI, leBreit1)   '17.12.2009 26.3
             End If
             liFd1 = liFd2
         Loop Until liFd1 = liNaNr
@@ -401,7 +401,7 @@ Public Module erf265
         If piFanz = 1 Then
             BS1felds(piFptr).abzglas = MBGL_AbzugGlas(pbHolz, pbFib, piFeldNr, piFptr, piVerbund, BS1felds(piFptr).sAnlFalz)
             leBreit1 = BS1felds(piFptr).breite - BS1felds(piFptr).abzglas
-            BS1felds(piFptr).gptr = MBGL_bogenzeiger(BS1felds(piFptr).sTypiER.ToString, BS1felds(piFptr).iPtrI, CSng(leBreit1))   '17.12.2009 26.3
+            BS1felds(piFptr).gptr = MBGL_bogenzeiger(BS1felds(piFptr).sTypiER.ToString, BS1felds(piFptr).iPtrI, leBreit1)   '17.12.2009 26.3
             csFehlerzeile = lintMerkFehlerzeile
             Exit Sub
         End If
@@ -459,7 +459,7 @@ Public Module erf265
             lsI = " "
             ' Unlike MBGL_Glas, this intersects the bar outer lines (BSurfelds aussen) with the
             ' bars' own arc pointers.
-            liKz = Verschiebungsschnitt(lsI, BSurfelds(liStm).sTypER, BSurfelds(liStm).kurs, BSurfelds(liStm).aussen, BSurfelds(liStm).iPtrER, CSng(leBreit1), BSurfelds(liStm2).sTypER, BSurfelds(liStm2).kurs, BSurfelds(liStm2).aussen, BSurfelds(liStm2).iPtrER, CSng(leBreit2), 0, leBx, leBy, liAnzBs13, liStdptr)
+            liKz = Verschiebungsschnitt(lsI, BSurfelds(liStm).sTypER, BSurfelds(liStm).kurs, BSurfelds(liStm).aussen, BSurfelds(liStm).iPtrER, leBreit1, BSurfelds(liStm2).sTypER, BSurfelds(liStm2).kurs, BSurfelds(liStm2).aussen, BSurfelds(liStm2).iPtrER, leBreit2, 0, leBx, leBy, liAnzBs13, liStdptr)
             ALLG_SetzeBit(CSaftmerk.merkmal9, 128, 0)
             leBx(1) = ALLG_Runden(leBx(1), 3)
             leBy(1) = ALLG_Runden(leBy(1), 3)
@@ -473,7 +473,7 @@ Public Module erf265
             End If
             If Not BS1felds(liFd1).sTypiER = "l" Then
                 ' The straight test uses the field type, but the arc is taken from the bar.
-                BS1felds(liFd1).gptr = MBGL_bogenzeiger(BSurfelds(liStm).sTypER.ToString, BSurfelds(liStm).iPtrER, CSng(leBreit1))   '17.12.2009 26.3
+                BS1felds(liFd1).gptr = MBGL_bogenzeiger(BSurfelds(liStm).sTypER.ToString, BSurfelds(liStm).iPtrER, leBreit1)   '17.12.2009 26.3
             End If
             liFd1 = liFd2
         Loop Until liFd1 = liVoNr

@@ -219,7 +219,7 @@ Module erf331
         ' the offset is -40 left or +40 right. With kz bit 8 it is 0 or 80, and with bit 16 it is
         ' -80 or 0, so these flags place the axis on one edge.
         If StringTools.Chr(Vonrechtsoderlinks _
-               ("O", CInt(32), BS0prs(piPnr).koord.ax, BS0prs(piPnr).koord.ay, _
+               ("O", 32, BS0prs(piPnr).koord.ax, BS0prs(piPnr).koord.ay, _
                 BS0prs(piPnr).koord.ex, BS0prs(piPnr).koord.ey, rPx, rPy)) = "L" Then
             If (Asc_C(BS0prs(piPnr).kz) And 8) = 8 Then
                 rAbstand = 0
@@ -1347,7 +1347,7 @@ Module erf331
                 If Verschiebungsschnitt _
                    (" ", _
                     "l", sKurs, tAa, _
-                    CInt(0), 0, _
+                    0, 0, _
                     BS0bld(piBnr).typ, BS0bld(piBnr).kurs, BS0bld(piBnr).aussen, CInt(BS0bld(piBnr).ptr), BS0bld(piBnr).breite, _
                     0, _
                     rx, ry, iAbstand, irc) = 1 Then
@@ -1425,7 +1425,7 @@ Module erf331
                 If Verschiebungsschnitt _
                    (" ", _
                     "l", sKurs, tAa, _
-                    CInt(0), 0, _
+                    0, 0, _
                     BS0bld(piBnr).typ, BS0bld(piBnr).kurs, BS0bld(piBnr).aussen, CInt(BS0bld(piBnr).ptr), BS0bld(piBnr).breite, _
                     0, _
                     rx, ry, iAbstand, irc) = 1 Then

@@ -333,10 +333,10 @@ TpSchonda:
                 BS0iverb(iNeuVerbind).ptr = 11
 
                 ' Vorgaengerverbinderzeiger eintragen 
-                BSpfaustlg(iGetTp).vbptr(j) = CShort(iNeuVerbind)
+                BSpfaustlg(iGetTp).vbptr(j) = iNeuVerbind
             Else
                 ' Zweiten Soll-Verbinderzeiger neu eintragen 
-                BSpfaustlg(iGetTp).vbptr(j) = CShort(iNeuVerbind)
+                BSpfaustlg(iGetTp).vbptr(j) = iNeuVerbind
             End If
 
             ' Stdprofil und Laenge durch Bemassungsprofil bestimmen 

@@ -309,7 +309,7 @@ Public Module erfz18
                             ' Bit 1 of merkmal1 decides whether the dividend is cut with Int or
                             ' passed through KINTS like the divisor.
                             If (Asc_C(CSaftmerk.merkmal1) And 1) = 1 Then
-                                ldOP1 = Int(CDbl(ldOP1)) \ KINTS(CSng(ldOP2))
+                                ldOP1 = Int(ldOP1) \ KINTS(CSng(ldOP2))
                             Else
                                 ldOP1 = KINTS(CSng(ldOP1)) \ KINTS(CSng(ldOP2))
                             End If

@@ -204,7 +204,7 @@ Public Module erfz21
 			End If
 
 			' Ermitteln der Schnittpunkte
-			If Schnittkreislinie(CDbl(peMpx), CDbl(peMpy), lfMID0, lfMID1, CDbl(peMpx), CDbl(peMpy), CDbl(peRadius), laKreis(1), laQwert(1), laKreis(2), laQwert(2), 1.0F, 0.0, 0.0, 0.0, 0.0, False, 0.01F) > 0 Then
+			If Schnittkreislinie(peMpx, peMpy, lfMID0, lfMID1, peMpx, peMpy, peRadius, laKreis(1), laQwert(1), laKreis(2), laQwert(2), 1.0F, 0.0, 0.0, 0.0, 0.0, False, 0.01F) > 0 Then
 				If gtSchalter.bKorbbogenBerechnung Then
 					Dim lsHand As Short
 
