@@ -442,8 +442,7 @@ Namespace Text
 
         Public Shared Function TwipsFromDigits(digits As Short) As Single
             ' 100 per digit plus 100, so 8 digits give 900.
-            Dim value As Single = digits * 100 + 100
-            Return value
+            Return digits * 100 + 100
         End Function
 
         ''' <summary>
