@@ -10,7 +10,7 @@ Partial Public Module Erf102
         ' Each record is ptVkopf.lgtyp bytes at ptPkopf.zeiger and is appended to BS0einl, with a
         ' matching BS0einlf entry. csFehlerzeile is saved here and put back at the end so the
         ' caller's marker holds again after return.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017018
 
         Dim i As Short, llgptp As Integer
@@ -128,7 +128,7 @@ Partial Public Module Erf102
             ptPkopf.zeiger = ptPkopf.zeiger + ptVkopf.lgtyp
         Next i
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 
@@ -139,7 +139,7 @@ Partial Public Module Erf102
     Public Sub KDIP_fuelleEinl_loescheKzBldeinleger(ByRef piIdx As Short, ByRef BS0einl() As Teinleger)
         ' (kz And 9) = 1 needs bit 1 set and bit 8 clear. For example, kz 1 or 3 matches and kz 9
         ' does not.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017020
 
         Dim i As Short
@@ -158,7 +158,7 @@ Partial Public Module Erf102
             Next i
         End If
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 
@@ -169,7 +169,7 @@ Partial Public Module Erf102
     Public Sub KDIP_fuelleEwDbsystem(ByRef pyPuffer() As Byte, ByRef ptDkopf As datenheader, ByRef ptVkopf As variablenheader, ByRef ptPkopf As pufferheader)
         ' Appends one BSewdbsys entry per record to the global list and advances ptPkopf.zeiger by
         ' lgtyp each time.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017022
 
         Dim j, k As Short, llgptp As Integer
@@ -209,7 +209,7 @@ Partial Public Module Erf102
             ptPkopf.zeiger = ptPkopf.zeiger + ptVkopf.lgtyp
         Next k
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 
@@ -218,7 +218,7 @@ Partial Public Module Erf102
     ''' </summary>
     Public Sub KDIP_fuelleFModus(ByVal pyPuffer() As Byte, ByVal ptDkopf As datenheader, ByVal ptVkopf As variablenheader, ByVal ptPkopf As pufferheader)
         ' Appends to BSfmodusein and counts in BSkbz.iModusEin.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017023
 
         Dim i As Short, llgptp As Integer
@@ -248,7 +248,7 @@ Partial Public Module Erf102
             ptPkopf.zeiger = ptPkopf.zeiger + ptVkopf.lgtyp
         Next i
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 
@@ -257,7 +257,7 @@ Partial Public Module Erf102
     ''' </summary>
     Public Sub KDIP_fuelleFItem(ByVal pyPuffer() As Byte, ByVal ptDkopf As datenheader, ByVal ptVkopf As variablenheader, ByVal ptPkopf As pufferheader)
         ' Appends to BSfitemein. Each item carries six ids in slots 0 to 5.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017024
 
         Dim i, j As Short, llgptp As Integer
@@ -287,7 +287,7 @@ Partial Public Module Erf102
             ptPkopf.zeiger = ptPkopf.zeiger + ptVkopf.lgtyp
         Next i
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 
@@ -297,7 +297,7 @@ Partial Public Module Erf102
     Public Sub KDIP_fuelleFzprof(ByRef piDurchlauf As Short, ByRef pyPuffer() As Byte, ByRef ptDkopf As datenheader, ByRef ptVkopf As variablenheader, ByRef ptPkopf As pufferheader, ByRef BS0fzfzprof As Short, ByRef BS0fzprof() As Tflgzusatzprofil)
         ' Appends to BS0fzprof. Floor handling is on only for wood or wood-aluminium on pass 1, as
         ' in KDIP_fuelleEinl.
-        Dim l200 As Integer = csFehlerzeile
+        Dim iFehlerzeileAlt As Integer = csFehlerzeile
         csFehlerzeile = 6017025
 
         Dim i As Short, llgptp As Integer
@@ -388,7 +388,7 @@ Partial Public Module Erf102
             ptPkopf.zeiger = ptPkopf.zeiger + ptVkopf.lgtyp
         Next i
 
-        csFehlerzeile = l200
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub
 

@@ -42,11 +42,11 @@ Public Module erf23a
     Public Sub VPAW_ablauf(ByRef pbMitSchraeg As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim als As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072002
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072002
 
         ' als is passed ByRef to each step, so it is set back to -1 before every call.
         als = -1
@@ -73,7 +73,7 @@ Public Module erf23a
         VPAW_setzeSitzGHaufFX(als) 'Sitz G und H wieder auf F und X zurücksetzen
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_ablauf
 
@@ -98,7 +98,7 @@ Public Module erf23a
     Public Function VPAW_bezugspunkt(ByRef piEckNr1 As Short, ByRef piEckNr2 As Short, ByRef piPrsNr As Short) As Short
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim ibeg As Short
         Dim ibex As Short, ieb As Short, ier As Short
         Dim i As Short
@@ -107,7 +107,7 @@ Public Module erf23a
         Dim zutrst As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072004
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072004
 
         ' ibeg collects the result for corner 1 and ibex for corner 2. A direct seat gives 1, and
         ' an intermediate seat reached through a rebound gives 2. Any other seat, such as a blank,
@@ -209,7 +209,7 @@ Public Module erf23a
         End If
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Function 'VPAW_bezugspunkt
 
@@ -230,10 +230,10 @@ Public Module erf23a
     Public Sub VPAW_ebenefuellen(ByVal piKoord As Integer, ByVal psKennung As String, ByVal piBldrNr As Integer)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072006
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072006
 
         ' ebenet() is used from index 1. CSanzteb is raised first and then used as the index of
         ' the new entry, so after n calls the entries are 1 to n. typ and merkmal are set by the
@@ -246,7 +246,7 @@ Public Module erf23a
         ebenet(CSanzteb).nrs = piBldrNr
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_ebenefuellen
 
@@ -269,10 +269,10 @@ Public Module erf23a
     Public Function VPAW_festerSitz(ByRef piPnr As Short, ByRef piEckNr As Short) As Boolean
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072008
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072008
 
         VPAW_festerSitz = False
         Dim j As Short
@@ -285,14 +285,14 @@ Public Module erf23a
                 ' into G, and those are not reported as fixed here.
                 If .zutr(j).kenn = "P" AndAlso .zutr(j).nr = piPnr AndAlso InStr("FM", .zutr(j).sitz) > 0 Then
                     VPAW_festerSitz = True
-                    csFehlerzeile = al6 : Exit Function
+                    csFehlerzeile = iFehlerzeileAlt : Exit Function
                 End If
                 j = j + 1
             Loop
         End With
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Function 'VPAW_festerSitz
 
@@ -319,10 +319,10 @@ Public Module erf23a
                                 Optional ByVal pbBeideInEcke As Boolean = False) As Boolean
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072010
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072010
 
         VPAW_inEcke = False
 
@@ -352,7 +352,7 @@ Public Module erf23a
                     ' Without pbBeideInEcke the first hit at either corner returns True at once,
                     ' so corner 2 is only read when corner 1 has no hit.
                     VPAW_inEcke = True
-                    csFehlerzeile = al6 : Exit Function
+                    csFehlerzeile = iFehlerzeileAlt : Exit Function
                 End If
             End If
 
@@ -371,7 +371,7 @@ Public Module erf23a
                     Exit Do
                 Else
                     VPAW_inEcke = True
-                    csFehlerzeile = al6 : Exit Function
+                    csFehlerzeile = iFehlerzeileAlt : Exit Function
                 End If
             End If
 
@@ -384,7 +384,7 @@ Public Module erf23a
         End If
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Function 'VPAW_inEcke
 
@@ -410,7 +410,7 @@ Public Module erf23a
                                        ByRef ptHtab As koordsammlung())
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim i As Short
         Dim itz As Short
         Dim l3 As Short
@@ -425,7 +425,7 @@ Public Module erf23a
         Dim irz As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072012
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072012
 
         ' Es wird ermittelt, ob Raumeinteilungen (l3) in der Höhe der Ebene
         ' vorhanden sind.
@@ -540,7 +540,7 @@ Public Module erf23a
         End If
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_PBezugverschiebung
 
@@ -563,7 +563,7 @@ Public Module erf23a
     Public Sub VPAW_prsutlg(ByRef piDummy As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim z As Short
         Dim zg As Short
         Dim zw As Short
@@ -592,7 +592,7 @@ Public Module erf23a
         Dim x1s As Short, x3s As Short, y1s As Short, y3s As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072014
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072014
 
         ' xrel() collects the x positions of vertical test records and xrer() the y positions of
         ' horizontal ones. Index 0 of each is kept for the lower border and the last index for the
@@ -1083,7 +1083,7 @@ Public Module erf23a
         Call VPAW_SEbenenteile(ebenes(CSanzseb), j, xrer, (ils3), (ilm3),
                                k3Start, l3tab, il7, l7tab)
 
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_prsutlg
 
@@ -1107,7 +1107,7 @@ Public Module erf23a
                                        ByRef ptHtab As koordsammlung())
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim i As Short
         Dim itz As Short
         Dim iz As Short
@@ -1121,7 +1121,7 @@ Public Module erf23a
         Dim irz As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072016
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072016
 
         ' Es wird ermittelt, ob Raumeinteilungen (u3) im Bereich der Ebene
         ' vorhanden sind.
@@ -1219,7 +1219,7 @@ Public Module erf23a
         End If
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_RBezugverschiebung
 
@@ -1241,10 +1241,10 @@ Public Module erf23a
     Public Function VPAW_RueckinEcke(ByRef piEckNr1 As Short, ByRef piEckNr2 As Short, ByRef piPrsNr As Short) As Boolean
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072018
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072018
 
         VPAW_RueckinEcke = False
 
@@ -1269,7 +1269,7 @@ Public Module erf23a
                 ier = Asc_C(eckentab(piEckNr1).zutr(i).zwischen) Mod 10
                 If eckentab(piEckNr1).zutr(ieb).kenn & eckentab(piEckNr1).zutr(ier).kenn <> "BB" Then
                     VPAW_RueckinEcke = True
-                    csFehlerzeile = al6 : Exit Function
+                    csFehlerzeile = iFehlerzeileAlt : Exit Function
                 End If
             End If
 
@@ -1287,7 +1287,7 @@ Public Module erf23a
                 ier = Asc_C(eckentab(piEckNr2).zutr(i).zwischen) Mod 10
                 If eckentab(piEckNr2).zutr(ieb).kenn & eckentab(piEckNr2).zutr(ier).kenn <> "BB" Then
                     VPAW_RueckinEcke = True
-                    csFehlerzeile = al6 : Exit Function
+                    csFehlerzeile = iFehlerzeileAlt : Exit Function
                 End If
             End If
 
@@ -1296,7 +1296,7 @@ Public Module erf23a
         Loop
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Function 'VPAW_RueckinEcke
 
@@ -1333,14 +1333,14 @@ Public Module erf23a
                                      ByRef piOben As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim rrlu As Single
         Dim rrlo As Single
         Dim rrru As Single
         Dim rrro As Single
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072020
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072020
 
         ALLG_MaxBogen(1 = 1, StringTools.Val(psRi), piAx, piAy, piEx, piEy, piMpx, piMpy, piRadius, rrlu, rrlo, rrru, rrro, 0 = 1)
         ' The Single results are converted to Short by rounding to the nearest whole number, with
@@ -1351,7 +1351,7 @@ Public Module erf23a
         piRechts = rrru
         piUnten = rrro
 
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_schraegbogenmass
 
@@ -1382,7 +1382,7 @@ Public Module erf23a
                                   ByRef ptEcke As ecksatz)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim il As Short
         Dim irmz As Boolean
         Dim iend As Short
@@ -1398,7 +1398,7 @@ Public Module erf23a
         Dim IXberechn As Boolean            'nur Bezugspunkt WS
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072022
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072022
 
         parast = ""
         korrekt = False
@@ -1684,7 +1684,7 @@ Public Module erf23a
         End If
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_Schraegenecke
 
@@ -1704,11 +1704,11 @@ Public Module erf23a
     Public Sub VPAW_schrutlg(ByRef piDummy As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim ix As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072024
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072024
 
         ' vsutab() gets one entry per sloped record (kode 7), numbered 1 to CSanzschr, with snr
         ' pointing back to prstab().
@@ -1757,7 +1757,7 @@ Public Module erf23a
         Next
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_schrutlg
 
@@ -1793,7 +1793,7 @@ Public Module erf23a
                                  ByRef piL7tab() As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim als5 As Short
         Dim i As Short
         Dim [is] As Short
@@ -1802,7 +1802,7 @@ Public Module erf23a
         Dim iyrtyp As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072026
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072026
 
         ' If bit 1 of the code of CSaftmerk.merkmal is set, both layer ends are marked divided (L)
         ' without a search. Otherwise the first l3 entry whose x extent overlaps the layer becomes
@@ -1897,7 +1897,7 @@ Public Module erf23a
         ptEbene.anzahl = CSanzteb - als5
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_SEbenenteile
 
@@ -1918,12 +1918,12 @@ Public Module erf23a
     Public Sub VPAW_setzeSitzFXaufGH(ByRef piDummy As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim i As Short
         Dim iz As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072028
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072028
 
         ' In each corner, entries are read up to the first frame member (B); entries after it are
         ' never changed. Only test records from the third entry on are considered: with P, P,
@@ -1950,7 +1950,7 @@ Public Module erf23a
         Next iz
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_setzeSitzFXaufGH
 
@@ -1971,12 +1971,12 @@ Public Module erf23a
     Public Sub VPAW_setzeSitzGHaufFX(ByRef piDummy As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim i As Short
         Dim iz As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072030
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072030
 
         ' Reverses the change on the same positions: test records from the third entry up to the
         ' first frame member.
@@ -1997,7 +1997,7 @@ Public Module erf23a
         Next iz
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_setzeSitzGHaufFX
 
@@ -2022,7 +2022,7 @@ Public Module erf23a
     Public Function VPAW_SonderUngleichBock(ByRef piEckNr As Short, ByRef piZutr As Short) As Boolean
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim i As Short
         Dim z As Short
         Dim rahm As Short
@@ -2032,7 +2032,7 @@ Public Module erf23a
         Dim spkorr As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072032
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072032
 
         ' True unless an earlier record along the same line sits F at its other corner. Sloped
         ' records (kode 7) return True at once.
@@ -2040,7 +2040,7 @@ Public Module erf23a
 
         zutrst = eckentab(piEckNr).zutr(piZutr).nr
 
-        If prstab(zutrst).kode = 7 Then csFehlerzeile = al6 : Exit Function 'Schräge
+        If prstab(zutrst).kode = 7 Then csFehlerzeile = iFehlerzeileAlt : Exit Function 'Schräge
 
         ' spkorr is 1 for an odd kode and 0 for an even one. Odd records are compared by ax and
         ' even ones by ay. Whichever of prd and rahm is not used stays 0.
@@ -2062,7 +2062,7 @@ Public Module erf23a
                         If eckentab(gegenpkt).zutr(z).kenn = "P" And eckentab(gegenpkt).zutr(z).nr = zutrst Then
                             If eckentab(gegenpkt).zutr(z).sitz = "F" Then
                                 VPAW_SonderUngleichBock = False
-                                csFehlerzeile = al6 : Exit Function
+                                csFehlerzeile = iFehlerzeileAlt : Exit Function
                             End If
                         End If
                     Next z
@@ -2072,7 +2072,7 @@ Public Module erf23a
         Next i
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Function 'VPAW_SonderUngleichBock
 
@@ -2108,7 +2108,7 @@ Public Module erf23a
                                  ByRef piL5tab() As Short)
 
         '--> Lokale Variablen
-        Dim al6 As Integer
+        Dim iFehlerzeileAlt As Integer
         Dim als5 As Short
         Dim i As Short
         Dim [is] As Short
@@ -2117,7 +2117,7 @@ Public Module erf23a
         Dim ixrtyp As Short
 
         '--> Error-behandlung aktivieren
-        al6 = csFehlerzeile : csFehlerzeile = 6072034
+        iFehlerzeileAlt = csFehlerzeile : csFehlerzeile = 6072034
 
         ' Same scheme as VPAW_SEbenenteile with the axes exchanged: l1 and l5 entries are matched
         ' by their y extent against the layer.
@@ -2200,7 +2200,7 @@ Public Module erf23a
         ptEbene.anzahl = CSanzteb - als5
 
         '--> Error-behandlung wieder auf alten Wert setzen
-        csFehlerzeile = al6
+        csFehlerzeile = iFehlerzeileAlt
 
     End Sub 'VPAW_WEbenenteile
 
