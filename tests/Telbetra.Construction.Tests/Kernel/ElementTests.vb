@@ -9,8 +9,8 @@ Namespace Kernel
 
     ''' <summary>
     ''' Das Rechteckfenster (Rechteckfenster.Anlegen) wird wie im Auswerten ganz berechnet
-    ''' (VTMB_Ablauf "ULAZPBVTF"); geprüft werden Aufdopplung (J12), Plausibilität (J17),
-    ''' Gesamtbemaßung der Skizze (J21) und Flächen/Laufmeter (J22).
+    ''' (VTMB_Ablauf "ULAZPBVTF"); geprüft werden Aufdopplung, Plausibilität,
+    ''' Gesamtbemaßung der Skizze und Flächen/Laufmeter.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
@@ -27,7 +27,7 @@ Namespace Kernel
             xiFehlanz = 0
             xiFehlges = 0
             erf250.VTMB_Ablauf(1, New String() {"", "ULAZPBVTF", ""}, False)
-            ' Die Glasberechnung (J10) findet ohne Feldeingabe keine Einstände und meldet Fehler 232;
+            ' Die Glasberechnung findet ohne Feldeingabe keine Einstände und meldet Fehler 232;
             ' Rahmen und Aufdopplungen sind da schon berechnet.
             Assert.Equal(4S, BS1z.bld)
         End Sub

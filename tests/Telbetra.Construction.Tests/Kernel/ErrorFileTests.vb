@@ -8,9 +8,9 @@ Imports Xunit
 Namespace Kernel
 
     ''' <summary>
-    ''' Fehler im Auswerten (J26): ein aufgenommener Fehler wird von ALLG_FEHL_auswerten in die
+    ''' Fehler im Auswerten: ein aufgenommener Fehler wird von ALLG_FEHL_auswerten in die
     ''' Fehlerdatei des Fertigungsauftrags geschrieben und als Fehler 210 an den Aufrufer gegeben;
-    ''' AUFT_close (J5) schließt die Dateien des Auftrags.
+    ''' AUFT_close schließt die Dateien des Auftrags.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>

@@ -8,7 +8,7 @@ Imports Xunit
 Namespace Kernel
 
     ''' <summary>
-    ''' Glas (J10) an der Position des Konstruktionsbeispiels (Position.Oeffnen: ein ausgedachtes
+    ''' Glas an der Position des Konstruktionsbeispiels (Position.Oeffnen: ein ausgedachtes
     ''' Kunststofffenster 1000 x 1200 mit einem Flügel; die Auftragsdatei (GD, KV, ein KD-Satz) wird
     ''' geschrieben und wie beim Öffnen gelesen und berechnet); die
     ''' Stammdaten (Rahmensystem R70, Flügelsystem F70 mit den Glasfalzen seiner Profile) kommen vom

@@ -8,7 +8,7 @@ Namespace Kernel
 
     ''' <summary>
     ''' Stammdaten der Position vom Anwendungsserver (stubs/AppServer, von .ci/run auf 127.0.0.1
-    ''' gestartet): Fliegengitter (J3), Abgleich der Stammdaten-Zeitstempel (J4), Drucktexte (J24).
+    ''' gestartet): Fliegengitter, Abgleich der Stammdaten-Zeitstempel, Drucktexte.
     ''' </summary>
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>

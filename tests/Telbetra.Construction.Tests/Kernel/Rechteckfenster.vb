@@ -5,7 +5,7 @@ Namespace Kernel
 
     ''' <summary>
     ''' Die ausgedachte Position der Kerntests: ein rechteckiges Kunststofffenster 1000 x 1200 in den
-    ''' globalen Tabellen, wie das Einlesen (J2) und die Stammdaten (J3) sie füllen.
+    ''' globalen Tabellen, wie das Einlesen und die Stammdaten sie füllen.
     ''' </summary>
     Public Module Rechteckfenster
 
@@ -59,7 +59,7 @@ Namespace Kernel
         ''' Das ganze Fenster: Raster, die Ecken des Rechtecks (Ecke i ist der Anfang der Seite i und
         ''' das Ende ihrer Vorgängerin) und die Stammdaten des Rahmensystems: auf allen vier Seiten
         ''' (Rahmensystem RS1) das Hauptprofil P70 (70 breit) mit Gehrung, rechts (Lage 4) dazu eine Aufdopplung aus
-        ''' demselben Profil. Die Stammdaten-Zeitstempel kommen vom Anwendungsserver (J4).
+        ''' demselben Profil. Die Stammdaten-Zeitstempel kommen vom Anwendungsserver.
         ''' </summary>
         Public Sub Anlegen()
             Raster()

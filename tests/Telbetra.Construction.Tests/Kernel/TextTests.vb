@@ -5,7 +5,7 @@ Imports Xunit
 Namespace Kernel
 
     ''' <summary>
-    ''' Versions- und Programmtexte (J27) aus der Texttabelle der Startsprache (res_deU.dll).
+    ''' Versions- und Programmtexte aus der Texttabelle der Startsprache (res_deU.dll).
     ''' </summary>
     <Collection("Kernel globals")>
     Public Class TextTests
