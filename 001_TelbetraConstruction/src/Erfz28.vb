@@ -51,7 +51,7 @@ Public Module Erfz28
 
         ' In the capture program only kinds 2 and 32 are recorded. Every other kind returns here
         ' with nothing stored and the saved error line restored.
-        If Not piFehlerart = 2 And Not piFehlerart = 32 And xiProgramm = Programm_Erfassung Then
+        If Not piFehlerart = Fehlerart_Direktmeldung And Not piFehlerart = Fehlerart_ErfassungHinweisbehandelt And xiProgramm = Programm_Erfassung Then
             csFehlerzeile = lError
             Exit Sub
         End If
