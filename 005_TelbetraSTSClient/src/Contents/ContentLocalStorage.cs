@@ -487,7 +487,7 @@ namespace Telbetra.STS.Client.Contents {
 			}
 
 			RSACryptoServiceProvider provider = (RSACryptoServiceProvider) certificate.PublicKey.Key;
-			return provider.VerifyHash(contentHash, CryptoConfig.MapNameToOID("SHA1"), contentSignature);
+			return certificate.Verify() && provider.VerifyHash(contentHash, CryptoConfig.MapNameToOID("SHA1"), contentSignature);
 		}
 
 		/// <summary>

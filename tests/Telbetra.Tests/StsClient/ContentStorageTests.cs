@@ -53,6 +53,18 @@ namespace Telbetra.Tests.StsClient
         }
 
         [Fact]
+        public void ContentWithUntrustedCertificateFailsValidation()
+        {
+            // Rightly signed, but by a self-made certificate that no trusted root vouches for.
+            var endpoint = m_Fixture.Endpoint;
+            var contentId = new ContentId("untrusted-" + Guid.NewGuid().ToString("N"));
+            endpoint.ImportContentFromDirectory(m_Fixture.MakeContentFolder(contentId.ToString(), false, true));
+
+            Assert.False(endpoint.IsValid(contentId));
+            endpoint.DeleteLocalContent(contentId);
+        }
+
+        [Fact]
         public void SecondWriterIsRefusedTheContentLock()
         {
             var contentId = new ContentId("locked-" + Guid.NewGuid().ToString("N"));

@@ -21,7 +21,8 @@ namespace Telbetra.Tests.StsClient
     /// <summary>
     /// The schema host of the tests: a client configuration in a temporary folder with the Hotfixes
     /// schema on the server replacement (127.0.0.1:8731 / ftp 127.0.0.1:2121), its system endpoint
-    /// being <see cref="TestSystemEndpoint" />; plus an openssl key and certificate for local contents.
+    /// being <see cref="TestSystemEndpoint" />. Local contents are signed with the key of the server replacement's
+    /// fixtures, whose certificate .ci/run makes trusted, or with a self-made openssl key and certificate that no one trusts.
     /// </summary>
     public sealed class StsClientFixture : IDisposable
     {
@@ -47,6 +48,10 @@ namespace Telbetra.Tests.StsClient
             Endpoint = ClientSchemaHost.Instance.GetEndpoint(SchemaId.Hotfixes);
         }
 
+        public const string TrustedKeyFile = "/tmp/sts/keys/k.pem";
+
+        public const string TrustedCertificateFile = "/tmp/sts/keys/c.cer";
+
         public string Directory { get; private set; }
 
         public string KeyFile { get; private set; }
@@ -62,10 +67,13 @@ namespace Telbetra.Tests.StsClient
 
         /// <summary>
         /// Writes a content folder as the storage keeps it (certificate, file, signature, info.xml,
-        /// info.sha1); with <paramref name="signOther" /> the signature is made over other data.
+        /// info.sha1); with <paramref name="signOther" /> the signature is made over other data, with
+        /// <paramref name="selfMade" /> by the self-made key and certificate.
         /// </summary>
-        public string MakeContentFolder(string contentId, bool signOther)
+        public string MakeContentFolder(string contentId, bool signOther, bool selfMade = false)
         {
+            var key = selfMade ? KeyFile : TrustedKeyFile;
+            var certificate = selfMade ? CertificateFile : TrustedCertificateFile;
             var folder = Path.Combine(Directory, "made", contentId);
             System.IO.Directory.CreateDirectory(folder);
             var data = Path.Combine(folder, "fix" + ContentFileLink.GetExtension());
@@ -76,14 +84,14 @@ namespace Telbetra.Tests.StsClient
                 signed = Path.Combine(Directory, "other.txt");
                 File.WriteAllText(signed, "other data");
             }
-            Run("openssl", "dgst -sha1 -sign \"" + KeyFile + "\" -out \"" + Path.Combine(folder, "fix.sig") + "\" \"" + signed + "\"");
-            File.Copy(CertificateFile, Path.Combine(folder, contentId + ".cer"));
+            Run("openssl", "dgst -sha1 -sign \"" + key + "\" -out \"" + Path.Combine(folder, "fix.sig") + "\" \"" + signed + "\"");
+            File.Copy(certificate, Path.Combine(folder, contentId + ".cer"));
 
             var file = new ContentFile(new ContentFileId("fix"), "fix.cab", new ContentFileLink("fix.cab"), new ContentSize((ulong)new FileInfo(data).Length),
                 new ContentLink("fix.cab.sig"), new ContentSize((ulong)new FileInfo(Path.Combine(folder, "fix.sig")).Length));
             var status = new ContentStatus(new PatchVersionSequenceElement(new PatchVersion(new Version(1, 0, 0, 0), 7)), Invariant);
             var release = new ContentReleaseInfo(new ContentId(contentId), SchemaId.Hotfixes, status, ContentDateTime.Now, new ContentTag[0], new[] { file },
-                new ContentLink(contentId + ".cer"), new ContentSize((ulong)new FileInfo(CertificateFile).Length));
+                new ContentLink(contentId + ".cer"), new ContentSize((ulong)new FileInfo(certificate).Length));
 
             var info = Path.Combine(folder, "info.xml");
             using (var stream = File.Create(info))
