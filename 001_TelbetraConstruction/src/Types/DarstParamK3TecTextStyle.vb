@@ -101,12 +101,11 @@ Namespace Types
         ''' <summary>Erweitert: Deep-Clone</summary>
         Public Function Clone() As DarstParamK3TecTextStyle Implements ISimpleCloneable(Of DarstParamK3TecTextStyle).Clone
 
-            ' m_dSkalierung is not copied, so the clone starts at 1.0 and its dHoehe equals
-            ' dHoeheOrig until a scale is set.
             Return New DarstParamK3TecTextStyle With {
                 .m_sName = Me.m_sName,
                 .m_sFont = Me.m_sFont,
                 .m_dHoehe = Me.m_dHoehe,
+                .m_dSkalierung = Me.m_dSkalierung,
                 .m_bHoeheIstFest = Me.m_bHoeheIstFest
             }
 

@@ -36,6 +36,15 @@ Namespace Kernel
             Assert.Equal(14.625 * 25.4, eMM, 6)
         End Sub
 
+        <Fact>
+        Public Sub KopieDerDarstellungBehaeltSkalierteTexthoehe()
+            ' Dialoge sichern gtDarstPar mit Clone und stellen es danach so wieder her.
+            Dim tPar As New Types.DarstellungsParameter
+            tPar.tTextStyleMasse.dHoehe = 2.5
+            tPar.tTextStyleMasse.dSkalierung = 4
+            Assert.Equal(10.0, tPar.Clone().tTextStyleMasse.dHoehe)
+        End Sub
+
     End Class
 
 End Namespace
