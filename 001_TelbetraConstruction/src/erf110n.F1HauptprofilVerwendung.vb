@@ -152,11 +152,11 @@ Partial Public Module erf110n
 
 				Case "KoppW"
 					ptDaten(piAnzS).yLageVerw = _
-						ptDaten(piAnzS).yLageVerw Or CByte(32)
+						ptDaten(piAnzS).yLageVerw Or CByte(64)
 
 				Case "KoppS"
 					ptDaten(piAnzS).yLageVerw = _
-						ptDaten(piAnzS).yLageVerw Or CByte(64)
+						ptDaten(piAnzS).yLageVerw Or CByte(32)
 
 				Case "Pfosten"
 					ptDaten(piAnzS).yLageVerw = _

@@ -56,6 +56,26 @@ Namespace Kernel
             Assert.Equal("SYS70", SSKzultestWas(1).sPruef)
         End Sub
 
+        ''' <summary>
+        ''' STDK_F1Hauptprofil_F1zeile_Verwendung: ein senkrechtes Koppelprofil trägt das Bit des Pfostens
+        ''' (&amp;H20), ein waagerechtes das des Riegels (&amp;H40), wie STDK_F1Hauptprofil_Verwendung.
+        ''' </summary>
+        <Fact>
+        Public Sub F1KoppelprofilVerwendungWieHauptprofil()
+            Dim sDatei As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".kko")
+            System.IO.File.WriteAllText(sDatei, "<KoppS>1</KoppS>" & vbCrLf & "</Verwendung>" & vbCrLf &
+                "<KoppW>1</KoppW>" & vbCrLf & "</Verwendung>", System.Text.Encoding.Unicode)
+            Dim tDaten(2) As F1KunstDaten : Utility.Initialize(tDaten)
+            erfz99.Open_I(sDatei, 0, 3)
+            erf110n.STDK_F1Hauptprofil_F1zeile_Verwendung(1S, tDaten)
+            erf110n.STDK_F1Hauptprofil_F1zeile_Verwendung(2S, tDaten)
+            erfz99.Close_I()
+            System.IO.File.Delete(sDatei)
+
+            Assert.Equal(CByte(&H20), tDaten(1).yLageVerw)
+            Assert.Equal(CByte(&H40), tDaten(2).yLageVerw)
+        End Sub
+
     End Class
 
 End Namespace
