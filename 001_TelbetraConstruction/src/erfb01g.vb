@@ -246,10 +246,8 @@ Public Module erfb01g
         ' Falzbreite Kd größer oder gleich Aufdopplungsbreite wird nicht bearbeitet
         ' -------------------------------------------------
         If ebr >= BS0aufd(piIdx).breite Then
-            ' A coupling at least as wide as the strip consumes it entirely, so the whole outline
-            ' is discarded by setting piAnz to 0. Example: breite 40 and ebr 40 gives an empty
-            ' outline.
-            piAnz = 0
+            ' A coupling at least as wide as the strip leaves the outline unchanged. Example:
+            ' breite 40 and ebr 40 keeps the outline as computed.
             csFehlerzeile = csFehlerRelativ
             Exit Sub
         End If

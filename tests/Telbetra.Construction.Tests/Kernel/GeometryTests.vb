@@ -107,6 +107,24 @@ Namespace Kernel
             Assert.True(erfb04g.UMRI_Pfosten_Daten_Drehen(tKoord))
         End Sub
 
+        <Fact>
+        Public Sub AufdopplungNichtBreiterAlsKopplungBehaeltUmriss()
+            ' Holz: Kopplung 40 aus den Daten der Aufdopplung, Aufdopplung 40 breit.
+            ReDim SSHaufd(1) : Utility.Initialize(SSHaufd)
+            ReDim SSHaufdi(1) : Utility.Initialize(SSHaufdi)
+            SSHaufd(1).iPtr = 1 : SSHaufdi(1).eKoppl = 40
+            Dim tAufd(1) As Taufdopplung
+            Utility.Initialize(tAufd)
+            tAufd(1).stdptr = 1 : tAufd(1).breite = 40
+            Dim tUmriss(4) As UmrissSeite
+            Utility.Initialize(tUmriss)
+            Dim iAnz As Short = 4
+
+            erfb01g.UMRI_Aufdopplung_AnzeigeBerechnung(True, 1S, iAnz, tUmriss, tAufd)
+
+            Assert.Equal(4S, iAnz)
+        End Sub
+
     End Class
 
 End Namespace
