@@ -18,7 +18,9 @@ MESSAGING=04a9c15a-5275-488d-8796-23321ea62a5f
 PRODUCT=${STS_PRODUCT_VERSION:-1.0.0.0}
 
 if [ ! -f "$keys/k.pem" ]; then
-  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -keyout "$keys/k.pem" -out "$keys/c.pem" -subj /CN=sts-test 2>/dev/null
+  # A name of its own: Mono's trust store files a certificate under its subject's hash, so a second key named alike
+  # would replace the first one's entry and then be removed with it by cert-sync on a machine that trusted the first.
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -keyout "$keys/k.pem" -out "$keys/c.pem" -subj "/CN=sts-test-$(date +%s%N)" 2>/dev/null
   openssl x509 -in "$keys/c.pem" -outform DER -out "$keys/c.cer"
 fi
 
