@@ -1,6 +1,5 @@
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -13,12 +12,6 @@ Namespace Kernel
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
     Public Class BarFieldTests
-
-        Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         Private Shared Function Ecken(ByVal piFeld As Short) As List(Of String)
             Dim l As New List(Of String)

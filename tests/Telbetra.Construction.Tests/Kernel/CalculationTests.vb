@@ -1,6 +1,5 @@
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 ' The gateway and partner tests fill the same module globals as the kernel tests: no two test classes run at once.
@@ -17,12 +16,6 @@ Namespace Kernel
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
     Public Class CalculationTests
-
-        Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         <Fact>
         Public Sub RechteckFuelltBlendrahmen()

@@ -1,7 +1,6 @@
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
 Imports System.Threading.Tasks
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -12,12 +11,6 @@ Namespace Kernel
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
     Public Class ConstructionRuleTests
-
-        Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         ''' <summary>
         ''' VPAW_setzeSitzFXaufGH: ab dem dritten Prüfsatz einer Ecke wird der Sitz F zu G, außer ein

@@ -2,7 +2,6 @@ Imports System.Windows.Forms
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
 Imports Telbetra.Framework
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -17,9 +16,6 @@ Namespace Kernel
     Public Class ElementTests
 
         Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
             SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.ParentWindowHandle = New NativeWindow()
             xiProgramm = 1
             Rechteckfenster.Anlegen()

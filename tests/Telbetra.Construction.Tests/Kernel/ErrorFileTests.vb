@@ -2,7 +2,6 @@ Imports System.IO
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
 Imports Telbetra.Framework
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -17,9 +16,6 @@ Namespace Kernel
     Public Class ErrorFileTests
 
         Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
             ' Wie das Auswerten: ein Fertigungsauftrag mit eigener Fehlerdatei im Belegordner.
             xiProgramm = 2
             gtDaten67.sBelegEndung = "AUF"

@@ -2,7 +2,6 @@ Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
 Imports Telbetra.Examples.ConstructionDesign
 Imports Telbetra.Framework
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -19,9 +18,6 @@ Namespace Kernel
     Public Class GlassTests
 
         Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
             SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.ParentWindowHandle = New System.Windows.Forms.NativeWindow()
         End Sub
 

@@ -1,7 +1,6 @@
 Imports System.Windows.Forms
 Imports Telbetra.Construction
 Imports Telbetra.Framework
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -15,10 +14,7 @@ Namespace Kernel
     Public Class MasterDataTests
 
         Public Sub New()
-            ' Wie der Start: Anwendung anlegen, Elternfenster der Dialoge setzen, Tabellen anlegen.
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
+            ' Wie der Start: Elternfenster der Dialoge setzen, Tabellen anlegen.
             SingletonBase(Of SystemSettings, Lazy(Of SystemSettings)).Instance.ParentWindowHandle = New NativeWindow()
             xiProgramm = 1
             CSaftmerk.material = New Material(MaterialType.Unknown)

@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Text
 Imports Telbetra.Construction
 Imports Telbetra.Construction.Types
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -15,13 +14,6 @@ Namespace Kernel
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
     Public Class OrderFileTests
-
-        Public Sub New()
-            ' Wie der Start: die Anwendung anlegen, sie liefert die Datenpfade (SystemSettings).
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         ''' <summary>
         ''' Legt die Auftragsdatei eines neuen Auftrags an (Unicode- oder X-Beleg; der Schlüssel steht am

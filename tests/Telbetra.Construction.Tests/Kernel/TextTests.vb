@@ -1,5 +1,4 @@
 Imports Telbetra.Construction
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -9,12 +8,6 @@ Namespace Kernel
     ''' </summary>
     <Collection("Kernel globals")>
     Public Class TextTests
-
-        Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         <Fact>
         Public Sub VersionsUndFremdtexte()

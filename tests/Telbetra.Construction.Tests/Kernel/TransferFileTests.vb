@@ -1,6 +1,5 @@
 Imports System.IO
 Imports Telbetra.Construction
-Imports Telbetra.Framework.ApplicationServices
 Imports Xunit
 
 Namespace Kernel
@@ -12,12 +11,6 @@ Namespace Kernel
     ' The kernel keeps its state in module globals, so these classes never run in parallel.
     <Collection("Kernel globals")>
     Public Class TransferFileTests
-
-        Public Sub New()
-            If ApplicationProxy.Current Is Nothing Then
-                Dim oProxy As New ApplicationProxy(ApplicationProxyType.Doorbell, "Telbetra.Construction", True)
-            End If
-        End Sub
 
         <Fact>
         Public Sub FehlendeDateiIstSchonZuEnde()
