@@ -977,6 +977,7 @@ namespace Telbetra.Construction.Design.Forms
                 case "B":
                     gtAeIr.sStichEckigRund = msMerkStich;
                     gtAeIr.yModusEckigRund = myModusEckigRund;
+                    gtAeIr.yWoEckigRund = myWoEckigRund;
                     break;
                 case "F":
                     Public50.BSflgER[miNrEr] = mtEinlER.Clone();

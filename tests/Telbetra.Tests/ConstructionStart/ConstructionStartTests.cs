@@ -131,6 +131,32 @@ namespace Telbetra.Tests.ConstructionStart
         }
 
         [Fact]
+        public void FrameRoundDialogCancelKeepsTheMasonryFlag()
+        {
+            // The frame's round top in mode 1 with "rise is masonry size" (the +10 flag); the user picks mode 0 and cancels.
+            byte wo = Publicg.gtAeIr.yWoEckigRund, modus = Publicg.gtAeIr.yModusEckigRund;
+            Publicg.gtAeIr.yWoEckigRund = 11;
+            Publicg.gtAeIr.yModusEckigRund = 1;
+            try
+            {
+                bool ok = true;
+                Answer(() => ok = new frmEckigRund().EingabeEckigRundOk("B"), form =>
+                {
+                    ((RadioButton)form.Controls.Find("_optEckigRundModus_0", true)[0]).Checked = true;
+                    ((Button)form.Controls.Find("m_Cancel", true)[0]).PerformClick();
+                });
+                Assert.False(ok);
+                Assert.Equal(1, Publicg.gtAeIr.yModusEckigRund);
+                Assert.Equal(11, Publicg.gtAeIr.yWoEckigRund);
+            }
+            finally
+            {
+                Publicg.gtAeIr.yWoEckigRund = wo;
+                Publicg.gtAeIr.yModusEckigRund = modus;
+            }
+        }
+
+        [Fact]
         public void DoorLeafConfiguratorFetchesTheConfigurationMadeAtThePartner()
         {
             ToolStripItem entry = Entry(m_Host, "Türkonfigurator");
