@@ -40,7 +40,8 @@ namespace Telbetra.STS.Client.Download
             UseWaitCursor = true;
 
             // Fetching the release and local lists runs off the UI thread so the form stays
-            // responsive; the buttons stay disabled until the final Invoke turns them on.
+            // responsive; the buttons stay disabled until the final Invoke turns them on (after a
+            // failure, the continuation below turns on Close).
             m_Task = Task.Run(() =>
             {
                 var externalDownloadManager = new ExternalDownloadManager();
@@ -138,9 +139,14 @@ namespace Telbetra.STS.Client.Download
                 }));
 
             });
-            // A fault of the worker task reaches no unhandled-exception handler, so it is shown here the same way.
-            m_Task.ContinueWith(task => CurrentDomain_UnhandledException(this, new UnhandledExceptionEventArgs(task.Exception.InnerException, false)),
-                System.Threading.CancellationToken.None, TaskContinuationOptions.OnlyOnFaulted, TaskScheduler.FromCurrentSynchronizationContext());
+            // A fault of the worker task reaches no unhandled-exception handler, so it is shown here the same way;
+            // then Close is enabled and the wait cursor ends, as after a failed download.
+            m_Task.ContinueWith(task =>
+            {
+                CurrentDomain_UnhandledException(this, new UnhandledExceptionEventArgs(task.Exception.InnerException, false));
+                m_ButtonClose.Enabled = true;
+                UseWaitCursor = false;
+            }, System.Threading.CancellationToken.None, TaskContinuationOptions.OnlyOnFaulted, TaskScheduler.FromCurrentSynchronizationContext());
         }
 
         private void m_ButtonClose_Click(object sender, System.EventArgs e)

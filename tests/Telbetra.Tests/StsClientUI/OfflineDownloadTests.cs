@@ -94,6 +94,36 @@ namespace Telbetra.Tests.StsClientUI
             }
         }
 
+        [Fact]
+        public void UnpreparedFolderShowsTheFailureAndLetsTheFormClose()
+        {
+            // Without the STS folder of prepare_external_download the listing fails: its error is shown, then Close is
+            // usable and the wait cursor ends.
+            Assert.False(Directory.Exists(Path.Combine(Paths.GetDirectory(ApplicationDirectory.Root), "STS")));
+            using (var form = new FormMain())
+            using (var timer = new Timer { Interval = 100 })
+            {
+                var close = Field<Button>(form, "m_ButtonClose");
+                string message = null;
+                timer.Tick += (sender, e) =>
+                {
+                    foreach (Form open in Application.OpenForms.Cast<Form>().Where(open => open.GetType().Name == "MessageBoxForm").ToArray())
+                    {
+                        message = (string)open.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(open);
+                        open.Close();
+                    }
+                };
+                timer.Start();
+                System.Threading.SynchronizationContext.SetSynchronizationContext(new FormContext(form));
+                form.Show();
+                Pump(() => close.Enabled);
+
+                Assert.Contains(nameof(DirectoryNotFoundException), message);
+                Assert.False(form.UseWaitCursor);
+                Assert.False(Field<Button>(form, "m_ButtonDownload").Enabled);
+            }
+        }
+
         /// <summary>
         /// Returns the form's awaits to the form's thread. Under Mono every WindowsFormsSynchronizationContext posts to
         /// the thread that made the process's first control, which may be another test's thread that pumps no more.
