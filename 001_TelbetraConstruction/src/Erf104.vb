@@ -366,7 +366,7 @@ Fehler:
     ''' leaves the slot as it is.
     ''' </summary>
     Public Sub KDIP_leseBasisGlasart(ByVal piIdx As Short, ByRef psGlasArt As String, _
-        ByVal piGlasTyp As Short) 'FLLG_HoleStandardDaten benutzt jetzt 2 aufrufe lesen aus gl0 und abgleich mit auftragsdaten
+        ByRef piGlasTyp As Short) 'FLLG_HoleStandardDaten benutzt jetzt 2 aufrufe lesen aus gl0 und abgleich mit auftragsdaten
         Dim lFehlerzeile As Integer = csFehlerzeile
         csFehlerzeile = klModulID + 8
 
@@ -385,6 +385,7 @@ Fehler:
 
         Else
             GL1_leseGlasart(2, "s", 0, psGlasArt, iGlasTyp, iAnzGlasArt, tStdglas, tSandwich, iError, False)
+            piGlasTyp = iGlasTyp
 
             ' Result 104 is accepted and reading goes on. Any other non-zero result is logged with
             ' the "s" prefix and aborts through 209.

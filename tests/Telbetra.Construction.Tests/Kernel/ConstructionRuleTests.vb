@@ -275,6 +275,38 @@ Namespace Kernel
             Assert.True(erf706.FLLG_PruefeStatikProdukt_NachMapping(2))
         End Sub
 
+        ''' <summary>
+        ''' KDIP_leseBasisGlasart gibt den Typ der Basisglasart zurück, damit der Abgleich mit dem
+        ''' Beleg einen Eintrag anderen Typs meldet: Standardglas gegen Belegtyp 2 ist 5001.
+        ''' </summary>
+        <Fact>
+        Public Sub BasisglasTypWirdMitDemBelegAbgeglichen()
+            xiProgramm = 2
+            gbGlasProdukt = False
+            xiFehlanz = 0 : xiFehlges = 0
+            ' Die Glasart ISO4 steht schon im Zwischenspeicher der geöffneten GL1.
+            CSoffen(11) = True
+            SSGz.iStd = 1
+            ReDim SSGstd(1) : Utility.Initialize(SSGstd)
+            SSGstd(1).sKurzBez = "ISO4"
+            ReDim BSfuellDaten(1) : Utility.Initialize(BSfuellDaten)
+            CSaftmerk.sSoglas(1) = ""
+            Dim iaGlasTyp(5) As Short
+            Dim saGlasArt() As String = {"", "ISO4", "", "", "", ""}
+
+            Try
+                Erf104.KDIP_leseBasisGlasart(1S, saGlasArt(1), iaGlasTyp(1))
+                Erf104.KDIP_AbgleichStandardmitDatei(1S, iaGlasTyp, 2S, saGlasArt)
+            Finally
+                CSoffen(11) = False
+                SSGz.iStd = 0
+            End Try
+
+            Assert.Equal(1S, iaGlasTyp(1))
+            Assert.Equal(1S, xiFehlges)
+            Assert.Equal(5001, CInt(xtFehler(1).iFehlerNr))
+        End Sub
+
     End Class
 
 End Namespace
