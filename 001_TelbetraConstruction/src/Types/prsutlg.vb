@@ -318,6 +318,8 @@ Namespace Types
 				.teilung = Me.teilung
 				.eax = Me.eax
 				.eay = Me.eay
+				.m_x = Me.m_x
+				.m_y = Me.m_y
 				.eingabe = Me.eingabe.Clone()
 				.sperre = Me.sperre
 				.wert = Me.wert

@@ -307,6 +307,21 @@ Namespace Kernel
             Assert.Equal(5001, CInt(xtFehler(1).iFehlerNr))
         End Sub
 
+        ''' <summary>
+        ''' TTeilungsTeil.Clone kopiert den Teilungssatz samt m_x und m_y.
+        ''' </summary>
+        <Fact>
+        Public Sub KopieDesTeilungsteilsBehaeltMxMy()
+            Dim tTeil As New TTeilungsTeil
+            tTeil.tVtab.m_x = 3
+            tTeil.tVtab.m_y = 4
+
+            Dim tKopie As TTeilungsTeil = tTeil.Clone()
+
+            Assert.Equal(3S, tKopie.tVtab.m_x)
+            Assert.Equal(4S, tKopie.tVtab.m_y)
+        End Sub
+
     End Class
 
 End Namespace
