@@ -81,6 +81,7 @@ Partial Public Module erf10ag
                 ' the new count.
                 Public50.SSAz.iEgBl = Public50.SSAz.iEgBl + 1
                 ReDim Preserve Public50.SSAeigenblock(Public50.SSAz.iEgBl)
+                Utility.Initialize(Public50.SSAeigenblock)
                 Public50.SSAeigenblock(Public50.SSAz.iEgBl).iAnz = Public50.SSAz.iEigen
                 ' The new block's items start right after the last stored item. The items of one
                 ' block always stay contiguous in SSAeigenitem.
@@ -189,6 +190,7 @@ Partial Public Module erf10ag
 
                                 SSAz.iBearbSys = SSAz.iBearbSys + 1
                                 ReDim Preserve SSAbearbsystem(SSAz.iBearbSys)
+                                Utility.Initialize(SSAbearbsystem)
                                 SSAbearbsystem(SSAz.iBearbSys).sKbez = Trim(BearbSys.Kbez)
 
                                 For iIdx = 0 To 14
@@ -225,6 +227,7 @@ Partial Public Module erf10ag
                                             SSAbearbsystem(SSAz.iBearbSys).iAnzF = SSAbearbsystem(SSAz.iBearbSys).iAnzF + 1
                                             SSAz.iBearbFil = SSAz.iBearbFil + 1
                                             ReDim Preserve SSAbearbfilter(SSAz.iBearbFil)
+                                            Utility.Initialize(SSAbearbfilter)
                                             ' A missing Aktion is stored as 0.
                                             SSAbearbfilter(SSAz.iBearbFil).iAktion = Filter.Aktion.GetValueOrDefault
                                             SSAbearbfilter(SSAz.iBearbFil).sBez = Trim(Filter.Bezeichnung)
@@ -292,6 +295,7 @@ Partial Public Module erf10ag
 
         SSAz.iBearbKen = SSAz.iBearbKen + 1
         ReDim Preserve SSAbearbkennung(SSAz.iBearbKen)
+        Utility.Initialize(SSAbearbkennung)
 
         SSAbearbkennung(SSAz.iBearbKen).sKbez = sKbez
         SSAbearbkennung(SSAz.iBearbKen).sBez = Trim(ptBearbKennung.Bezeichnung)
@@ -325,6 +329,7 @@ Partial Public Module erf10ag
 
         SSAz.iBearbMak = SSAz.iBearbMak + 1
         ReDim Preserve SSAbearbmakro(SSAz.iBearbMak)
+        Utility.Initialize(SSAbearbmakro)
 
         SSAbearbmakro(SSAz.iBearbMak).sKbez = sKbez
         SSAbearbmakro(SSAz.iBearbMak).sBez = Trim(ptBearbMakro.Bezeichnung)

@@ -75,6 +75,44 @@ Namespace Kernel
             Assert.Equal({"", ""}, sText)
         End Sub
 
+        <Fact>
+        Public Sub EigenschaftenBlockWirdAngelegtUndWiedergefunden()
+            SSAz.iEigen = 1
+            ReDim SSAeigen(1)
+            Utility.Initialize(SSAeigen)
+            SSAeigen(1).sKey = "FARBE"
+            SSAeigen(1).sBez = "weiss"
+            SSAz.iEgBl = 0
+            SSAz.iEgIt = 0
+            ReDim SSAeigenblock(0)
+
+            Assert.Equal(1S, erf10ag.SetzeAktuellenEigenschaftenBlock())
+            ' Dieselben Eigenschaften finden den angelegten Block wieder.
+            Assert.Equal(1S, erf10ag.SetzeAktuellenEigenschaftenBlock())
+            Assert.Equal("weiss", SSAeigenitem(SSAeigenblock(1).iPtr).sBez)
+        End Sub
+
+        <Fact>
+        Public Sub BearbeitungssystemMitFilterUndMakroWirdGespeichert()
+            CSaftmerk.sProfGrpK = "AP1"
+            SSAz.iBearbSys = 0
+            SSAz.iBearbFil = 0
+            SSAz.iBearbMak = 0
+            SSAz.iBearbKen = 0
+            For iPlatz As Short = 0 To 14
+                CSaftmerk.sBearbSysteme(iPlatz) = String.Empty
+                CSaftmerk.iPtrBearbSys(iPlatz) = 0
+            Next iPlatz
+            CSaftmerk.sBearbSysteme(0) = "BS1"
+
+            erf10ag.AUFT_BearbeitungsSysteme()
+
+            Assert.Equal(1S, CSaftmerk.iPtrBearbSys(0))
+            Assert.Equal("Bearbeitung Rahmen", SSAbearbsystem(1).sBez)
+            Assert.Equal("M-EW", SSAbearbmakro(SSAbearbfilter(SSAbearbsystem(1).iPtrF).iPtr).sKbez)
+            Assert.Equal("KR", SSAbearbkennung(SSAbearbsystem(1).iPtr).sKbez)
+        End Sub
+
     End Class
 
 End Namespace
