@@ -197,11 +197,10 @@ Partial Public Module erf10ag
                                     If Public50.CSaftmerk.iPtrBearbSys(iIdx) = 0 Then
 
                                         ' The stored code is trimmed, so a slot matches only the
-                                        ' trimmed code. Only the first slot without a pointer is
-                                        ' assigned.
+                                        ' trimmed code. Every slot without a pointer that names
+                                        ' this system is assigned, as it was requested only once.
                                         If Public50.CSaftmerk.sBearbSysteme(iIdx) = Public50.SSAbearbsystem(SSAz.iBearbSys).sKbez Then
                                             Public50.CSaftmerk.iPtrBearbSys(iIdx) = SSAz.iBearbSys
-                                            Exit For
                                         End If
                                     End If
                                 Next iIdx
