@@ -1200,8 +1200,8 @@ Public Module erf181
 
         If iIndex > 0 Then
 
-          ' jz bit 1 marks a block frame, and its replacement parts are searched instead.
-          ' Otherwise the frame element itself is stored as type 4.
+          ' jz bit 1 marks a block frame, and its replacement parts are searched instead; the
+          ' nearest one is stored as type 5. Otherwise the frame element itself is stored as type 4.
           If (Asc_C(BS0bld(iIndex).jz) And 1) > 0 Then
 
             ' kein Blendrahmen basierte - Blockrahmen
@@ -1238,9 +1238,13 @@ Public Module erf181
 
             Next i
 
+            ptEckVb(piLage - kiHAM1).iId(0, 0) = 5 ' Anschluss am Wechselteil
+
+            ptEckVb(piLage - kiHAM1).iId(0, 1) = iIndex
+
           Else
             ' Blendrahmen basierte Bauöffnung
-            ptEckVb(piLage - kiHAM1).iId(0, 0) = 4 ' Anschluss am Wechselteil
+            ptEckVb(piLage - kiHAM1).iId(0, 0) = 4 ' Anschluss am Blendrahmen
 
             ptEckVb(piLage - kiHAM1).iId(0, 1) = iIndex
 

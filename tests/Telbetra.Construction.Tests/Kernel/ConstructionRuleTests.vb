@@ -322,6 +322,38 @@ Namespace Kernel
             Assert.Equal(4S, tKopie.tVtab.m_y)
         End Sub
 
+        ''' <summary>
+        ''' AWRO_Rolladenbereich_AnschlussOU: eine Führung, die unten an einem Blockrahmen anschließt,
+        ''' verweist auf das nächstliegende Wechselteil dieses Rahmens.
+        ''' </summary>
+        <Fact>
+        Public Sub FuehrungAmBlockrahmenVerweistAufNaechstesWechselteil()
+            ' Bereich links bei x = 480 auf Rahmen 1 (Blockrahmen), der in Teil 1 (0 bis 500) und
+            ' Teil 2 (500 bis 1000) geteilt ist.
+            ReDim BSrollber(1) : Utility.Initialize(BSrollber)
+            BSrollber(1).ePx(1) = 480 : BSrollber(1).iIdU = 1
+            Dim z As New Tzaehler() : z.bld = 1
+            Dim zwbld(1) As Tzwblendrahmen : Utility.Initialize(zwbld)
+            Dim aufdf(0) As Short
+            Dim aufd(0) As Taufdopplung : Utility.Initialize(aufd)
+            Dim bld(1) As Tblendrahmen : Utility.Initialize(bld)
+            bld(1).snr = 1 : bld(1).jz = ChrW(1)
+            bld(1).innen.ex = 1000
+            BSstpz(1).iAnzTbl = 1
+            ReDim BSteiltbl(1) : Utility.Initialize(BSteiltbl)
+            BSteiltbl(1).iUrSeite = 1 : BSteiltbl(1).iGetSeite = 1
+            BSteiltbl(1).iTeil(1) = 1 : BSteiltbl(1).iTeil(2) = 2
+            ReDim BSblaustlg(2) : Utility.Initialize(BSblaustlg)
+            BSblaustlg(1).innen.ex = 500
+            BSblaustlg(2).innen.ax = 500 : BSblaustlg(2).innen.ex = 1000
+            Dim tEcke(1) As TKKeckverbindung : Utility.Initialize(tEcke)
+
+            erf181.AWRO_Rolladenbereich_AnschlussOU(True, 2S, 1S, 1S, tEcke, z, zwbld, aufdf, aufd, bld, 0S, 0S, 90.0F)
+
+            Assert.Equal("SD", tEcke(0).sKbez)
+            Assert.Equal({5S, 2S}, {tEcke(0).iId(0, 0), tEcke(0).iId(0, 1)})
+        End Sub
+
     End Class
 
 End Namespace
