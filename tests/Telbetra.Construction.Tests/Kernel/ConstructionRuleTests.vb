@@ -354,6 +354,40 @@ Namespace Kernel
             Assert.Equal({5S, 2S}, {tEcke(0).iId(0, 0), tEcke(0).iId(0, 1)})
         End Sub
 
+        ''' <summary>
+        ''' VSTI_ProfilDaten_Zugabe: eine Sprosse (Breite 30) mit Klinkschnitt an beiden Enden erhält die
+        ''' Verbindung "LS"; deren Formel "halbe Breite des Eckprofils" rechnet mit der eigenen Breite.
+        ''' </summary>
+        <Fact>
+        Public Sub KlinkschnittSprosseRechnetMitEigenerBreite()
+            ReDim SSKhpf(1) : Utility.Initialize(SSKhpf)
+            SSKhpf(1).sVerbKz = "LS" : SSKhpf(1).yFormel = 5
+            ReDim SSKhpfakz(0) : Utility.Initialize(SSKhpfakz)
+            ReDim SSKhp(1) : Utility.Initialize(SSKhp)
+            SSKhp(1).iPtrFormel = 1
+            ReDim SSKhpv(1) : Utility.Initialize(SSKhpv)
+            SSKhpv(1).iPtrHP = 1
+            ReDim BSsprbenutzer(1) : Utility.Initialize(BSsprbenutzer)
+            BSsprbenutzer(1).daten.qptr(1) = 1
+            ' Sprosse 1 endet an beiden Enden mit Klinkschnitt an Sprosse 2 (Breite 40)
+            ReDim BSspr(2) : Utility.Initialize(BSspr)
+            For i As Short = 1 To 2
+                BSspr(i).kztyp = ChrW(1) : BSspr(i).ptrben = 1
+                BSspr(1).bKlinkschnitt(i) = True
+                BSspr(1).verbindung(1, i) = -5002 : BSspr(1).verbindung(2, i) = -5002
+            Next
+            BSspr(1).breite = 30 : BSspr(2).breite = 40
+            ReDim VSTprofile(1) : Utility.Initialize(VSTprofile)
+            VSTprofile(1).iWas = 7 : VSTprofile(1).iIdx = 1
+            Dim eZugabe(2) As Single
+
+            erf290.VSTI_ProfilDaten_Zugabe(1, eZugabe)
+
+            Assert.Equal("LS", gtSpezDat.sEckvb(1))
+            Assert.Equal(15.0F, eZugabe(1))
+            Assert.Equal(15.0F, eZugabe(2))
+        End Sub
+
     End Class
 
 End Namespace
