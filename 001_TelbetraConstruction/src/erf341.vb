@@ -538,6 +538,8 @@ suchewinkel:
         Next i
 
         ' Suche Koordinatenpunkt mit geringsten Abstand zum Pfosten
+        ' Without any hit (az 0) xs, ys and snr keep what the caller passed in, as after a missed
+        ' direct search.
         If az = 1 Then
             xs = X1(1)
             ys = Y1(1)
@@ -547,7 +549,7 @@ suchewinkel:
             xs = X1(1)
             ys = Y1(1)
             snr = SNRfund(1)
-        Else
+        ElseIf az = 2 Then
             xs = X1(2)
             ys = Y1(2)
             snr = SNRfund(2)

@@ -118,6 +118,27 @@ Namespace Kernel
             Assert.Equal(4S, iAnz)
         End Sub
 
+        <Fact>
+        Public Sub PfostenteilOhneAnschlussBehaeltUebergebenenPunkt()
+            ' Teil 0/100..1000/100 liegt parallel zum Rahmen 0/0..1000/0, der keinen Nachfolger hat:
+            ' kein Schnitt, also bleiben Punkt und Profilnummer des Aufrufers.
+            Dim tPrs(1) As Tprs
+            Utility.Initialize(tPrs)
+            tPrs(1).koord = Koord(0, 100, 1000, 100)
+            Dim tBld(1) As Tblendrahmen
+            Utility.Initialize(tBld)
+            tBld(1).typ = "l"c : tBld(1).aussen = Koord(0, 0, 1000, 0)
+            Dim tnr() As Short = {0, 1, 1}
+            Dim xs As Single = 5, ys As Single = 7
+            Dim snr As Short = 3
+
+            erf341.RPQB_PFteilkoord(False, 1S, Koord(0, 100, 1000, 100), 1S, tnr, "4", xs, ys, snr, tBld, tPrs, Nothing, Nothing, Nothing)
+
+            Assert.Equal(5.0F, xs)
+            Assert.Equal(7.0F, ys)
+            Assert.Equal(3S, snr)
+        End Sub
+
     End Class
 
 End Namespace
