@@ -491,7 +491,8 @@ Partial Public Module erf635
 
 
         ' With piEntartet = 2 the right edge collapses to ptEntArtet the same way. Otherwise it is
-        ' built like the left edge, using the right crossing list.
+        ' built like the left edge, using the right crossing list. The part keeps one bAusSchnitt
+        ' flag per end, so the right edge's flags are added to the left edge's.
         If piEntartet = 2 Then
             mtTeilAktion(mtGebilde(0).iAnzTeil).tLiRe(1, 0) = ptEntArtet.tPunkt.Clone
             mtTeilAktion(mtGebilde(0).iAnzTeil).iVbSnr(1, 0) = ptEntArtet.iVbNr
@@ -502,12 +503,12 @@ Partial Public Module erf635
             mtTeilAktion(mtGebilde(0).iAnzTeil).tLiRe(1, 0) = ptGrzAE(0, 1).tPunkt.Clone
             mtTeilAktion(mtGebilde(0).iAnzTeil).iVbSnr(1, 0) = ptGrzAE(0, 1).iVbNr
             mtTeilAktion(mtGebilde(0).iAnzTeil).iVbLage(1, 0) = ptGrzAE(0, 1).iVbLage
-            mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(0) = ptGrzAE(0, 1).bAusSchnitt
+            mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(0) = mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(0) Or ptGrzAE(0, 1).bAusSchnitt
             If piPtrR = 0 OrElse piPtrR > mtGebilde(0).iAnzSchnR Then
                 mtTeilAktion(mtGebilde(0).iAnzTeil).tLiRe(1, 1) = ptGrzAE(1, 1).tPunkt.Clone
                 mtTeilAktion(mtGebilde(0).iAnzTeil).iVbSnr(1, 1) = ptGrzAE(1, 1).iVbNr
                 mtTeilAktion(mtGebilde(0).iAnzTeil).iVbLage(1, 1) = ptGrzAE(1, 1).iVbLage
-                mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(1) = ptGrzAE(1, 1).bAusSchnitt
+                mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(1) = mtTeilAktion(mtGebilde(0).iAnzTeil).bAusSchnitt(1) Or ptGrzAE(1, 1).bAusSchnitt
             Else
                 mtTeilAktion(mtGebilde(0).iAnzTeil).tLiRe(1, 1).ePx = mtSchnitteR(piPtrR).eSx
                 mtTeilAktion(mtGebilde(0).iAnzTeil).tLiRe(1, 1).ePy = mtSchnitteR(piPtrR).eSy
