@@ -454,7 +454,7 @@ Partial Public Module erf290
 
                 'KLINKSCHNITT-Formel
                 If Left(gtSpezDat.sEckvb(i), 2) = "KS" OrElse gtSpezDat.sEckvb(i) = "LS" Then
-                    ' For joints beginning with "KS" and for "LS", the code FormelnLesen and
+                    ' For joints beginning with "KS", and for "LS", the code that FormelnLesen and
                     ' STDK_Eckverb_Sprosse give a notched bar end, eEP takes the bar's own width;
                     ' other joints leave eEP at its Initialize value.
                     mtZugabeLg(0).eEP(i - 1) = BSspr(piIdx).breite

@@ -140,7 +140,7 @@ namespace Telbetra.STS.Client.Download
 
             });
             // A fault of the worker task reaches no unhandled-exception handler, so it is shown here the same way;
-            // then Close is enabled and the wait cursor ends, as after a failed download.
+            // then Close is enabled and the wait cursor ends, as at the end of a listing.
             m_Task.ContinueWith(task =>
             {
                 CurrentDomain_UnhandledException(this, new UnhandledExceptionEventArgs(task.Exception.InnerException, false));

@@ -93,7 +93,7 @@ Namespace Kernel
         End Sub
 
         <Fact>
-        Public Sub BearbeitungssystemMitFilterUndMakroWirdGespeichert()
+        Public Sub BearbeitungssystemMitFilterUndMakroWirdFuerJedenPlatzGespeichert()
             CSaftmerk.sProfGrpK = "AP1"
             SSAz.iBearbSys = 0
             SSAz.iBearbFil = 0
@@ -103,25 +103,7 @@ Namespace Kernel
                 CSaftmerk.sBearbSysteme(iPlatz) = String.Empty
                 CSaftmerk.iPtrBearbSys(iPlatz) = 0
             Next iPlatz
-            CSaftmerk.sBearbSysteme(0) = "BS1"
-
-            erf10ag.AUFT_BearbeitungsSysteme()
-
-            Assert.Equal(1S, CSaftmerk.iPtrBearbSys(0))
-            Assert.Equal("Bearbeitung Rahmen", SSAbearbsystem(1).sBez)
-            Assert.Equal("M-EW", SSAbearbmakro(SSAbearbfilter(SSAbearbsystem(1).iPtrF).iPtr).sKbez)
-            Assert.Equal("KR", SSAbearbkennung(SSAbearbsystem(1).iPtr).sKbez)
-        End Sub
-
-        <Fact>
-        Public Sub BearbeitungssystemFuerJedenPlatzMitGleichemSystem()
             ' Zwei Plätze des Auftrags nennen dasselbe System; es wird einmal gesucht, beide zeigen darauf.
-            CSaftmerk.sProfGrpK = "AP1"
-            SSAz.iBearbSys = 0
-            For iPlatz As Short = 0 To 14
-                CSaftmerk.sBearbSysteme(iPlatz) = String.Empty
-                CSaftmerk.iPtrBearbSys(iPlatz) = 0
-            Next iPlatz
             CSaftmerk.sBearbSysteme(0) = "BS1"
             CSaftmerk.sBearbSysteme(2) = "BS1"
 
@@ -129,6 +111,9 @@ Namespace Kernel
 
             Assert.Equal(1S, SSAz.iBearbSys)
             Assert.Equal({1S, 0S, 1S}, CSaftmerk.iPtrBearbSys.Take(3).ToArray())
+            Assert.Equal("Bearbeitung Rahmen", SSAbearbsystem(1).sBez)
+            Assert.Equal("M-EW", SSAbearbmakro(SSAbearbfilter(SSAbearbsystem(1).iPtrF).iPtr).sKbez)
+            Assert.Equal("KR", SSAbearbkennung(SSAbearbsystem(1).iPtr).sKbez)
         End Sub
 
     End Class
