@@ -386,6 +386,21 @@ Namespace Kernel
             Assert.Equal("LS", gtSpezDat.sEckvb(1))
             Assert.Equal(15.0F, eZugabe(1))
             Assert.Equal(15.0F, eZugabe(2))
+
+            ' Formel "Gegenprofillänge": Ende 1 an Sprosse 2 (Breite 40), Ende 2 an Feld 1, dessen
+            ' durchlaufender Pfosten nicht eingetragen ist; Ende 2 erhält nichts von Ende 1.
+            SSKhpf(1).yFormel = 6
+            BSspr(1).verbindung(1, 2) = 1 : BSspr(1).verbindung(2, 2) = 1 : BSspr(1).feldnr = ChrW(1)
+            ReDim BS1felds(1) : Utility.Initialize(BS1felds)
+            BS1felds(1).snr = 1
+            ReDim BSurfelds(1) : Utility.Initialize(BSurfelds)
+            ReDim BSfeldueb(1) : Utility.Initialize(BSfeldueb)
+            BSfeldueb(1).hz = ChrW(64)
+            eZugabe = New Single(2) {}
+
+            erf290.VSTI_ProfilDaten_Zugabe(1, eZugabe)
+
+            Assert.Equal({40.0F, 0.0F}, {eZugabe(1), eZugabe(2)})
         End Sub
 
     End Class
